@@ -27,7 +27,7 @@ Public Class FormRequestTestAccount
 
     ' CInt throws if selectedLang is not numeric, so callers must pass a number as text.
     selectedlanguage = CInt(selectedLang)
-    helpUrl = helpURL
+    Me.helpUrl = helpURL
     helpF = helpFlag
     helpB = helpbrowser
 

@@ -56,7 +56,7 @@ Namespace biz.telmedor.srv
             MyBase.New
             ' The endpoint comes from application settings, so it can be changed in configuration.
             ' Assigning through Me runs the shadowing setter below.
-            Me.Url = Global.velrifen.My.MySettings.Default.velrifen_biz_telmedor_srv_WellaNorWebService
+            Me.Url = Global.velrifen.MySettings.Default.velrifen_biz_telmedor_srv_WellaNorWebService
             If (Me.IsLocalFileSystemWebService(Me.Url) = true) Then
                 ' Against a local endpoint, the default credentials of the running process are
                 ' sent.
@@ -445,5 +445,25 @@ Namespace biz.telmedor.srv
             Return false
         End Function
     End Class
+    
+    Public Delegate Sub svcBapiCarPrvdUrlCompletedEventHandler(ByVal sender As Object, ByVal e As svcBapiCarPrvdUrlCompletedEventArgs)
+    
+    Public Delegate Sub svcCustomerCompletedEventHandler(ByVal sender As Object, ByVal e As svcCustomerCompletedEventArgs)
+    
+    Public Delegate Sub svcBapiCarrierListCompletedEventHandler(ByVal sender As Object, ByVal e As svcBapiCarrierListCompletedEventArgs)
+    
+    Public Delegate Sub svcTrackRequestCompletedEventHandler(ByVal sender As Object, ByVal e As svcTrackRequestCompletedEventArgs)
+    
+    Public Delegate Sub svcIdocCompletedEventHandler(ByVal sender As Object, ByVal e As svcIdocCompletedEventArgs)
+    
+    Public Delegate Sub checkLicenseCompletedEventHandler(ByVal sender As Object, ByVal e As checkLicenseCompletedEventArgs)
+    
+    Public Delegate Sub svcBapiCarPrvdNumberRangeCompletedEventHandler(ByVal sender As Object, ByVal e As svcBapiCarPrvdNumberRangeCompletedEventArgs)
+    
+    Public Delegate Sub svcBapiCarPrvdTrksCompletedEventHandler(ByVal sender As Object, ByVal e As svcBapiCarPrvdTrksCompletedEventArgs)
+    
+    Public Delegate Sub svcBapiCarPrvdMetaCompletedEventHandler(ByVal sender As Object, ByVal e As svcBapiCarPrvdMetaCompletedEventArgs)
+    
+    Public Delegate Sub svcIdoc2CompletedEventHandler(ByVal sender As Object, ByVal e As svcIdoc2CompletedEventArgs)
     
 End Namespace
