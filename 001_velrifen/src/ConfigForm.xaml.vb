@@ -98,7 +98,7 @@ Public Class ConfigForm
             lbl_Address_hlp.ToolTip = Nothing
             lbl_auto_update.ToolTip = Nothing
             LabelTooltip.ToolTip = Nothing
-            LabelAutosaveDescription = Nothing
+            LabelAutosaveDescription.ToolTip = Nothing
         End If
     End Sub
 

@@ -24,8 +24,8 @@ Module FielExtension
             ' Quoting both the program path and %1 keeps paths with spaces as one argument each.
             lRegFileExtension.CreateSubKey("shell").CreateSubKey("open").CreateSubKey("command").SetValue("", """" & pPathOfProgramm & """ ""%1""")
 
-            ' Clear the explorer's own choices for the .qq extension
-            Dim regOpenWithProgids As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\.qq\OpenWithProgids", True)
+            ' Clear the explorer's own choices for the extension
+            Dim regOpenWithProgids As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\" & pExtension & "\OpenWithProgids", True)
             If IsNothing(regOpenWithProgids) = False Then
                 Dim liValueNames() As String = regOpenWithProgids.GetValueNames()
                 For i As Integer = 0 To liValueNames.Length - 1
@@ -36,17 +36,17 @@ Module FielExtension
             End If
 
             ' MRUList
-            Dim regOpenWithList As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\.qq\OpenWithList", True)
+            Dim regOpenWithList As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\" & pExtension & "\OpenWithList", True)
             If IsNothing(regOpenWithList) = False Then
                 Dim liValueNames() As String = regOpenWithList.GetValueNames()
                 For Each lValue In liValueNames
                     ' MRUList is kept, then rewritten so the single entry "a" points at
-                    ' qq_auto_file and comes first.
+                    ' the extension's ProgID and comes first.
                     If lValue <> "MRUList" Then
                         regOpenWithList.DeleteValue(lValue)
                     End If
                 Next
-                regOpenWithList.SetValue("a", "qq_auto_file")
+                regOpenWithList.SetValue("a", lQQExt)
                 regOpenWithList.SetValue("MRUList", "a")
             End If
 

@@ -159,8 +159,7 @@ Public Class FormLog
             End Try
         Loop
 
-        ' Bugfix, dann stimmt es wieder
-        countrows = counter - 1
+        countrows = counter
         fieldcounter = record.Fields.Count
 
         ' füllen der Spalten

@@ -39,7 +39,7 @@ Partial Public Class MainWindow
                 dialog.InitialDirectory = SelectedstrPath
                 dialog.Multiselect = True
                 Dim result As Boolean? = dialog.ShowDialog()
-                SelectedstrPath = dialog.InitialDirectory
+                If result = True Then SelectedstrPath = Path.GetDirectoryName(dialog.FileName)
                 ' ShowDialog returns Nothing or False on cancel, and neither equals True.
                 If result = True Then
                     ' something was selected

@@ -191,7 +191,7 @@ Partial Public Class MainWindow
 
             Dim nSb As New System.Text.StringBuilder()
             Dim xSerializer As New System.Xml.Serialization.XmlSerializer(mQuestions.GetType())
-            Dim writer As StringWriter = New QuestionnaireXmlDataParser.Utf8StringWriter(nSb)
+            Dim writer As StringWriter = New QuestionnaireCsvDataParser.Utf8StringWriter(nSb)
             xSerializer.Serialize(writer, mQuestions)
             ' The file goes to Documents\Velrifen. If that folder is missing, the write throws and
             ' the error is reported below.

@@ -172,11 +172,11 @@ Partial Public Class MainWindow
             ' The settings and container files share the .qq extension but are not questionnaires.
             If f.FullName.ToLower().Contains("__settings__.qq") Then Continue For
             If f.FullName.ToLower().Contains("__container__.qq") Then Continue For
-            If Not (loadedFiles.Contains(f.FullName)) Then loadedFiles.Add(f.FullName.ToLower())
+            If Not (loadedFiles.Contains(f.FullName.ToLower())) Then loadedFiles.Add(f.FullName.ToLower())
         Next
 
         For Each f As System.IO.FileInfo In di.GetFiles("*.qqa", IO.SearchOption.TopDirectoryOnly)
-            If Not (loadedFiles.Contains(f.FullName)) Then loadedFiles.Add(f.FullName.ToLower())
+            If Not (loadedFiles.Contains(f.FullName.ToLower())) Then loadedFiles.Add(f.FullName.ToLower())
         Next
 
         Dim reloadedFiles As List(Of String) = ReadIsolatedStorageFiles()
@@ -310,11 +310,11 @@ Partial Public Class MainWindow
             For Each f As System.IO.FileInfo In di.GetFiles("*.qq", IO.SearchOption.TopDirectoryOnly)
                 If f.FullName.ToLower().Contains("__settings__.qq") Then Continue For
                 If f.FullName.ToLower().Contains("__container__.qq") Then Continue For
-                If Not (loadedFiles.Contains(f.FullName)) Then loadedFiles.Add(f.FullName.ToLower())
+                If Not (loadedFiles.Contains(f.FullName.ToLower())) Then loadedFiles.Add(f.FullName.ToLower())
             Next
         End If
         For Each f As System.IO.FileInfo In di.GetFiles("*.qqa", IO.SearchOption.TopDirectoryOnly)
-            If Not (loadedFiles.Contains(f.FullName)) Then loadedFiles.Add(f.FullName.ToLower())
+            If Not (loadedFiles.Contains(f.FullName.ToLower())) Then loadedFiles.Add(f.FullName.ToLower())
         Next
 
         Dim reloadedFiles As List(Of String) = ReadIsolatedStorageFiles()

@@ -73,7 +73,7 @@ Public Class Parameters
 
 
     Public Shared Function xConnection() As OleDbConnection
-        Dim connectionStr As String = String.Format(LocalSettings.connectionstr)
+        Dim connectionStr As String = LocalSettings.connectionstr
         ' With DB management disabled, this shows an error and returns Nothing, so callers have to
         ' handle a missing connection.
         If Not LocalSettings.enableDB Then

@@ -37,14 +37,14 @@ Public Class PartnerCSV
                 Dim partnerString = PartnersToCsv(Partners)
                 Using outstream As New StreamWriter(outputPath, False)
                     outstream.Write(partnerString)
-                    If Excel Then
-                        Try
-                            Process.Start("excel", """" & outputPath & """") ' automatically opens Excel if installed
-                        Catch ex As Exception
-                            MainWindow.QCMsgBox(ex, True)
-                        End Try
-                    End If
                 End Using
+                If Excel Then
+                    Try
+                        Process.Start("excel", """" & outputPath & """") ' automatically opens Excel if installed
+                    Catch ex As Exception
+                        MainWindow.QCMsgBox(ex, True)
+                    End Try
+                End If
             End If
         Catch ex As Exception
             MainWindow.QCMsgBox(ex, True)

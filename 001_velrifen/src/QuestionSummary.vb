@@ -12,4 +12,5 @@ Public Class QuestionSummary
     Public Property REQUEST As Integer
 
     Public Property BType As QuestionType
+    Public Property Answers As ObjectModel.ObservableCollection(Of AnswerModel)
 End Class

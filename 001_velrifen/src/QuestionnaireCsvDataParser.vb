@@ -247,12 +247,12 @@ Public Class QuestionnaireCsvDataParser
 
         If (StartPos > 0 And EndPos > StartPos) Then
             okis = finalLine.Substring(StartPos, EndPos - StartPos)
-            NEWstring = okis.Substring(2, okis.Length - 3)
+            NEWstring = okis.Substring(2, okis.Length - 2)
             NEWstring = NEWstring.Replace(",", " ") ' remove comma from string (to get proper CSV line)
             ' Replace acts on every occurrence of that text in the line, not only inside the
             ' quotes.
-            finalLine = finalLine.Replace(okis.Substring(2, okis.Length - 3), NEWstring)
-            QText = okis.Substring(2, okis.Length - 3) ' String in "  chars with comma
+            finalLine = finalLine.Replace(okis.Substring(2, okis.Length - 2), NEWstring)
+            QText = okis.Substring(2, okis.Length - 2) ' String in "  chars with comma
         End If
 
     End Sub

@@ -55,7 +55,7 @@ Public Class QuestionnaireModel
         Set(ByVal value As String)
             ' An unknown string matches no entry and leaves the mode unchanged.
             Dim arr As Array = System.Enum.GetValues(GetType(ModeTypes))
-            For Each val In arr
+            For Each val As ModeTypes In arr
                 Dim check As String = sModeTypes(val)
                 If check = value Then
                     _QuestionnaireMode = CType(val, ModeTypes)

@@ -29,15 +29,14 @@ Public Class QuestionnaireSaveCSV
 
             Using sw As New StreamWriter(outputPath, False)
                 sw.Write(data)
-
-                ' open file in excel if possible
-                Try
-                    ' This runs inside the Using block, before the writer is closed. A failure to
-                    ' start Excel is ignored.
-                    Process.Start("excel", outputPath)
-                Catch ex As Exception
-                End Try
             End Using
+
+            ' open file in excel if possible
+            Try
+                ' This runs after the writer is closed. A failure to start Excel is ignored.
+                Process.Start("excel", outputPath)
+            Catch ex As Exception
+            End Try
         End If
     End Sub
 

@@ -27,6 +27,7 @@ Public Class SurveyReportModel
     Private _CLOSED As Integer = 0
 
     Private _QM As QuestionnaireModel = New QuestionnaireModel
+    Public Property SP As ObservableCollection(Of SurveyPartnersModel)
  
     <Ioc.PreferredConstructor()>
     Sub New(ByVal SM As SurveyModel)

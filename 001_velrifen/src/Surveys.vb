@@ -28,6 +28,9 @@ Public Class SurveyModel
     Public Const SurveyCommentPropertyName As String = "SurveyComment"
     Friend _SurveyComment As String
 
+    Public Sub New()
+    End Sub
+
     Public Sub New(messenger As GalaSoft.MvvmLight.Messaging.IMessenger)
         MyBase.New(messenger)
 

@@ -502,9 +502,9 @@ Public Class Surveys
                 Dim newSurvey As New SurveyModel
                 Dim st As CreateSurvey = New CreateSurvey(newSurvey)
                 st.ShowDialog()
-                ' CreateSurvey fills newSurvey. A SurveySQLId still Nothing after the dialog is
-                ' treated as cancelled, and nothing is inserted.
-                If IsNothing(newSurvey.SurveySQLId) Then Exit Sub
+                ' CreateSurvey fills newSurvey. A SurveySQLId still the empty Guid's text after the
+                ' dialog is treated as cancelled, and nothing is inserted.
+                If newSurvey.SurveySQLId = Guid.Empty.ToString Then Exit Sub
                 ' DataContext is used late-bound here. Inserting at index Count appends, so
                 ' counter is the new row's index.
                 counter = surveys.count

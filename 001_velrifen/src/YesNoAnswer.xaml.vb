@@ -219,7 +219,7 @@ Public Class YesNoAnswer
         Dim qm As QuestionModel = DirectCast(DirectCast(sender, DatePicker).Tag, QuestionModel)
         ' CStr formats the date with the current culture, and the picker reads it back through
         ' Text when the question is shown again, so both must use the same culture.
-        qm.AnswerText = CStr(DirectCast(sender, DatePicker).DisplayDate)
+        qm.AnswerText = CStr(DirectCast(sender, DatePicker).SelectedDate)
 
         textChangedEventEnabled = True
 

@@ -43,8 +43,8 @@ Public Class advancedConfigForm
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles Button1.Click
         LocalSettings.companyLogo = TextBoxCompanyLogo.Text
         LocalSettings.enableDB = cbx_db.IsChecked
-        LocalSettings.Save()
         LocalSettings.connectionstr = constr.Text
+        LocalSettings.Save()
         Me.Close()
     End Sub
 

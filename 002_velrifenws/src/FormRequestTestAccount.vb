@@ -160,7 +160,7 @@ Public Class FormRequestTestAccount
     Try
       ' Open emailclient with request data
 
-      emailaddress = ("mailto:" + email + "?Subject=Request Velrifen License Key for Computer ID ##" + Uri.EscapeDataString(txCOID.Text) + "##&body=Please send us a Velrifen License Key for  %0A%0ACompany: " + Uri.EscapeDataString(txCompany.Text) + " %0A%0AAddress: " + Uri.EscapeDataString(txStreet.Text) + "  " + Uri.EscapeDataString(txPLZ.Text) + " " + Uri.EscapeDataString(txOrt.Text) + "    " + Uri.EscapeDataString(txLand.Text) + " %0A%0APC     : " + Uri.EscapeDataString(txComputername.Text) + "%0A%0AContact: " + Uri.EscapeDataString(txName.Text) + "%0A%0AEMail: " + Uri.EscapeDataString(txEMail.Text) + "%0A%0ATelephone: " + Uri.EscapeDataString(txTelefon.Text) + "%0A%0A" + requestStub)
+      emailaddress = ("mailto:" + email + "?Subject=Request Velrifen License Key for Computer ID %23%23" + Uri.EscapeDataString(txCOID.Text) + "%23%23&body=Please send us a Velrifen License Key for  %0A%0ACompany: " + Uri.EscapeDataString(txCompany.Text) + " %0A%0AAddress: " + Uri.EscapeDataString(txStreet.Text) + "  " + Uri.EscapeDataString(txPLZ.Text) + " " + Uri.EscapeDataString(txOrt.Text) + "    " + Uri.EscapeDataString(txLand.Text) + " %0A%0APC     : " + Uri.EscapeDataString(txComputername.Text) + "%0A%0AContact: " + Uri.EscapeDataString(txName.Text) + "%0A%0AEMail: " + Uri.EscapeDataString(txEMail.Text) + "%0A%0ATelephone: " + Uri.EscapeDataString(txTelefon.Text) + "%0A%0A" + requestStub)
       ' The mailto URI goes to the shell's default mail handler. If none is registered the call
       ' throws, and the catch below shows the address to write to by hand.
       Process.Start(emailaddress)
