@@ -101,6 +101,46 @@ Public Class DBLayer
     End Function
 
     ''' <summary>
+    ''' As execute_Query, with values for the "?" placeholders of query, in order; it also runs
+    ''' statements that return no rows. Integer, Date and Boolean values keep their type, any other
+    ''' value goes as its text, and Nothing or an unset Date (01/01/0001, which Jet can't store)
+    ''' as NULL. On failure it shows the SQL and returns Nothing.
+    ''' </summary>
+    Shared Function execute_Query(ByVal query As String, ByVal values As Object()) As ADODB.Recordset
+        Try
+            If IsNothing(cn) Then
+                open_connection("")
+            End If
+            Dim CMD As New ADODB.Command
+            CMD.CommandText = query
+            CMD.ActiveConnection = cn
+            CMD.ActiveConnection.CursorLocation = CursorLocationEnum.adUseClient
+            For Each value As Object In values
+                Dim type As DataTypeEnum = DataTypeEnum.adVarWChar
+                Dim size As Integer = 1
+                If TypeOf value Is Integer Then
+                    type = DataTypeEnum.adInteger
+                ElseIf TypeOf value Is Boolean Then
+                    type = DataTypeEnum.adBoolean
+                ElseIf TypeOf value Is Date Then
+                    type = DataTypeEnum.adDate
+                    If CDate(value) = Nothing Then value = Nothing
+                ElseIf value IsNot Nothing Then
+                    value = value.ToString
+                    size = Math.Max(1, CStr(value).Length)
+                    If size > 255 Then type = DataTypeEnum.adLongVarWChar
+                End If
+                CMD.Parameters.Append(CMD.CreateParameter("", type, ParameterDirectionEnum.adParamInput, size, If(value, DBNull.Value)))
+            Next
+            Return CMD.Execute()
+        Catch ex As Exception
+            MainWindow.QCMsgBox(ex.Message, MainWindow.LogTypes.LogTypeError,
+                                "SQL:" & query.Replace("'", "°") & "   Trace:" & ex.StackTrace)
+            Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>
     ''' A static client cursor makes RecordCount exact. It returns -2 on error, which callers
     ''' comparing with 0 read as "rows exist".
     ''' </summary>

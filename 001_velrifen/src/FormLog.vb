@@ -1,3 +1,5 @@
+Imports System.Windows.Forms
+
 Public Class FormLog
 
     Dim recordsetlog As ADODB.Recordset

@@ -48,11 +48,5 @@ Partial Public Class MainWindow
         ArchivMode
     End Enum
 
-    Public Structure EmbeddedFile
-        Public FileName As String
-        Public FileType As String
-        Public FileStream As Stream
-    End Structure
-
     Private Delegate Sub UpdateProgressBarDelegate(ByVal dp As System.Windows.DependencyProperty, ByVal value As Object)
 End Class

@@ -7,7 +7,6 @@ Imports MahApps.Metro
 Imports MahApps.Metro.Controls
 Imports MahApps.Metro.Controls.Dialogs
 Imports DataGridCellInfo = System.Windows.Controls.DataGridCellInfo
-Imports PropertyChangedEventHandler = System.ComponentModel.PropertyChangedEventHandler
 Imports ADODB
 Imports dbAutoTrack.PDFWriter
 Imports System.Text
