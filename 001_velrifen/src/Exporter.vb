@@ -281,8 +281,8 @@ Public Class Exporter
         ' SIZE10 is converted with CType, so it has to be a number in the current culture's format
         ' or the conversion throws.
         Dim fontsize As Single = CType(DBLayer.ReadQCTypeParameter(questionnaire, "SIZE10", "10", True), Single)
-        Dim fontboldname As System.Drawing.Font = New System.Drawing.Font(DBLayer.ReadQCTypeParameter(questionnaire, "FONTBOLD", "Arial", True), fontsize, Drawing.FontStyle.Bold)
-        Dim fontregname As System.Drawing.Font = New System.Drawing.Font(DBLayer.ReadQCTypeParameter(questionnaire, "FONTREG", "Arial", True), fontsize, Drawing.FontStyle.Regular)
+        Dim fontboldname As System.Drawing.Font = New System.Drawing.Font(DBLayer.ReadQCTypeParameter(questionnaire, "FONTBOLD", "Arial", True), fontsize, System.Drawing.FontStyle.Bold)
+        Dim fontregname As System.Drawing.Font = New System.Drawing.Font(DBLayer.ReadQCTypeParameter(questionnaire, "FONTREG", "Arial", True), fontsize, System.Drawing.FontStyle.Regular)
 
 
         Dim iHeight As Integer = Math.Min(80, pImg.Height)
@@ -335,8 +335,8 @@ Public Class Exporter
         versionstr = DBLayer.ReadQCTypeParameter(questionnaire, "SVERSION", versionstr)
         seitestr = DBLayer.ReadQCTypeParameter(questionnaire, "SPAGE", seitestr)
 
-        Dim fontboldname As System.Drawing.Font = New System.Drawing.Font(DBLayer.ReadQCTypeParameter(questionnaire, "FONTBOLD", "Arial", True), fontsize, Drawing.FontStyle.Bold)
-        Dim fontregname As System.Drawing.Font = New System.Drawing.Font(DBLayer.ReadQCTypeParameter(questionnaire, "FONTREG", "Arial", True), fontsize, Drawing.FontStyle.Regular)
+        Dim fontboldname As System.Drawing.Font = New System.Drawing.Font(DBLayer.ReadQCTypeParameter(questionnaire, "FONTBOLD", "Arial", True), fontsize, System.Drawing.FontStyle.Bold)
+        Dim fontregname As System.Drawing.Font = New System.Drawing.Font(DBLayer.ReadQCTypeParameter(questionnaire, "FONTREG", "Arial", True), fontsize, System.Drawing.FontStyle.Regular)
 
         Dim fontbold As New dbAutoTrack.PDFWriter.PDFFont(fontboldname, False)
 
@@ -373,8 +373,8 @@ Public Class Exporter
     ''' </summary>
     Private Shared Function m_DrawFooter(pPage As dbAutoTrack.PDFWriter.Page, pSentence As String, questionnaire As QuestionnaireModel) As dbAutoTrack.PDFWriter.Page
         Dim fontsize As Single = CType(DBLayer.ReadQCTypeParameter(questionnaire, "SIZE10", "10", True), Single)
-        Dim fontboldname As System.Drawing.Font = New System.Drawing.Font(DBLayer.ReadQCTypeParameter(questionnaire, "FONTBOLD", "Arial", True), fontsize, Drawing.FontStyle.Bold)
-        Dim fontregname As System.Drawing.Font = New System.Drawing.Font(DBLayer.ReadQCTypeParameter(questionnaire, "FONTREG", "Arial", True), fontsize, Drawing.FontStyle.Regular)
+        Dim fontboldname As System.Drawing.Font = New System.Drawing.Font(DBLayer.ReadQCTypeParameter(questionnaire, "FONTBOLD", "Arial", True), fontsize, System.Drawing.FontStyle.Bold)
+        Dim fontregname As System.Drawing.Font = New System.Drawing.Font(DBLayer.ReadQCTypeParameter(questionnaire, "FONTREG", "Arial", True), fontsize, System.Drawing.FontStyle.Regular)
 
 
         Dim fontBold As New dbAutoTrack.PDFWriter.PDFFont(fontboldname, False)
@@ -407,8 +407,8 @@ Public Class Exporter
     ''' </summary>
     Private Shared Function m_DrawHeader(questionnaire As QuestionnaireModel, pLanguage As String) As dbAutoTrack.PDFWriter.Graphics.Table
         Dim fontsize As Single = CType(DBLayer.ReadQCTypeParameter(questionnaire, "SIZE10", "10", True), Single)
-        Dim fontboldname As System.Drawing.Font = New System.Drawing.Font(DBLayer.ReadQCTypeParameter(questionnaire, "FONTBOLD", "Arial", True), fontsize, Drawing.FontStyle.Bold)
-        Dim fontregname As System.Drawing.Font = New System.Drawing.Font(DBLayer.ReadQCTypeParameter(questionnaire, "FONTREG", "Arial", True), fontsize, Drawing.FontStyle.Regular)
+        Dim fontboldname As System.Drawing.Font = New System.Drawing.Font(DBLayer.ReadQCTypeParameter(questionnaire, "FONTBOLD", "Arial", True), fontsize, System.Drawing.FontStyle.Bold)
+        Dim fontregname As System.Drawing.Font = New System.Drawing.Font(DBLayer.ReadQCTypeParameter(questionnaire, "FONTREG", "Arial", True), fontsize, System.Drawing.FontStyle.Regular)
 
 
         Dim fontBold As New dbAutoTrack.PDFWriter.PDFFont(fontboldname, False)
@@ -478,8 +478,8 @@ Public Class Exporter
 
         Dim fontsize As Single = CType(DBLayer.ReadQCTypeParameter(questionnaire, "SIZE10", "10", True), Single)
         Dim fontsize10 As Single = CType(DBLayer.ReadQCTypeParameter(questionnaire, "SIZE10", "10", True), Single)
-        Dim fontboldname As System.Drawing.Font = New System.Drawing.Font(DBLayer.ReadQCTypeParameter(questionnaire, "FONTBOLD", "Arial", True), fontsize, Drawing.FontStyle.Bold)
-        Dim fontregname As System.Drawing.Font = New System.Drawing.Font(DBLayer.ReadQCTypeParameter(questionnaire, "FONTREG", "Arial", True), fontsize, Drawing.FontStyle.Regular)
+        Dim fontboldname As System.Drawing.Font = New System.Drawing.Font(DBLayer.ReadQCTypeParameter(questionnaire, "FONTBOLD", "Arial", True), fontsize, System.Drawing.FontStyle.Bold)
+        Dim fontregname As System.Drawing.Font = New System.Drawing.Font(DBLayer.ReadQCTypeParameter(questionnaire, "FONTREG", "Arial", True), fontsize, System.Drawing.FontStyle.Regular)
 
         Dim doubleCorners As Boolean = False
 

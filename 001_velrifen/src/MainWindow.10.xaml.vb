@@ -49,4 +49,91 @@ Partial Public Class MainWindow
     End Enum
 
     Private Delegate Sub UpdateProgressBarDelegate(ByVal dp As System.Windows.DependencyProperty, ByVal value As Object)
+    Private Delegate Sub CrossThreadUpdateWithThreadDelegate()
+
+    ''' <summary>Set by the start: False when a file is opened, so the window starts answering it.</summary>
+    Public Property StartInEditMode As Boolean = True
+
+    ''' <summary>Set by the start: False for "-check", which turns off the activation prompts.</summary>
+    Public Property Clicense As Boolean
+        Get
+            Return CheckLicense
+        End Get
+        Set(value As Boolean)
+            CheckLicense = value
+        End Set
+    End Property
+
+    Public Shared SpellCheck As Boolean
+    Private rLeft, rTop, rWidth, rHeight As Double
+    Private _gridMode As GridMode = GridMode.EditMode
+
+    Public Sub SetHasSelected(ByVal value As Boolean)
+        _hasChanged = value
+    End Sub
+
+    ''' <summary>
+    ''' Records the grid's mode; with forNextModel the layout of the next questionnaire bound
+    ''' follows it, the answering layout for every mode but EditMode.
+    ''' </summary>
+    Public Sub SetGridMode2(ByVal mode As GridMode, ByVal forNextModel As Boolean)
+        _gridMode = mode
+        If forNextModel Then _isMyDesignMode = (mode <> GridMode.EditMode)
+    End Sub
+
+    Public Function GetGridMode() As GridMode
+        Return _gridMode
+    End Function
+
+    ''' <summary>
+    ''' The product class and its features come from the licence alone: without a valid, unexpired
+    ''' licence the program stays Basic, with no survey management and no CSV or Excel files.
+    ''' </summary>
+    Private Sub readFeatures()
+        productClass = ProductTypes.ProdTypeBasic
+        allowALL = False
+        SURVEYactive = False
+        If (Lizenz.Licensed Or Lizenz.TestLicense) And (Lizenz.Feature(Lizenz.Features.UnlimitedRunTime) Or Lizenz.ExpireDate > Now) Then
+            productClass = ProductTypes.ProdTypeAdvanced
+            allowALL = True
+            If Lizenz.Feature(Lizenz.Features.CGA) Then
+                productClass = ProductTypes.ProdTypeManager
+                SURVEYactive = True
+            End If
+        End If
+    End Sub
+
+    Private Function GetProductName() As String
+        Return ProdTypes(productClass)
+    End Function
+
+    ''' <summary>The working area of the primary screen, the largest size a window may take.</summary>
+    Public Shared Function GetMaximumFormSize() As System.Drawing.Size
+        Return New System.Drawing.Size(CInt(SystemParameters.WorkArea.Width), CInt(SystemParameters.WorkArea.Height))
+    End Function
+
+    ''' <summary>F12 shows the administration menu.</summary>
+    Public Sub F12()
+        mbAdmin.Visibility = Visibility.Visible
+    End Sub
+
+    Private Sub MainWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        selectedlanguage = GetLanguage()
+        TranslateForm()
+        databaseFeatures()
+        CheckLicenseandFeatures()
+        CheckForAutomaticSave()
+        If LocalSettings.doAutoSave Then StartAutomaticSave()
+        LoadFilesComboBox(False)
+        SetGridMode2(If(StartInEditMode, GridMode.EditMode, GridMode.AnswerMode), True)
+        If DataContext Is Nothing Then SetDataContext(New QuestionnaireModel)
+    End Sub
+
+    Private Sub MainWindow_DataContextChanged(sender As Object, e As DependencyPropertyChangedEventArgs) Handles Me.DataContextChanged
+        Dim model = TryCast(e.NewValue, QuestionnaireModel)
+        If model Is Nothing Then Return
+        AddHandler model.Questions.CollectionChanged, AddressOf questions_CollectionChanged
+        SetGridDatasource(False, False, _isMyDesignMode)
+        ActivateSurveyStatus(Nz(model.XID, "") <> "")
+    End Sub
 End Class

@@ -21,6 +21,7 @@ Partial Public Class MainWindow
 
     Public Sub New()
         InitializeComponent()
+        YesNoAnswer.m = Me
         _QCVersion = Me.GetType().Assembly.GetName().Version.ToString()
         ' allowDB is read once here. openPDF reads LocalSettings.enableDB directly and so follows
         ' later changes.
@@ -414,7 +415,7 @@ Partial Public Class MainWindow
         If Not IsNothing(u) Then
             Dim y As QuestionnaireModel = QuestionnaireSaveDB.LoadQuestionnair(u.SurveySQLId)
             If Not IsNothing(y) Then
-                LogEntry("Load PDF by SID", LogTypes.Information, "SID:" & answers.QQID.ToString & " for QLID:" & u.SurveySQLId)
+                LogEntry("Load PDF by SID", LogTypes.LogTypInformation, "SID:" & answers.QQID.ToString & " for QLID:" & u.SurveySQLId)
                 ' Update attributes from PDF to QM
                 ' Copy ID's
                 y.QQGUID = answers.QQID
@@ -471,7 +472,7 @@ Partial Public Class MainWindow
                         Dim qm__ As QuestionModel = CType(datagrid.SelectedItem, QuestionModel)
                         ' The language is filled in only when the question has none.
                         If IsNothing(qm__.QM_language) Then qm__.QM_language = GetLanguageQMstr()
-                        Dim QuestionDetailswin As New QuestionDetails(qm__)
+                        Dim QuestionDetailswin As New QUESTIONNAIRE_details(qm__)
                         QuestionDetailswin.ShowDialog()
                     End If
                 End If

@@ -20,7 +20,7 @@ Imports System.Threading
 
 Partial Public Class MainWindow
     Inherits MetroWindow
-    Private Shared sLogTypes() As String
+    Private Shared sLogTypes() As String = {"E", "A", "W", "I", "Q"}
     Private SurveyProgressOptions As List(Of SurveyPartnerStatusModel)
     Friend WithEvents ComboboxSurveyProgress As System.Windows.Controls.ComboBox
 

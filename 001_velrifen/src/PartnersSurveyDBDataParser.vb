@@ -25,36 +25,9 @@ Public Class PartnersSurveyDBDataParser
             If rs IsNot Nothing Then
                 Do While rs.EOF = False
                     partnersurvey = New PartnersSurveyModel
-                    partnersurvey.Survey = New SurveyModel
-                    If rs.Fields("stext").Value Is DBNull.Value = False Then
-                        partnersurvey.Survey.SurveyText = rs.Fields("stext").Value.ToString
-                    End If
                     ' SELECT * over the join yields sID and comment from more than one table, so
                     ' these fields are read by their table-qualified names.
-                    If rs.Fields("tbl_survey_partners.SID").Value Is DBNull.Value = False Then
-                        partnersurvey.Survey.SurveyId = rs.Fields("tbl_survey_partners.SID").Value.ToString
-                    End If
-                    If rs.Fields("sstatus").Value Is DBNull.Value = False Then
-                        partnersurvey.Survey.SurveyStatus = rs.Fields("sstatus").Value.ToString
-                    End If
-                    If rs.Fields("sdate_begin").Value Is DBNull.Value = False Then
-                        partnersurvey.Survey.SurveyBeginDate = CDate(rs.Fields("sdate_begin").Value.ToString)
-                    End If
-                    If rs.Fields("sdate_end").Value Is DBNull.Value = False Then
-                        partnersurvey.Survey.SurveyEndDate = CDate(rs.Fields("sdate_end").Value.ToString)
-                    End If
-                    If rs.Fields("qlID").Value Is DBNull.Value = False Then
-                        partnersurvey.Survey.SurveySQLId = CStr(rs.Fields("qlID").Value) 'get short id
-                    End If
-
-                    If rs.Fields("qq_description").Value Is DBNull.Value = False Then
-                        partnersurvey.Survey.SurveyQQdescription = CStr(rs.Fields("qq_description").Value)
-                    End If
-
-                    'also get comment from tbl_survey
-                    If rs.Fields("tbl_survey.comment").Value Is DBNull.Value = False Then
-                        partnersurvey.Survey.SurveyComment = rs.Fields("tbl_survey.comment").Value.ToString
-                    End If
+                    partnersurvey.Survey = DBToSurvey(rs, "tbl_survey_partners.SID", "tbl_survey.comment")
 
                     'comment from tbl_survey_partners (QQ Comment)
                     If rs.Fields("tbl_survey_partners.comment").Value Is DBNull.Value = False Then
@@ -85,6 +58,43 @@ Public Class PartnersSurveyDBDataParser
         End Try
 
         Return partnersurveys
+    End Function
+
+    ''' <summary>
+    ''' The survey of the current row: tbl_survey's columns and the qlID and qq_description of its
+    ''' questionnaire header. sidField and commentField name tbl_survey's SID and comment, which a
+    ''' join with tbl_survey_partners names by table.
+    ''' </summary>
+    Friend Shared Function DBToSurvey(ByVal rs As Recordset, ByVal sidField As String, ByVal commentField As String) As SurveyModel
+        Dim survey As New SurveyModel
+        If rs.Fields("stext").Value Is DBNull.Value = False Then
+            survey.SurveyText = rs.Fields("stext").Value.ToString
+        End If
+        If rs.Fields(sidField).Value Is DBNull.Value = False Then
+            survey.SurveyId = rs.Fields(sidField).Value.ToString
+        End If
+        If rs.Fields("sstatus").Value Is DBNull.Value = False Then
+            survey.SurveyStatus = rs.Fields("sstatus").Value.ToString
+        End If
+        If rs.Fields("sdate_begin").Value Is DBNull.Value = False Then
+            survey.SurveyBeginDate = CDate(rs.Fields("sdate_begin").Value.ToString)
+        End If
+        If rs.Fields("sdate_end").Value Is DBNull.Value = False Then
+            survey.SurveyEndDate = CDate(rs.Fields("sdate_end").Value.ToString)
+        End If
+        If rs.Fields("qlID").Value Is DBNull.Value = False Then
+            survey.SurveySQLId = CStr(rs.Fields("qlID").Value) 'get short id
+        End If
+
+        If rs.Fields("qq_description").Value Is DBNull.Value = False Then
+            survey.SurveyQQdescription = CStr(rs.Fields("qq_description").Value)
+        End If
+
+        'also get comment from tbl_survey
+        If rs.Fields(commentField).Value Is DBNull.Value = False Then
+            survey.SurveyComment = rs.Fields(commentField).Value.ToString
+        End If
+        Return survey
     End Function
 
     ''' <summary>

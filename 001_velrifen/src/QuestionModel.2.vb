@@ -402,7 +402,7 @@ Public Class QuestionModel
             Dim samples As Array = [Enum].GetValues(GetType(velrifen.QuestionType))
 
             Dim s As String = ""
-            For Each sample As [Enum] In samples
+            For Each sample In samples
                 Dim txt As String = sample.ToString()
                 Dim att() As ComponentModel.DescriptionAttribute
                 Dim fi2 As System.Reflection.FieldInfo = _behaviourType.GetType().GetField(sample.ToString())

@@ -71,7 +71,7 @@ Partial Public Class QuestionnaireDetails
     ''' is saved.
     ''' </summary>
     Public Function GetLanguage() As Integer
-        Dim tekst As String = LANGUAGE
+        Dim tekst As String = LocalSettings.LANGUAGE
         Dim _Type As Integer
         _Type = 0
         If Integer.TryParse(tekst, _Type) AndAlso (_Type = 1 Or _Type = 2) Then
@@ -79,11 +79,11 @@ Partial Public Class QuestionnaireDetails
         Else
             'if not in database, use the key in preferences as initialized 
             If Globalization.CultureInfo.CurrentCulture.TwoLetterISOLanguageName.ToLower = "en" Then
-                LANGUAGE = 1
+                LocalSettings.LANGUAGE = 1
                 Save()
                 Return 1
             Else
-                LANGUAGE = 2
+                LocalSettings.LANGUAGE = 2
                 Save()
                 Return 2
             End If

@@ -58,6 +58,32 @@ Partial Public Class SplashScreen
                                   End Sub)
     End Sub
 
+    ''' <summary>
+    ''' Downloads the templates that the content file at LocalSettings.downloadlink lists (one
+    ''' &lt;file&gt; element each) into Documents\Velrifen, then closes and reports that it is done.
+    ''' </summary>
+    Private Sub PrivateDowanloadTemplates()
+        Dim target = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "Velrifen")
+        Try
+            IO.Directory.CreateDirectory(target)
+            Using client As New Net.WebClient
+                Dim content = XDocument.Parse(client.DownloadString(LocalSettings.downloadlink & LocalSettings.contentfilename))
+                Dim files = content.Descendants("file").Select(Function(f) f.Value.Trim).ToList
+                MaxValue = files.Count
+                ProgressBar1.Maximum = Math.Max(1, files.Count)
+                For Each file In files
+                    Label1.Content = file
+                    client.DownloadFile(LocalSettings.downloadlink & file, IO.Path.Combine(target, IO.Path.GetFileName(file)))
+                    ProgressBar1.Value += 1
+                Next
+            End Using
+        Catch ex As Exception
+            MainWindow.QCMsgBox(TranslateHelper.Translate(TranslationConstants.DOWNLOAD_ERROR, selectedlanguage, "Download error") & ": " & ex.Message, MainWindow.LogTypes.LogTypWarning)
+        End Try
+        Close()
+        RaiseEvent DownloadTemplatesDone(Me, EventArgs.Empty)
+    End Sub
+
 #End Region 'Methods
 
 End Class

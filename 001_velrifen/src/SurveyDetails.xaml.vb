@@ -127,7 +127,7 @@ Public Class SurveyDetails
         For i As Integer = 0 To pSurveys.Count - 1
             If pSurveys.Item(i).slstatus <> "PASSED" Then
                 Dim answerlist As System.Collections.ObjectModel.ObservableCollection(Of AnswerHeader)
-                answerlist = ws.AnswerHeader.loadAnswers(pSurveys.Item(i).QQGUID)
+                answerlist = AnswerHeader.loadAnswers(pSurveys.Item(i).QQGUID)
                 For Each a As AnswerHeader In answerlist
                 Next
             End If
@@ -670,7 +670,7 @@ Public Class SurveyDetails
                     ' The status becomes SENT only when Outlook reports success. The grid reloads
                     ' either way, but the bar is not recomputed here.
                     If mailsent Then
-                        ws.PartnersSurveysSaveDB.SetStatus(spqm.QQGUID, "SENT", Survey.SurveyGUIId.ToString())
+                        PartnersSurveysSaveDB.SetStatus(spqm.QQGUID, "SENT", Survey.SurveyGUIId.ToString())
                     End If
                     SetGridDatasource(True)
                 Else
@@ -698,7 +698,7 @@ Public Class SurveyDetails
         Try
             If (IsNothing(dgp) = False) AndAlso IsNothing(dgp.SelectedItem) = False Then
                 Dim spqm As SurveyPartnersModel = dgp.SelectedItem
-                ws.PartnersSurveysSaveDB.SetStatus(spqm.QQGUID, spqm.slstatus, Survey.SurveyGUIId.ToString())
+                PartnersSurveysSaveDB.SetStatus(spqm.QQGUID, spqm.slstatus, Survey.SurveyGUIId.ToString())
             End If
         Catch ex As Exception
         End Try

@@ -7,6 +7,10 @@ Imports System.ComponentModel
 Imports System.Collections.ObjectModel
 Imports GalaSoft.MvvmLight
 Imports velrifen.MainWindow
+Imports Color = System.Drawing.Color
+Imports ColorTranslator = System.Drawing.ColorTranslator
+Imports Cursor = System.Windows.Forms.Cursor
+Imports Cursors = System.Windows.Forms.Cursors
 
 
 ''' <summary>

@@ -1,6 +1,6 @@
 Imports GalaSoft.MvvmLight
 Imports GalaSoft.MvvmLight.Ioc
-Imports Microsoft.Practices.ServiceLocation
+Imports CommonServiceLocator
 Imports System.Windows
 
 Namespace ViewModels
