@@ -144,7 +144,7 @@ Partial Public Class PartnerSurvey
             ' Finds where the survey's current status and the chosen status sit in the survey's
             ' status list, ignoring case. A status that is not found keeps index 0.
             For j As Integer = 0 To s.SurveysStatusList.Count - 1
-                state = CType(s.SurveysStatusList(j), KeyValuePair(Of String, String)).Key.ToUpper
+                state = CType(s.SurveysStatusList(j), DictionaryEntry).Key.ToUpper
                 If state = s.SurveyStatus.ToUpper Then
                     s_idx = j
                     bs = True
