@@ -109,6 +109,7 @@ Public Class AssignedSurveys
             Me.TextBoxPartnerTelephone.Text = Me.Partner.PartnerTelephone
 
             ' The title box is editable, so its text need not match any item.
+            Me.ComboBoxPartnerTitle.ItemsSource = Me.Partner.PartnerTitleList
             Me.ComboBoxPartnerTitle.Text = Me.Partner.PartnerTitle_str.ToUpper
 
 

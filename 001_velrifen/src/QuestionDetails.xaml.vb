@@ -44,6 +44,7 @@ Public Class QUESTIONNAIRE_details
             Exit Sub
         End If
         TranslateForm()
+        ComboType.ItemsSource = New ViewModels.ViewModelLocator().QuestionTypeList
         If Not datagrid Is Nothing Then
             SetGridDatasource()
         End If
