@@ -57,6 +57,16 @@ Public Class Parameters
         Close()
     End Sub
 
+    Private Sub Button4_Click(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles Button4.Click
+        rLeft = Left
+        rTop = Top
+        rWidth = ActualWidth
+        rHeight = ActualHeight
+        Button4.Visibility = Windows.Visibility.Collapsed
+        Button2.Visibility = Windows.Visibility.Visible
+        WindowState = WindowState.Maximized
+    End Sub
+
     '---------------------
     'Class Access To QM
     '---------------------

@@ -112,7 +112,7 @@ Public Class Partners
         Return row
     End Function
 
-    Private Sub datagrid_MouseDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
+    Private Sub datagrid_MouseDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles datagrid.MouseDoubleClick
 
 
 
@@ -443,12 +443,12 @@ Public Class Partners
 
     End Sub
 
-    Private Sub checkINACTIVE_Checked(sender As Object, e As RoutedEventArgs) Handles checkINACTIVE.Checked
+    Private Sub checkINACTIVE_Checked(sender As Object, e As RoutedEventArgs) Handles checkINACTIVE.Checked, checkINACTIVE.Unchecked
         SetGridDatasource()
 
     End Sub
 
-    Private Sub checkDLETED_Checked(sender As Object, e As RoutedEventArgs) Handles checkDLETED.Checked
+    Private Sub checkDLETED_Checked(sender As Object, e As RoutedEventArgs) Handles checkDLETED.Checked, checkDLETED.Unchecked
         SetGridDatasource()
     End Sub
 

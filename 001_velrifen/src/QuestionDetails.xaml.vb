@@ -97,7 +97,7 @@ Public Class QUESTIONNAIRE_details
 
     End Sub
 
-    Private Sub datagrid_MouseDoubleClick(sender As Object, e As System.Windows.Input.MouseButtonEventArgs)
+    Private Sub datagrid_MouseDoubleClick(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles datagrid.MouseDoubleClick
         Dim Pos As Point
         Dim cur_row As Integer
 

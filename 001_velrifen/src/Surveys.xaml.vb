@@ -279,7 +279,7 @@ Public Class Surveys
         End If
         Return TryCast(cellContent.Parent, DataGridCell)
     End Function
-    Private Sub datagrid_CellEditEnding(sender As Object, e As DataGridCellEditEndingEventArgs)
+    Private Sub datagrid_CellEditEnding(sender As Object, e As DataGridCellEditEndingEventArgs) Handles datagrid.CellEditEnding
         datagrid.Focus()
     End Sub
     Private Sub SetDataContext(ByVal partners As System.Collections.ObjectModel.ObservableCollection(Of Partners))

@@ -82,7 +82,7 @@ Partial Public Class insertQuestionList
                 query_entry.QQGUID = Guid.Parse(qlhReader.Fields(0).Value)
                 query_entry.Description = qlhReader.Fields(1).Value
                 query_entry.QQCompany = qlhReader.Fields(2).Value
-                Me.cb_questionlist.Items.Add(query_entry)
+                If Not checkAlreadySelected(query_entry.QQGUID) Then Me.cb_questionlist.Items.Add(query_entry)
                 qlhReader.MoveNext()
             Catch ex As Exception
                 qlhReader.MoveNext()
