@@ -21,22 +21,7 @@ Partial Public Class MainWindow
     Private _currentEditing As String
 
 
-    Friend WithEvents gcQuestionId As Microsoft.Windows.Controls.DataGridTemplateColumn
-    Friend WithEvents gcQuestionText As Microsoft.Windows.Controls.DataGridTemplateColumn
-    Friend WithEvents gcBehaviourType As Microsoft.Windows.Controls.DataGridTemplateColumn
-    Friend WithEvents gcAnswer As Microsoft.Windows.Controls.DataGridTemplateColumn
-    Friend WithEvents gcResult As Microsoft.Windows.Controls.DataGridTemplateColumn
-    Friend WithEvents lblCompanyText As System.Windows.Controls.TextBlock
-    Friend WithEvents txtCompany As System.Windows.Controls.TextBox
-    Friend WithEvents btnOpenForAnswer As System.Windows.Controls.Button
-    Friend WithEvents txtButtonCaption As System.Windows.Controls.TextBlock
-    Friend WithEvents btnAdoptAnswer As System.Windows.Controls.Button
-    Friend WithEvents btnSaveYAnswer As System.Windows.Controls.Button
-    Friend WithEvents ColoredBarResult As CustomControls.ColoredBar
-    Friend WithEvents Canvas1 As System.Windows.Controls.Canvas
-    Friend WithEvents LangCombo As System.Windows.Controls.ComboBox
 
-    Friend WithEvents ButtonSaveAndQuit As System.Windows.Controls.Button
 
 
     ''' <summary>

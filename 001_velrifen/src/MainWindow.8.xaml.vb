@@ -22,7 +22,6 @@ Partial Public Class MainWindow
     Inherits MetroWindow
     Private Shared sLogTypes() As String = {"E", "A", "W", "I", "Q"}
     Private SurveyProgressOptions As List(Of SurveyPartnerStatusModel)
-    Friend WithEvents ComboboxSurveyProgress As System.Windows.Controls.ComboBox
 
     Private Sub mbImportPDF_Click(sender As Object, e As System.Windows.RoutedEventArgs)
         ' Import is only offered when survey management is licensed.
@@ -237,7 +236,7 @@ Partial Public Class MainWindow
         End If
     End Sub
     'change from empty to first element will call changes aswell
-    Private Sub ComboBoxSurveyProgress_SelectionChanged()
+    Private Sub ComboBoxSurveyProgress_SelectionChanged() Handles ComboboxSurveyProgress.SelectionChanged
         Dim selectedtext As String = ComboboxSurveyProgress.Text
         Dim model As QuestionnaireModel = DirectCast(Me.DataContext, QuestionnaireModel)
         If Not IsNothing(selectedtext) Then

@@ -22,40 +22,6 @@ Imports System.Xml.Serialization
 Partial Public Class MainWindow
     Inherits MahApps.Metro.Controls.MetroWindow
 
-    Friend WithEvents Button1 As System.Windows.Controls.Button
-    Friend WithEvents Button2 As System.Windows.Controls.Button
-    Friend WithEvents Button4 As System.Windows.Controls.Button
-    Friend WithEvents Button3 As System.Windows.Controls.Button
-    Friend WithEvents mbFile As System.Windows.Controls.MenuItem
-    Friend WithEvents mbNewQuestionnaire As System.Windows.Controls.TextBlock
-    Friend WithEvents mbOpenQuestionnaire As System.Windows.Controls.TextBlock
-    Friend WithEvents mbSaveQuestionnaireGroup As System.Windows.Controls.MenuItem
-    Friend WithEvents mbSavaQuestionnaire As System.Windows.Controls.MenuItem
-    Friend WithEvents btnSaveQuestionnaireAndSendEmail As System.Windows.Controls.MenuItem
-    Friend WithEvents mbbtnSaveQuestionnaireAndSendEmail As System.Windows.Controls.TextBlock
-    Friend WithEvents mbSavaQuestionnairetodb As System.Windows.Controls.MenuItem
-    Friend WithEvents mbSavaQuestionnairetodbQQ As System.Windows.Controls.MenuItem
-    Friend WithEvents mbDownLoadTemplates As System.Windows.Controls.MenuItem
-    Friend WithEvents mbbtnDownLoadTemplates As System.Windows.Controls.TextBlock
-    Friend WithEvents btnPrintForm As System.Windows.Controls.MenuItem
-    Friend WithEvents mbPrintForm As System.Windows.Controls.TextBlock
-    Friend WithEvents mbExit As System.Windows.Controls.TextBlock
-    Friend WithEvents mbSetting As System.Windows.Controls.MenuItem
-    Friend WithEvents mbSettings As System.Windows.Controls.MenuItem
-    Friend WithEvents mbRL As System.Windows.Controls.MenuItem
-    Friend WithEvents mbActivation As System.Windows.Controls.MenuItem
-    Friend WithEvents mbUpdate As System.Windows.Controls.MenuItem
-    Friend WithEvents mbSurvey As System.Windows.Controls.MenuItem
-    Friend WithEvents mbMaintainpartner As System.Windows.Controls.MenuItem
-    Friend WithEvents mbManagesurvey As System.Windows.Controls.MenuItem
-    Friend WithEvents mbDisplayDetails As System.Windows.Controls.MenuItem
-    Friend WithEvents mbDisplayquestion As System.Windows.Controls.MenuItem
-    Friend WithEvents mbImportPDF As System.Windows.Controls.MenuItem
-    Friend WithEvents mbAdmin As System.Windows.Controls.MenuItem
-    Friend WithEvents mbSettings2 As System.Windows.Controls.MenuItem
-    Friend WithEvents mbConfigParametert As System.Windows.Controls.MenuItem
-    Friend WithEvents mbShoLog As System.Windows.Controls.MenuItem
-    Friend WithEvents mbExportContainer As System.Windows.Controls.MenuItem
 
     ''' <summary>
     ''' Only questions whose translation status differs from the configured OK status for this

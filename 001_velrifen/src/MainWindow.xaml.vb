@@ -22,9 +22,6 @@ Partial Public Class MainWindow
     Private Shared LogEnabled As Boolean
     Private Shared selectedlanguage As Integer
 
-    Friend WithEvents datagrid As Microsoft.Windows.Controls.DataGrid
-    Friend WithEvents ComboBox1 As ComboBox
-    Friend WithEvents txt_selectedFile As TextBox
 
 #End Region
 

@@ -58,11 +58,11 @@ Public Class QuestionnaireDBDataParser
     ''' Reads a join of tbl_questlistitems, tbl_questlistheader and tbl_questions, with or without
     ''' tbl_questions_t: one question per row, the header from the first row. With
     ''' tbl_questions_t a row's text and language are the translation's, otherwise the base text in
-    ''' the header language. No rows give an empty questionnaire; Nothing for no recordset or a
-    ''' row that can't be read.
+    ''' the header language. Nothing for no recordset, no rows (the header can't be read then, so
+    ''' Reorg marks it through its own model) or a row that can't be read.
     ''' </summary>
     Public Shared Function DBToQuestionnaire(ByVal rs As Recordset) As QuestionnaireModel
-        If rs Is Nothing Then
+        If rs Is Nothing OrElse rs.EOF Then
             Return Nothing
         End If
         Dim qm As New QuestionnaireModel

@@ -68,8 +68,8 @@ Public Class QuestionnaireExcelDataParser
             End If
 
             xlHead.Font.Bold = True
-			xlHead.Font.Color = System.Drawing.ColorTranslator.ToOle(Drawing.Color.White)
-			xlHead.Interior.Color = System.Drawing.ColorTranslator.ToOle(Drawing.Color.LightBlue)
+			xlHead.Font.Color = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.White)
+			xlHead.Interior.Color = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.LightBlue)
 
             
             ' Row 1 holds the header, so question index 0 goes to row 2 and index n to row n + 2.
