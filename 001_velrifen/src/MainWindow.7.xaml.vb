@@ -298,7 +298,7 @@ Partial Public Class MainWindow
                 Dim dir As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.MyDocuments) & "\Velrifen\"
                 If Not System.IO.Directory.Exists(dir) Then System.IO.Directory.CreateDirectory(dir)
                 Dim tmp As QuestionnaireModel = QuestionnaireSave.LoadQuestionnair(embfiles.Item(0).FileStream, True)
-                QuestionnaireSave.SaveQuestionnair(True, tmp, selectedlanguage, False)
+                QuestionnaireSave.SaveQuestionnair(True, tmp, dir & IO.Path.GetFileNameWithoutExtension(filename) & ".qq", selectedlanguage, False)
                 tmp.Cleanup()
             End If
         End If

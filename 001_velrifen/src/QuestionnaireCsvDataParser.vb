@@ -78,7 +78,7 @@ Public Class QuestionnaireCsvDataParser
                     csv += ","
             End Select
             csv += addEscChar(q.AnswerText) + ","
-            csv += addEscChar(q.Theme.ToString) + ","
+            csv += addEscChar(q.Theme) + ","
             csv += addEscChar(q.StatusAnswer) + ","
             csv += Environment.NewLine
         Next

@@ -117,10 +117,10 @@ Public Class LicenceLibraryTests
 
     <Fact>
     Public Sub TranslationFallsBackToTheDefaultThenTheKey()
-        Assert.Equal("Refresh", TranslateHelper.Translate(TranslationConstants.TXT_REFRESH, 1))
-        Assert.NotEqual("Refresh", TranslateHelper.Translate(TranslationConstants.TXT_REFRESH, 2))
-        Assert.Equal("fallback", TranslateHelper.Translate(TranslationConstants.TXT_REFRESH, 3, "fallback"))
-        Assert.Equal("no such key", TranslateHelper.Translate("no such key", 1))
+        Assert.Equal("Refresh", velrifen.ws.TranslateHelper.Translate(TranslationConstants.TXT_REFRESH, 1))
+        Assert.NotEqual("Refresh", velrifen.ws.TranslateHelper.Translate(TranslationConstants.TXT_REFRESH, 2))
+        Assert.Equal("fallback", velrifen.ws.TranslateHelper.Translate(TranslationConstants.TXT_REFRESH, 3, "fallback"))
+        Assert.Equal("no such key", velrifen.ws.TranslateHelper.Translate("no such key", 1))
     End Sub
 
 End Class

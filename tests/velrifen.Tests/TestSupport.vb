@@ -28,10 +28,10 @@ Friend Module TestSupport
     ''' <summary>Runs the call while every message box it opens is closed, and returns the boxes' count.</summary>
     Friend Function DismissingDialogs(ByVal action As Action) As Integer
         Dim count = 0
-        Dim known As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form))
+        Dim known As New HashSet(Of Form)(System.Windows.Forms.Application.OpenForms.Cast(Of Form))
         Using timer As New Timer With {.Interval = 100}
             AddHandler timer.Tick, Sub()
-                                       For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) Not known.Contains(x) AndAlso x.Modal).ToList
+                                       For Each f In System.Windows.Forms.Application.OpenForms.Cast(Of Form).Where(Function(x) Not known.Contains(x) AndAlso x.Modal).ToList
                                            count += 1
                                            f.Close()
                                        Next

@@ -1,0 +1,58 @@
+Imports velrifen
+Imports dbAutoTrack.PDFWriter
+Imports dbAutoTrack.PDFWriter.Graphics
+Imports Choice = dbAutoTrack.PDFEditor.Graphics.Elements.Table.MultipleChoiceAnswer
+
+''' <summary>
+''' The PDF answer import. Exporter.m_CreatePDF reads its settings through the main window and
+''' cannot load under Mono, so the form is written here with the cells it writes.
+''' </summary>
+Public Class AnswerImportTests
+
+    <Fact>
+    Public Sub ImportReadsTheFilledFormOfAnExportedQuestionnaire()
+        Dim qqid = Guid.NewGuid, text = Guid.NewGuid, single_ = Guid.NewGuid, multi = Guid.NewGuid, yesno = Guid.NewGuid
+        Dim red = Guid.NewGuid, blue = Guid.NewGuid
+        Dim doc As New Document With {.Title = qqid.ToString, .Producer = "Velrifen 2.1"}
+        doc.Pages.Add(New Page(PageSize.A4))
+        Dim table As New Table(New TableStyle(New PDFFont(StandardFonts.Helvetica, System.Drawing.FontStyle.Regular), 10, PDFColor.Black))
+        table.Columns.Add(500)
+        Dim rows = {Sub(r As Row) r.Cells.AddFlatText("QQAName", "Ann Answer"),
+                    Sub(r As Row) r.Cells.AddFlatText("QQAEMail", "ann@example.org"),
+                    Sub(r As Row) r.Cells.AddFlatText(text.ToString & "|T1", "free text"),
+                    Sub(r As Row) r.Cells.AddSingleChoice(single_.ToString, New Dictionary(Of String, Choice) From {{single_.ToString & "!" & red.ToString, New Choice("Red", False)}, {single_.ToString & "!" & blue.ToString, New Choice("Blue", True)}}, New List(Of Boolean) From {True, True}),
+                    Sub(r As Row) r.Cells.AddMultiChoice(multi.ToString, New Dictionary(Of String, Choice) From {{multi.ToString & "!" & red.ToString, New Choice("Red", True)}, {multi.ToString & "!" & blue.ToString, New Choice("Blue", True)}}, New List(Of Boolean) From {True, True}),
+                    Sub(r As Row) r.Cells.AddYesNo(yesno.ToString, New Dictionary(Of String, Choice) From {{yesno.ToString & "!Yes", New Choice("Yes", False)}, {yesno.ToString & "!No", New Choice("No", True)}})}
+        For Each fill In rows
+            Dim row As New Row(table)
+            fill(row)
+            table.Rows.Add(row)
+        Next
+        doc.Pages(0).Graphics.DrawTable(40, 100, table)
+        Dim path = IO.Path.GetTempFileName()
+        Using fs As New IO.FileStream(path, IO.FileMode.Create)
+            doc.Generate(fs)
+        End Using
+
+        Dim answers = Importer.Import(path)
+        Assert.Equal(qqid, answers.QQID)
+        Assert.Equal("2.1", answers.QCVERSION)
+        Assert.Equal("Ann Answer", answers.QQAName)
+        Assert.Equal("ann@example.org", answers.QQAEmail)
+        Assert.Equal("free text", answers.Answers(text.ToString & "|T1").Value)
+        Assert.Equal(PDFAnswerType.Str, answers.Answers(text.ToString & "|T1").Type)
+        Assert.Equal({blue}, answers.Answers(single_.ToString).Answers)
+        Assert.Equal({red, blue}, answers.Answers(multi.ToString).Answers)
+        Assert.Equal(PDFAnswerType.Choice, answers.Answers(multi.ToString).Type)
+        Assert.Equal("No", answers.Answers(yesno.ToString).Value)
+    End Sub
+
+    <Fact>
+    Public Sub MailWithoutAMailClientIsReportedAsFailed()
+        Dim mail As New MAPI
+        mail.AddAttachment(IO.Path.GetTempFileName())
+        mail.AddRecipientTo("partner@example.org")
+        Assert.True(mail.SendMailPopup("Subject", "Body") > 1)
+    End Sub
+
+End Class
