@@ -36,6 +36,14 @@ Namespace dbAutoTrack.StandIn
             SetRawObject(number, 0, PdfText.Latin1Bytes(dict), data)
         End Sub
 
+        Friend Sub SetObject(number As Integer, value As String, streamData As Byte())
+            SetRawObject(number, 0, PdfText.Latin1Bytes(value), streamData)
+        End Sub
+
+        Friend Sub WriteTo(stream As Stream, trailer As String)
+            WriteTo(stream, "1.4", trailer.Substring(2, trailer.Length - 4))
+        End Sub
+
         ''' <summary>Sets an object from its value bytes and optional stream bytes (written as given).</summary>
         Friend Sub SetRawObject(number As Integer, generation As Integer, value As Byte(), streamData As Byte())
             Using ms As New MemoryStream()

@@ -2,6 +2,7 @@
 ' UTF-16BE text strings), PDF name escaping, number formatting and Helvetica widths.
 Imports System.Globalization
 Imports System.Text
+Imports System.Text.RegularExpressions
 
 Namespace dbAutoTrack.StandIn
 
@@ -183,6 +184,37 @@ Namespace dbAutoTrack.StandIn
             Catch ex As DecoderFallbackException
                 Return Latin1String(bytes, 0, bytes.Length)
             End Try
+        End Function
+
+        Friend Shared Function Latin1String(bytes As Byte()) As String
+            Return Latin1String(bytes, 0, bytes.Length)
+        End Function
+
+        Friend Shared Function DecodeValue(text As String) As String
+            If text.StartsWith("/") Then
+                Dim bytes As New List(Of Byte)
+                Dim i As Integer = 1
+                While i < text.Length
+                    If text(i) = "#"c Then
+                        bytes.Add(Convert.ToByte(text.Substring(i + 1, 2), 16))
+                        i += 3
+                    Else
+                        bytes.Add(CByte(AscW(text(i))))
+                        i += 1
+                    End If
+                End While
+                Return Encoding.UTF8.GetString(bytes.ToArray())
+            End If
+            If text.StartsWith("(") Then Return DecodeTextString(Latin1Bytes(Regex.Replace(text.Substring(1, text.Length - 2), "\\(.)", "$1")))
+            If text.StartsWith("<") AndAlso Not text.StartsWith("<<") Then
+                Dim hex As String = text.Substring(1, text.Length - 2)
+                Dim bytes(hex.Length \ 2 - 1) As Byte
+                For i As Integer = 0 To bytes.Length - 1
+                    bytes(i) = Convert.ToByte(hex.Substring(i * 2, 2), 16)
+                Next
+                Return DecodeTextString(bytes)
+            End If
+            Return text
         End Function
 
         Friend Shared Function Latin1Bytes(text As String) As Byte()
