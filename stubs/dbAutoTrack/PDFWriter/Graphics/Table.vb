@@ -1,41 +1,86 @@
-' Plain stand-in for the dbAutoTrack PDF library: tables of rows and cells, drawn with
-' PageGraphics.DrawTable. Cells hold text or form fields.
+' Plain stand-in for the dbAutoTrack PDF library: colours, table styles and tables of rows and
+' cells, drawn with PageGraphics.DrawTable. Cells hold text or form fields.
+Imports System.Text
 Imports dbAutoTrack.StandIn
 Imports MultipleChoiceAnswer = dbAutoTrack.PDFEditor.Graphics.Elements.Table.MultipleChoiceAnswer
 
 Namespace dbAutoTrack.PDFWriter.Graphics
 
+    ''' <summary>An RGB colour, 0 to 255 per component.</summary>
+    Public Class RGBColor
+        Friend ReadOnly R As Integer
+        Friend ReadOnly G As Integer
+        Friend ReadOnly B As Integer
+        Friend IsTransparent As Boolean
+
+        Public Sub New(red As Integer, green As Integer, blue As Integer)
+            R = red
+            G = green
+            B = blue
+        End Sub
+    End Class
+
+    ''' <summary>Predefined colours.</summary>
+    Public NotInheritable Class PDFColor
+        Private Sub New()
+        End Sub
+
+        ''' <summary>Nothing is drawn in this colour.</summary>
+        Public Shared ReadOnly Transparent As New RGBColor(255, 255, 255) With {.IsTransparent = True}
+        Public Shared ReadOnly Black As New RGBColor(0, 0, 0)
+        Public Shared ReadOnly LightGray As New RGBColor(211, 211, 211)
+        Public Shared ReadOnly Blue As New RGBColor(0, 0, 255)
+    End Class
+
+    ''' <summary>The look of table cells. Text is always wrapped to the cell and centred vertically.</summary>
+    Public NotInheritable Class TableStyle
+        Friend ReadOnly TextColor As RGBColor
+        Friend ReadOnly Alignment As TextAlignment
+        Friend ReadOnly BackColor As RGBColor
+        Friend ReadOnly Border As Border
+
+        ''' <summary>Left-aligned text; no background, no border.</summary>
+        Public Sub New(font As PDFFont, fontSize As Single, textColor As RGBColor)
+            Me.New(font, fontSize, textColor, TextAlignment.Left, System.Drawing.ContentAlignment.MiddleLeft, True, PDFColor.Transparent, Nothing, False)
+        End Sub
+
+        ''' <summary>
+        ''' alignment places text horizontally, backColor fills the cell, border frames it;
+        ''' verticalAlignment, wordWrap and doubleCorners are not used.
+        ''' </summary>
+        Public Sub New(font As PDFFont, fontSize As Single, textColor As RGBColor, alignment As TextAlignment,
+                       verticalAlignment As System.Drawing.ContentAlignment, wordWrap As Boolean, backColor As RGBColor,
+                       border As Border, doubleCorners As Boolean)
+            Me.Font = font
+            Me.FontSize = fontSize
+            Me.TextColor = textColor
+            Me.Alignment = alignment
+            Me.BackColor = backColor
+            Me.Border = border
+        End Sub
+
+        Public ReadOnly Property Font As PDFFont
+        Public ReadOnly Property FontSize As Single
+    End Class
+
     ''' <summary>
-    ''' A table: column widths, rows, padding inside cells. Row heights grow to fit their cells
-    ''' when measured (MeasureHeight, Height, drawing); pages are never split.
+    ''' A table: column widths, rows, padding inside cells. Rows grow to fit their cells when
+    ''' measured (MeasureHeight, Height, drawing); a table is never split across pages.
     ''' </summary>
     Public NotInheritable Class Table
         Friend ReadOnly Style As TableStyle
-        Private ReadOnly _columns As New List(Of Single)
-        Private ReadOnly _rows As New List(Of Row)
 
         Public Sub New(style As TableStyle)
-            If style Is Nothing Then Throw New ArgumentNullException(NameOf(style))
             Me.Style = style
         End Sub
 
         ''' <summary>Column widths in points, left to right.</summary>
-        Public ReadOnly Property Columns As List(Of Single)
-            Get
-                Return _columns
-            End Get
-        End Property
+        Public ReadOnly Property Columns As New List(Of Single)
+        Public ReadOnly Property Rows As New List(Of Row)
+        ''' <summary>Space between a cell's edge and its content, in points.</summary>
+        Public Property CellPadding As Single
 
-        Public ReadOnly Property Rows As List(Of Row)
-            Get
-                Return _rows
-            End Get
-        End Property
-
-        ''' <summary>Space between a cell's edge and its content, in points (default 0).</summary>
-        Public Property CellPadding As Single = 0
-
-        ''' <summary>The table style's border (Nothing when the style has none).</summary>
+        ''' <summary>The table style's border.</summary>
         Public ReadOnly Property Border As Border
             Get
                 Return Style.Border
@@ -46,58 +91,40 @@ Namespace dbAutoTrack.PDFWriter.Graphics
         Public ReadOnly Property Height As Single
             Get
                 MeasureHeight()
-                Dim total As Single = 0
-                For Each row As Row In _rows
-                    total += row.Height
-                Next
-                Return total
+                Return Rows.Sum(Function(row) row.Height)
             End Get
         End Property
 
-        ''' <summary>Raises every row's Height to what its cells need (it never shrinks a row).</summary>
+        ''' <summary>Places every row's cells in the columns and raises the row's Height to what they need.</summary>
         Public Sub MeasureHeight()
-            For Each row As Row In _rows
+            For Each row As Row In Rows
                 Dim column As Integer = 0
-                Dim needed As Single = 0
+                Dim left As Single = 0
                 For Each cell As Cell In row.Cells.Items
-                    needed = Math.Max(needed, cell.NeededHeight(ColumnWidth(column, cell.ColSpan)))
+                    cell.Left = left
+                    cell.Width = Columns.Skip(column).Take(cell.ColSpan).Sum()
+                    row.Height = Math.Max(row.Height, cell.NeededHeight())
+                    left += cell.Width
                     column += cell.ColSpan
                 Next
-                If needed > row.Height Then row.Height = needed
             Next
         End Sub
 
-        ''' <summary>Width of span columns starting at first (missing columns count 0).</summary>
-        Friend Function ColumnWidth(first As Integer, span As Integer) As Single
-            Dim total As Single = 0
-            For i As Integer = first To first + span - 1
-                If i >= 0 AndAlso i < _columns.Count Then total += _columns(i)
-            Next
-            Return total
-        End Function
-
         Friend Sub Render(ctx As RenderContext, x As Single, y As Single)
             MeasureHeight()
-            Dim top As Double = y
-            For Each row As Row In _rows
-                Dim left As Double = x
-                Dim column As Integer = 0
+            For Each row As Row In Rows
                 For Each cell As Cell In row.Cells.Items
-                    Dim width As Single = ColumnWidth(column, cell.ColSpan)
-                    cell.Render(ctx, left, top, width, row.Height)
-                    left += width
-                    column += cell.ColSpan
+                    cell.Render(ctx, x + cell.Left, y, row.Height)
                 Next
-                top += row.Height
+                y += row.Height
             Next
         End Sub
     End Class
 
     ''' <summary>A table row; its cells use the row's style, else the table's.</summary>
     Public NotInheritable Class Row
-        Friend ReadOnly OwnerTable As Table
+        Friend ReadOnly Table As Table
         Friend ReadOnly Style As TableStyle
-        Private ReadOnly _cells As CellCollection
 
         ''' <summary>A row of table in the table's style (it still has to be added to table.Rows).</summary>
         Public Sub New(table As Table)
@@ -106,39 +133,26 @@ Namespace dbAutoTrack.PDFWriter.Graphics
 
         ''' <summary>A row of table in style (it still has to be added to table.Rows).</summary>
         Public Sub New(table As Table, style As TableStyle)
-            If table Is Nothing Then Throw New ArgumentNullException(NameOf(table))
-            OwnerTable = table
-            Me.Style = style
-            _cells = New CellCollection(Me)
+            Me.Table = table
+            Me.Style = If(style, table.Style)
+            Cells = New CellCollection(Me)
         End Sub
 
-        ''' <summary>Height in points; 0 until set or measured. Measuring only raises it.</summary>
+        ''' <summary>Height in points; measuring only raises it.</summary>
         Public Property Height As Single
-
-        ''' <summary>Accepted for compatibility: the stand-in never splits a row (or a table) across pages.</summary>
+        ''' <summary>Not used: the stand-in never splits a row across pages.</summary>
         Public Property KeepTogether As Boolean
-
         Public ReadOnly Property Cells As CellCollection
-            Get
-                Return _cells
-            End Get
-        End Property
 
         ''' <summary>Font size of the row's style.</summary>
         Public ReadOnly Property FontSize As Single
             Get
-                Return EffectiveStyle.FontSize
-            End Get
-        End Property
-
-        Friend ReadOnly Property EffectiveStyle As TableStyle
-            Get
-                Return If(Style, OwnerTable.Style)
+                Return Style.FontSize
             End Get
         End Property
     End Class
 
-    ''' <summary>The cells of a row, left to right; every Add appends one cell.</summary>
+    ''' <summary>The cells of a row, left to right; every Add appends a cell and returns it.</summary>
     Public NotInheritable Class CellCollection
         Private ReadOnly _row As Row
         Friend ReadOnly Items As New List(Of Cell)
@@ -154,233 +168,210 @@ Namespace dbAutoTrack.PDFWriter.Graphics
 
         ''' <summary>A text cell one column wide.</summary>
         Public Function Add(text As String) As Cell
-            Return Append(New Cell(_row, CellKind.Text, text, 1, Nothing))
+            Return Append(New Cell(_row, _row.Style) With {.Text = text})
         End Function
 
         ''' <summary>A text cell spanning colSpan columns, in style.</summary>
         Public Function Add(text As String, colSpan As Integer, style As TableStyle) As Cell
-            Return Append(New Cell(_row, CellKind.Text, text, Math.Max(1, colSpan), style))
+            Return Append(New Cell(_row, style) With {.Text = text, .ColSpan = colSpan})
         End Function
 
-        ''' <summary>
-        ''' A text field named name holding value. lines &gt; 1 makes it multi-line; width &gt; 0
-        ''' narrows it to width points (it never exceeds the cell).
-        ''' </summary>
+        ''' <summary>A text field named name holding value: multi-line when lines &gt; 1, narrowed to width points when width &gt; 0.</summary>
         Public Function AddFlatText(name As String, value As String, Optional lines As Integer = 1, Optional width As Integer = 0) As Cell
-            Return Append(New Cell(_row, CellKind.TextField, Nothing, 1, Nothing) With {
-                .FieldName = name, .FieldValue = value, .FieldLines = lines, .FieldWidth = width})
+            Return Append(New Cell(_row, _row.Style) With {.Kind = CellKind.TextField, .Name = name, .Value = value, .LineCount = lines, .FieldWidth = width})
         End Function
 
-        ''' <summary>A one-line text field that accepts only numeric keystrokes (in viewers running JavaScript).</summary>
+        ''' <summary>A one-line text field (the stand-in does not restrict it to numbers).</summary>
         Public Function AddFlatTextNumaric(name As String, value As String, width As Integer) As Cell
-            Return Append(New Cell(_row, CellKind.NumericField, Nothing, 1, Nothing) With {
-                .FieldName = name, .FieldValue = value, .FieldLines = 1, .FieldWidth = width})
+            Return AddFlatText(name, value, 1, width)
         End Function
 
-        ''' <summary>A one-line text field for a date (plain text; no date format is imposed).</summary>
+        ''' <summary>A one-line text field for a date (plain text).</summary>
         Public Function AddDateField(name As String, value As String, width As Integer) As Cell
-            Return Append(New Cell(_row, CellKind.DateField, Nothing, 1, Nothing) With {
-                .FieldName = name, .FieldValue = value, .FieldLines = 1, .FieldWidth = width})
+            Return AddFlatText(name, value, 1, width)
         End Function
 
         ''' <summary>
-        ''' One entry per answer, top to bottom. Entry i gets a check box named by its key when
-        ''' showCheckBox(i) is True (missing flags count as True), else only its text. name is
-        ''' the question's name and is not written (the boxes are separate fields).
+        ''' One entry per answer, top to bottom: entry i gets a check box named by its key when
+        ''' showCheckBox(i) is True, else only its text. name is not written.
         ''' </summary>
         Public Function AddMultiChoice(name As String, answers As Dictionary(Of String, MultipleChoiceAnswer), showCheckBox As List(Of Boolean)) As Cell
-            Return Append(New Cell(_row, CellKind.MultiChoice, Nothing, 1, Nothing) With {
-                .FieldName = name, .Answers = answers, .ShowCheckBox = showCheckBox})
+            Return Append(New Cell(_row, _row.Style) With {.Kind = CellKind.CheckBoxes, .Name = name, .Answers = answers, .ShowCheckBox = showCheckBox})
         End Function
 
         ''' <summary>
-        ''' A radio group named name: one button per entry whose showCheckBox flag is True, its
-        ''' on state named by the entry's key; the first checked entry is selected.
+        ''' A radio group named name: a button for each entry whose showCheckBox flag is True (all
+        ''' when showCheckBox is Nothing), its on state named by the entry's key; the first checked
+        ''' entry is selected.
         ''' </summary>
         Public Function AddSingleChoice(name As String, answers As Dictionary(Of String, MultipleChoiceAnswer), showCheckBox As List(Of Boolean)) As Cell
-            Return Append(New Cell(_row, CellKind.SingleChoice, Nothing, 1, Nothing) With {
-                .FieldName = name, .Answers = answers, .ShowCheckBox = showCheckBox})
+            Return Append(New Cell(_row, _row.Style) With {.Kind = CellKind.RadioGroup, .Name = name, .Answers = answers, .ShowCheckBox = showCheckBox})
         End Function
 
-        ''' <summary>A radio group named name with a button for every entry (as AddSingleChoice).</summary>
+        ''' <summary>A radio group named name with a button for every entry.</summary>
         Public Function AddYesNo(name As String, answers As Dictionary(Of String, MultipleChoiceAnswer)) As Cell
-            Return Append(New Cell(_row, CellKind.YesNo, Nothing, 1, Nothing) With {
-                .FieldName = name, .Answers = answers})
+            Return AddSingleChoice(name, answers, Nothing)
         End Function
     End Class
 
-    ''' <summary>A table cell: text or a form field.</summary>
-    Public NotInheritable Class Cell
-        Private Const BoxSize As Double = 9
-        Private Const EntryHeight As Double = 15
-        Private Const ContinuationHeight As Double = 12
+    Friend Enum CellKind
+        Text
+        TextField
+        CheckBoxes
+        RadioGroup
+    End Enum
 
-        Friend ReadOnly OwnerRow As Row
-        Friend ReadOnly Kind As CellKind
-        Friend ReadOnly Text As String
-        Friend ReadOnly ColSpan As Integer
-        Friend ReadOnly Style As TableStyle
-        Friend FieldName As String
-        Friend FieldValue As String
-        Friend FieldLines As Integer
+    ''' <summary>A table cell: text or form fields.</summary>
+    Public NotInheritable Class Cell
+        Private Const BoxSize As Single = 9
+        Private Const EntryHeight As Single = 15
+        Private Const ContinuationHeight As Single = 12
+        Private ReadOnly _row As Row
+        Private ReadOnly _style As TableStyle
+        Friend Kind As CellKind
+        Friend Text As String
+        Friend Name As String
+        Friend Value As String
+        Friend ColSpan As Integer = 1
+        Friend LineCount As Integer
         Friend FieldWidth As Integer
         Friend Answers As Dictionary(Of String, MultipleChoiceAnswer)
         Friend ShowCheckBox As List(Of Boolean)
+        ''' <summary>Set by Table.MeasureHeight: distance from the table's left edge, and width.</summary>
+        Friend Left As Single
+        Friend Width As Single
 
-        Friend Sub New(row As Row, kind As CellKind, text As String, colSpan As Integer, style As TableStyle)
-            OwnerRow = row
-            Me.Kind = kind
-            Me.Text = text
-            Me.ColSpan = colSpan
-            Me.Style = style
+        Friend Sub New(row As Row, style As TableStyle)
+            _row = row
+            _style = style
         End Sub
 
         ''' <summary>Frame of this cell; Nothing uses the style's border.</summary>
         Public Property Border As Border
-
         ''' <summary>Background of this cell; Nothing uses the style's background.</summary>
         Public Property BackColor As RGBColor
 
         ''' <summary>Font size of the cell's style.</summary>
         Public ReadOnly Property FontSize As Single
             Get
-                Return EffectiveStyle.FontSize
-            End Get
-        End Property
-
-        Friend ReadOnly Property EffectiveStyle As TableStyle
-            Get
-                Return If(Style, OwnerRow.EffectiveStyle)
+                Return _style.FontSize
             End Get
         End Property
 
         Private ReadOnly Property Padding As Single
             Get
-                Return OwnerRow.OwnerTable.CellPadding
+                Return _row.Table.CellPadding
             End Get
         End Property
 
-        ''' <summary>Entries of a choice cell with their check box flag, in order.</summary>
-        Private Function Entries() As List(Of KeyValuePair(Of String, Boolean))
-            Dim result As New List(Of KeyValuePair(Of String, Boolean))
-            If Answers Is Nothing Then Return result
+        Private ReadOnly Property LineHeight As Single
+            Get
+                Return _style.FontSize * 1.15F
+            End Get
+        End Property
+
+        ''' <summary>The choice entries' keys, each with whether it gets a box or button.</summary>
+        Private Iterator Function Entries() As IEnumerable(Of KeyValuePair(Of String, Boolean))
             Dim i As Integer = 0
             For Each key As String In Answers.Keys
-                Dim show As Boolean = Kind = CellKind.YesNo OrElse ShowCheckBox Is Nothing OrElse i >= ShowCheckBox.Count OrElse ShowCheckBox(i)
-                result.Add(New KeyValuePair(Of String, Boolean)(key, show))
+                Yield New KeyValuePair(Of String, Boolean)(key, ShowCheckBox Is Nothing OrElse ShowCheckBox(i))
                 i += 1
+            Next
+        End Function
+
+        ''' <summary>The text split at line feeds and wrapped at spaces to the cell's inner width.</summary>
+        Private Function Lines() As List(Of String)
+            Dim result As New List(Of String)
+            For Each paragraph As String In If(Text, "").Replace(vbCr, "").Split(CChar(vbLf))
+                Dim line As String = ""
+                For Each word As String In paragraph.Split(" "c)
+                    If line <> "" AndAlso _style.Font.GetTextWidth(line & " " & word, _style.FontSize) > Width - 2 * Padding Then
+                        result.Add(line)
+                        line = word
+                    Else
+                        line = If(line = "", word, line & " " & word)
+                    End If
+                Next
+                result.Add(line)
             Next
             Return result
         End Function
 
-        Private ReadOnly Property ChoiceInset As Double
-            Get
-                Return Math.Min(Padding, 2)
-            End Get
-        End Property
-
-        Friend Function NeededHeight(width As Single) As Single
-            Dim style As TableStyle = EffectiveStyle
-            Dim lineHeight As Double = TextLayout.LineHeight(style.FontSize)
+        Friend Function NeededHeight() As Single
             Select Case Kind
                 Case CellKind.Text
-                    Dim lines As Integer = TextLayout.Lines(Text, style.Font, style.FontSize, width - 2 * Padding, style.WordWrap).Count
-                    Return CSng(Math.Max(1, lines) * lineHeight + 2 * Padding)
-                Case CellKind.TextField, CellKind.NumericField, CellKind.DateField
-                    Return CSng(Math.Max(1, FieldLines) * lineHeight + 4 + 2 * Padding)
+                    Return Lines().Count * LineHeight + 2 * Padding
+                Case CellKind.TextField
+                    Return Math.Max(1, LineCount) * LineHeight + 4 + 2 * Padding
                 Case Else
-                    Dim total As Double = 2 * ChoiceInset
-                    For Each entry As KeyValuePair(Of String, Boolean) In Entries()
-                        total += If(entry.Value, EntryHeight, ContinuationHeight)
-                    Next
-                    Return CSng(total)
+                    Return Entries().Sum(Function(entry) If(entry.Value, EntryHeight, ContinuationHeight)) + 4
             End Select
         End Function
 
-        Friend Sub Render(ctx As RenderContext, x As Double, top As Double, width As Double, height As Double)
-            Dim style As TableStyle = EffectiveStyle
-            ctx.FillRect(If(BackColor, style.BackColor), x, top, width, height)
+        Friend Sub Render(ctx As RenderContext, x As Single, top As Single, height As Single)
+            ctx.FillRect(If(BackColor, _style.BackColor), x, top, Width, height)
             Select Case Kind
                 Case CellKind.Text
-                    RenderText(ctx, style, x, top, width, height)
-                Case CellKind.TextField, CellKind.NumericField, CellKind.DateField
-                    Dim inner As Double = Math.Max(0, width - 2 * Padding)
-                    Dim fieldWidth As Double = If(FieldWidth > 0, Math.Min(FieldWidth, inner), inner)
-                    FieldWriter.TextField(ctx, FieldName, FieldValue, x + Padding, top + Padding, fieldWidth, Math.Max(0, height - 2 * Padding),
-                                          style.FontSize, Kind = CellKind.TextField AndAlso FieldLines > 1, Kind = CellKind.NumericField)
+                    Dim wrapped As List(Of String) = Lines()
+                    Dim baseline As Single = top + (height - wrapped.Count * LineHeight) / 2 + _style.FontSize * 0.86F
+                    For Each line As String In wrapped
+                        Dim free As Single = Width - _style.Font.GetTextWidth(line, _style.FontSize)
+                        Dim indent As Single = If(_style.Alignment = TextAlignment.Left, Padding, If(_style.Alignment = TextAlignment.Center, free / 2, free - Padding))
+                        ctx.Text(_style.Font, _style.FontSize, _style.TextColor, x + indent, baseline, line)
+                        baseline += LineHeight
+                    Next
+                Case CellKind.TextField
+                    Dim boxWidth As Single = If(FieldWidth > 0, Math.Min(FieldWidth, Width - 2 * Padding), Width - 2 * Padding)
+                    ctx.Field("<< /Type /Annot /Subtype /Widget /FT /Tx /T " & PdfText.TextString(Name) & " /V " & PdfText.TextString(Value) &
+                              " /Rect " & ctx.Rect(x + Padding, top + Padding, boxWidth, height - 2 * Padding) & " /F 4 /DA (/Helv " & PdfText.Num(_style.FontSize) & " Tf 0 g)" &
+                              If(LineCount > 1, " /Ff 4096", "") & " >>")
                 Case Else
-                    RenderChoices(ctx, style, x, top)
+                    RenderChoices(ctx, x, top)
             End Select
-            ctx.StrokeRect(If(Border, style.Border), x, top, width, height)
+            ctx.StrokeRect(If(Border, _style.Border), x, top, Width, height)
         End Sub
 
-        Private Sub RenderText(ctx As RenderContext, style As TableStyle, x As Double, top As Double, width As Double, height As Double)
-            Dim lines As List(Of String) = TextLayout.Lines(Text, style.Font, style.FontSize, width - 2 * Padding, style.WordWrap)
-            Dim lineHeight As Double = TextLayout.LineHeight(style.FontSize)
-            Dim block As Double = lines.Count * lineHeight
-            Dim blockTop As Double
-            Select Case style.VerticalAlignment
-                Case System.Drawing.ContentAlignment.TopLeft, System.Drawing.ContentAlignment.TopCenter, System.Drawing.ContentAlignment.TopRight
-                    blockTop = top + Padding
-                Case System.Drawing.ContentAlignment.BottomLeft, System.Drawing.ContentAlignment.BottomCenter, System.Drawing.ContentAlignment.BottomRight
-                    blockTop = top + height - Padding - block
-                Case Else
-                    blockTop = top + (height - block) / 2
-            End Select
-            For i As Integer = 0 To lines.Count - 1
-                Dim lineWidth As Double = style.Font.GetTextWidth(lines(i), style.FontSize)
-                Dim lineX As Double
-                Select Case style.Alignment
-                    Case TextAlignment.Center
-                        lineX = x + (width - lineWidth) / 2
-                    Case TextAlignment.Right
-                        lineX = x + width - Padding - lineWidth
-                    Case Else
-                        lineX = x + Padding
-                End Select
-                ctx.Text(style.Font, style.FontSize, style.TextColor, lineX, blockTop + i * lineHeight + style.FontSize * 0.86, lines(i))
-            Next
-        End Sub
-
-        Private Sub RenderChoices(ctx As RenderContext, style As TableStyle, x As Double, top As Double)
-            Dim slotTop As Double = top + ChoiceInset
-            Dim boxX As Double = x + Padding
-            Dim labelX As Double = boxX + BoxSize + 4
-            Dim buttons As New List(Of FieldWriter.RadioButton)
-            Dim selected As String = Nothing
+        ''' <summary>Check boxes named by their keys with /V /Yes or /Off, or a radio group whose /V is the selected key.</summary>
+        Private Sub RenderChoices(ctx As RenderContext, x As Single, top As Single)
+            Dim group As Integer = If(Kind = CellKind.RadioGroup, ctx.Output.Allocate(), 0)
+            Dim kids As New StringBuilder()
+            Dim selected As String = "Off"
             For Each entry As KeyValuePair(Of String, Boolean) In Entries()
                 Dim answer As MultipleChoiceAnswer = Answers(entry.Key)
-                Dim slot As Double = If(entry.Value, EntryHeight, ContinuationHeight)
-                If entry.Value Then
-                    Dim boxTop As Double = slotTop + (slot - BoxSize) / 2
-                    If Kind = CellKind.MultiChoice Then
-                        FieldWriter.CheckBox(ctx, entry.Key, answer IsNot Nothing AndAlso answer.IsChecked, boxX, boxTop, BoxSize)
-                    Else
-                        buttons.Add(New FieldWriter.RadioButton With {.Export = entry.Key, .X = boxX, .Top = boxTop})
-                        If selected Is Nothing AndAlso answer IsNot Nothing AndAlso answer.IsChecked Then selected = entry.Key
-                    End If
+                Dim slot As Single = If(entry.Value, EntryHeight, ContinuationHeight)
+                Dim rect As String = ctx.Rect(x + Padding, top + 2 + (slot - BoxSize) / 2, BoxSize, BoxSize)
+                If entry.Value AndAlso group = 0 Then
+                    Dim state As String = If(answer.IsChecked, "/Yes", "/Off")
+                    ctx.Field("<< /Type /Annot /Subtype /Widget /FT /Btn /T " & PdfText.TextString(entry.Key) & " /V " & state & " /AS " & state & " /Rect " & rect & " /F 4" & ctx.BoxAppearance("Yes", "4") & " >>")
+                ElseIf entry.Value Then
+                    If answer.IsChecked AndAlso selected = "Off" Then selected = entry.Key
+                    kids.Append(" " & ctx.Annotate("<< /Type /Annot /Subtype /Widget /Parent " & group & " 0 R /AS " & PdfText.Name(If(selected = entry.Key, entry.Key, "Off")) &
+                                                   " /Rect " & rect & " /F 4" & ctx.BoxAppearance(entry.Key, "l") & " >>") & " 0 R")
                 End If
-                If answer IsNot Nothing Then
-                    ctx.Text(style.Font, style.FontSize, style.TextColor, labelX, slotTop + slot / 2 + style.FontSize * 0.35, answer.Answer)
-                End If
-                slotTop += slot
+                ctx.Text(_style.Font, _style.FontSize, _style.TextColor, x + Padding + BoxSize + 4, top + 2 + slot / 2 + _style.FontSize * 0.35F, answer.Answer)
+                top += slot
             Next
-            If buttons.Count > 0 Then FieldWriter.RadioGroup(ctx, FieldName, buttons, selected, BoxSize)
+            If group <> 0 Then
+                ctx.Output.SetObject(group, "<< /FT /Btn /Ff 49152 /T " & PdfText.TextString(Name) & " /V " & PdfText.Name(selected) & " /Kids [" & kids.ToString() & " ] >>")
+                ctx.Fields.Append(" " & group & " 0 R")
+            End If
         End Sub
     End Class
 
 End Namespace
 
-Namespace dbAutoTrack.StandIn
+Namespace dbAutoTrack.PDFEditor.Graphics.Elements.Table
 
-    Friend Enum CellKind
-        Text
-        TextField
-        NumericField
-        DateField
-        MultiChoice
-        SingleChoice
-        YesNo
-    End Enum
+    ''' <summary>An entry of a choice cell: its text and whether its box or button starts checked.</summary>
+    Public NotInheritable Class MultipleChoiceAnswer
+        Friend ReadOnly IsChecked As Boolean
+
+        Public Sub New(answer As String, isChecked As Boolean)
+            Me.Answer = answer
+            Me.IsChecked = isChecked
+        End Sub
+
+        Public ReadOnly Property Answer As String
+    End Class
 
 End Namespace
