@@ -16,7 +16,8 @@ Namespace dbAutoTrack.PDFWriter
     Public NotInheritable Class PDFEditor
         Private Shared ReadOnly ObjectHeader As New Regex("([0-9]+) [0-9]+ obj\s*")
         Private _objects As New List(Of PdfObject)
-        Private _trailer As New List(Of KeyValuePair(Of String, String))
+        ''' <summary>The trailer's /Root and /Info.</summary>
+        Private _trailer As String
 
         ''' <summary>Stored only: SavePDF writes every stream as it was read.</summary>
         Public Property Compress As Boolean
@@ -45,7 +46,7 @@ Namespace dbAutoTrack.PDFWriter
             For Each obj As PdfObject In _objects
                 output.SetObject(obj.Number, DictionaryText(obj.Entries), obj.StreamData)
             Next
-            output.WriteTo(stream, DictionaryText(_trailer.FindAll(Function(e) e.Key = "Root" OrElse e.Key = "Info")))
+            output.WriteTo(stream, _trailer)
         End Sub
 
         Private Shared Function DictionaryText(entries As List(Of KeyValuePair(Of String, String))) As String
@@ -65,9 +66,7 @@ Namespace dbAutoTrack.PDFWriter
                 Dim pos As Integer = ReadDictionary(text, m.Index + m.Length, obj.Entries)
                 pos = SkipWhite(text, pos)
                 If String.CompareOrdinal(text, pos, "stream", 0, 6) = 0 Then
-                    pos += 6
-                    If text(pos) = vbCr Then pos += 1
-                    pos += 1 ' the line feed after "stream"
+                    pos += 7 ' "stream" and its line feed
                     Dim length As Integer = Integer.Parse(obj.GetDictionaryItem("Length").RawData)
                     obj.StreamData = New Byte(length - 1) {}
                     Array.Copy(data, pos, obj.StreamData, 0, length)
@@ -76,8 +75,9 @@ Namespace dbAutoTrack.PDFWriter
                 _objects.Add(obj)
                 m = ObjectHeader.Match(text, pos)
             End While
-            _trailer = New List(Of KeyValuePair(Of String, String))
-            ReadDictionary(text, text.LastIndexOf("trailer", StringComparison.Ordinal) + 7, _trailer)
+            Dim trailer As New List(Of KeyValuePair(Of String, String))
+            ReadDictionary(text, text.LastIndexOf("trailer", StringComparison.Ordinal) + 7, trailer)
+            _trailer = DictionaryText(trailer.FindAll(Function(e) e.Key = "Root" OrElse e.Key = "Info"))
         End Sub
 
         ''' <summary>
