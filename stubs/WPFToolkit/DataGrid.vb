@@ -18,7 +18,6 @@ Namespace Microsoft.Windows.Controls
 
         Public Shadows Event BeginningEdit As EventHandler(Of DataGridBeginningEditEventArgs)
         Public Shadows Event CellEditEnding As EventHandler(Of DataGridCellEditEndingEventArgs)
-        Public Shadows Event RowEditEnding As EventHandler(Of DataGridRowEditEndingEventArgs)
 
         Protected Overrides Function GetContainerForItemOverride() As DependencyObject
             Return New DataGridRow()
@@ -36,13 +35,6 @@ Namespace Microsoft.Windows.Controls
             RaiseEvent CellEditEnding(Me, args)
             e.Cancel = args.Cancel
             MyBase.OnCellEditEnding(e)
-        End Sub
-
-        Protected Overrides Sub OnRowEditEnding(e As System.Windows.Controls.DataGridRowEditEndingEventArgs)
-            Dim args As New DataGridRowEditEndingEventArgs(e)
-            RaiseEvent RowEditEnding(Me, args)
-            e.Cancel = args.Cancel
-            MyBase.OnRowEditEnding(e)
         End Sub
 
     End Class
