@@ -122,18 +122,22 @@ Partial Public Class MainWindow
         TranslateForm()
         databaseFeatures()
         CheckLicenseandFeatures()
+        SetGridMode2(If(StartInEditMode, GridMode.EditMode, GridMode.AnswerMode), True)
         CheckForAutomaticSave()
         If LocalSettings.doAutoSave Then StartAutomaticSave()
         LoadFilesComboBox(False)
-        SetGridMode2(If(StartInEditMode, GridMode.EditMode, GridMode.AnswerMode), True)
-        If DataContext Is Nothing Then SetDataContext(New QuestionnaireModel)
+        ' The constructor's model is only there for the first layout; a questionnaire that no file
+        ' has replaced yet is bound now.
+        If datagrid.ItemsSource Is Nothing Then SetDataContext(New QuestionnaireModel)
     End Sub
 
     Private Sub MainWindow_DataContextChanged(sender As Object, e As DependencyPropertyChangedEventArgs) Handles Me.DataContextChanged
         Dim model = TryCast(e.NewValue, QuestionnaireModel)
-        If model Is Nothing Then Return
+        ' The constructor's model (the first one) waits for Loaded, when the database is set up.
+        If model Is Nothing Or e.OldValue Is Nothing Then Return
         AddHandler model.Questions.CollectionChanged, AddressOf questions_CollectionChanged
         SetGridDatasource(False, False, _isMyDesignMode)
+        SetHasSelected(False) ' binding it set the title box, but the document is unchanged
         ActivateSurveyStatus(Nz(model.XID, "") <> "")
     End Sub
 End Class

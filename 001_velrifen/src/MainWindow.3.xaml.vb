@@ -468,9 +468,9 @@ Partial Public Class MainWindow
                     If result = MsgBoxResult.Yes Then
                         If Not LocalSettings.enableDB Then
                             If _isMyDesignMode Then
-                                SaveAsQuestionnair(False)
-                            Else
                                 SaveAsAnswers(False)
+                            Else
+                                SaveAsQuestionnair(False)
                             End If
                         Else
                             ' With the database enabled, the current document is saved there

@@ -160,12 +160,12 @@ Partial Public Class MainWindow
                     ''saveOperation
                     If LocalSettings.enableDB = False Then
 
-                        ' Without a database, design mode saves the questionnaire itself, while
-                        ' any other mode saves only the answers.
+                        ' Without a database, the answering view (_isMyDesignMode) saves the
+                        ' answers, while the editing view saves the questionnaire itself.
                         If Me._isMyDesignMode Then
-                            Me.SaveAsQuestionnair(False, Nothing)
-                        Else
                             Me.SaveAsAnswers(False, Nothing)
+                        Else
+                            Me.SaveAsQuestionnair(False, Nothing)
                         End If
                     Else
                         saveQuestionnaireToDataBase(True)
@@ -633,9 +633,9 @@ Partial Public Class MainWindow
 
                 If LocalSettings.enableDB = False Then
                     If Me._isMyDesignMode Then
-                        Me.SaveAsQuestionnair(False, Nothing)
-                    Else
                         Me.SaveAsAnswers(False, Nothing)
+                    Else
+                        Me.SaveAsQuestionnair(False, Nothing)
                     End If
                 Else
                     saveQuestionnaireToDataBase(True)

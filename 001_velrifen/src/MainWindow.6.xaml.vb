@@ -471,6 +471,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub btnDownload_Click(sender As Object, e As RoutedEventArgs)
+        splashScreen = New SplashScreen ' a splash closes when it is done, and a closed window can't show again
         RemoveHandler splashScreen.DownloadTemplatesDone, AddressOf ss_DownloadTemplatesDone
         AddHandler splashScreen.DownloadTemplatesDone, AddressOf ss_DownloadTemplatesDone
         splashScreen.Topmost = True

@@ -21,6 +21,7 @@ Partial Public Class MainWindow
 
     Public Sub New()
         InitializeComponent()
+        DataContext = New QuestionnaireModel ' SizeChanged at the first layout reads it
         YesNoAnswer.m = Me
         _QCVersion = Me.GetType().Assembly.GetName().Version.ToString()
         ' allowDB is read once here. openPDF reads LocalSettings.enableDB directly and so follows

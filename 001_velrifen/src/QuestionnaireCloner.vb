@@ -27,6 +27,8 @@ Public Class QuestionnaireCloner
             returner.XID = source.XID
             returner.XNAME = source.XNAME
             returner.QCVERSION = source.QCVERSION
+            returner.QCTYPE = source.QCTYPE
+            returner.QQAPartnerTitle = source.QQAPartnerTitle
             ' source.Questions must not be Nothing, because For Each over Nothing throws. Each
             ' question goes through the QuestionModel overload.
             For Each Question As QuestionModel In source.Questions

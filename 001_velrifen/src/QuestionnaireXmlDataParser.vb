@@ -35,7 +35,8 @@ Public Class QuestionnaireXmlDataParser
 
     ''' <summary>
     ''' Reads a questionnaire; with loadQuestions False only its header. Ids that the file lacks
-    ''' are given here, and modelChanged then tells the caller to write the file again.
+    ''' are given here; after a read of the questions, modelChanged then tells the caller to write
+    ''' the file again (a header alone must not replace the file).
     ''' </summary>
     Public Shared Function XmlToQuestionnaire(ByVal xml As String, ByRef modelChanged As Boolean, ByVal loadQuestions As Boolean, ByVal filePath As String) As QuestionnaireModel
         Dim root As XElement
@@ -48,7 +49,7 @@ Public Class QuestionnaireXmlDataParser
         FromElement(root, q, HeaderFields)
         If Not q.QQGUID.HasValue Then
             q.QQGUID = Guid.NewGuid
-            modelChanged = True
+            modelChanged = loadQuestions
         End If
         If Not loadQuestions Then Return q
         For Each element In root.Elements("Question")

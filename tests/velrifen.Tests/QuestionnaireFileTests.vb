@@ -59,6 +59,28 @@ Public Class QuestionnaireFileTests
     End Sub
 
     <Fact>
+    Public Sub ListingAFileReadsItsHeaderWithoutWritingIt()
+        Dim path = IO.Path.GetTempFileName
+        Dim xml = "<Questionnaire><Description>Old</Description><Question><QuestionId>1</QuestionId></Question></Questionnaire>"
+        IO.File.WriteAllText(path, xml)
+        Assert.Equal("Old", QuestionnaireSave.LoadQuestionnair(path, False).Description)
+        Assert.Equal(xml, IO.File.ReadAllText(path))
+        ' Opening it reads the questions, gives the missing ids and writes them back.
+        Assert.Single(QuestionnaireSave.LoadQuestionnair(path, True).Questions)
+        Assert.Contains("<QQGUID>", IO.File.ReadAllText(path))
+    End Sub
+
+    <Fact>
+    Public Sub SavedAnswersKeepTheQuestionnaireTypeAndTitle()
+        Dim path = IO.Path.GetTempFileName
+        Dim q As New QuestionnaireModel With {.QCTYPE = "AUD", .QQAPartnerTitle = PartnerTitle.COMPANY}
+        QuestionnaireSave.SaveQuestionnair(True, q, path, 0, False)
+        Dim loaded = QuestionnaireSave.LoadQuestionnair(path)
+        Assert.Equal("AUD", loaded.QCTYPE)
+        Assert.Equal(PartnerTitle.COMPANY, loaded.QQAPartnerTitle)
+    End Sub
+
+    <Fact>
     Public Sub CsvImportKeepsTheWholeQuotedText()
         Dim rework = GetType(QuestionnaireCsvDataParser).GetMethod("Rework", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
         Dim args As Object() = {"1,id,""a,b"",FlatText, ,x,,OPEN,", ""}
