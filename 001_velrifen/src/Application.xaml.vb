@@ -65,7 +65,7 @@ Partial Public Class Application
             If File.Exists(dependencylocation) Then
                 File.Delete(dependencylocation)
             End If
-            WebClient.DownloadFile("http://updates.example/update/dependencies.xml", dependencylocation)
+            WebClient.DownloadFile(LocalSettings.updatelink & "dependencies.xml", dependencylocation)
 
             'read the file
             Dim reader As StreamReader
@@ -144,7 +144,7 @@ Partial Public Class Application
                         Else
                             Dim starterdl = MsgBox(TranslateHelper.Translate(TranslationConstants.STARTER_NOT_FOUND_DOWNLOAD, language, "Starter not found. Download now?"), MsgBoxStyle.YesNo, TranslateHelper.Translate(TranslationConstants.STARTER_NOT_FOUND, language, "Starter not found."))
                             If starterdl = MsgBoxResult.Yes Then 'grab the dependencies file but it will contain everything
-                                WebClient.DownloadFile("http://updates.example/update/dependencies.xml", Path.Combine(dirpath, "dependencies.xml"))
+                                WebClient.DownloadFile(LocalSettings.updatelink & "dependencies.xml", Path.Combine(dirpath, "dependencies.xml"))
 
                                 'read the file
                                 Dim updreader As StreamReader
@@ -155,7 +155,7 @@ Partial Public Class Application
                                 updreader.Close()
                                 For idx = 0 To updatedependencies.Count - 1
                                     If updatedependencies.Item(idx).FileName.ToLower = "qcstarter.exe" Then
-                                        WebClient.DownloadFile("http://updates.example/update/" + updatedependencies.Item(idx).AliasName, Path.Combine(dirpath, "starter2.exe"))
+                                        WebClient.DownloadFile(LocalSettings.updatelink & updatedependencies.Item(idx).AliasName, Path.Combine(dirpath, "starter2.exe"))
                                         Process.Start(Path.Combine(dirpath, "starter2.exe"))
                                         End
                                     End If
@@ -163,7 +163,7 @@ Partial Public Class Application
                                 'just in case web url failed
                                 Dim updateManual = MsgBox(TranslateHelper.Translate(TranslationConstants.ERROR_DOWNLOADING_STARTER, language, "Error downloading starter."), MsgBoxStyle.OkCancel, TranslateHelper.Translate(TranslationConstants.DOWNLOAD_ERROR, language, "Download error."))
                                 If updateManual = MsgBoxResult.Ok Then
-                                    System.Diagnostics.Process.Start("http://updates.example/update/QCstarter.exe")
+                                    System.Diagnostics.Process.Start(LocalSettings.updatelink & "QCstarter.exe")
                                 End If
                             End If
                         End If

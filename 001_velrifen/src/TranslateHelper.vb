@@ -780,6 +780,7 @@ Public Class TranslateHelper
         ' looks for 'de'. Single quotes are doubled so that a key such as It's becomes 'It''s' and
         ' stays one SQL string literal. A Nothing code throws here at ToLower before any fallback
         ' is tried.
+        If DBLayer.connection Is Nothing Then Return Nothing ' no connection yet, as at the update check
         Dim value As String = DBLayer.LookUpQuerry("select ttext from stbl_translation where key = '" & Replace(key, "'", "''") & "' and isocode = '" & Replace(pLanguageIsoCode.ToLower(), "'", "''") & "'", False)
         Return value
     End Function

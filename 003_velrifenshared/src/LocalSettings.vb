@@ -94,6 +94,15 @@ Public Module LocalSettings
         End Set
     End Property
 
+    Public Property updatelink As String
+        Get
+            Return GetValue(Of String)("updatelink")
+        End Get
+        Set(value As String)
+            SetValue("updatelink", value)
+        End Set
+    End Property
+
     Public Property contentfilename As String
         Get
             Return GetValue(Of String)("contentfilename")

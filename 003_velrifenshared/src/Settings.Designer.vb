@@ -77,6 +77,18 @@ Partial Friend NotInheritable Class MySettings
     
     <Global.System.Configuration.UserScopedSettingAttribute(),  _
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Configuration.DefaultSettingValueAttribute("http://updates.example/update/")>  _
+    Public Property updatelink() As String
+        Get
+            Return CType(Me("updatelink"),String)
+        End Get
+        Set
+            Me("updatelink") = value
+        End Set
+    End Property
+    
+    <Global.System.Configuration.UserScopedSettingAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
      Global.System.Configuration.DefaultSettingValueAttribute("content.xml")>  _
     Public Property contentfilename() As String
         Get
