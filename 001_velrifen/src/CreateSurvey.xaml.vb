@@ -59,6 +59,7 @@ Partial Public Class CreateSurvey
         _newSurvey.SurveySQLId = _selectedQM.ToString
         _newSurvey.SurveyText = txtText.Text
         _newSurvey.SurveyQQdescription = selectedQL.Description
+        _newSurvey.SurveyStatus = SurveySaveDB.loadStatusList().FirstOrDefault()?.Status ' a new survey starts in the first status
         ' No dialog result is set. The caller reads the modified survey model and SelectedQM.
         Me.Close()
 

@@ -27,9 +27,9 @@ Public Class PartnersModel
 
     <Ioc.PreferredConstructor()>
     Public Sub New()
-        _title_list.Add(PartnerTitle.MALE.ToString)
-        _title_list.Add(PartnerTitle.FEMALE.ToString)
-        _title_list.Add(PartnerTitle.COMPANY.ToString)
+        _title_list.Add(NameOf(PartnerTitle.MALE))
+        _title_list.Add(NameOf(PartnerTitle.FEMALE))
+        _title_list.Add(NameOf(PartnerTitle.COMPANY))
         ' The status list is Shared, so every new instance reloads it from the database and
         ' replaces it for all instances.
         _SLStatusList = PartnersSurveysSaveDB.loadStatusList

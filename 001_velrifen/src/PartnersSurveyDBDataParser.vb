@@ -52,7 +52,11 @@ Public Class PartnersSurveyDBDataParser
             If partnersurveys.Count = 0 Then
                 Return Nothing
             End If
-            partnersurvey.Partner = PartnersSaveDB.loadPartner(pid)
+            ' Every row of the list belongs to that one partner.
+            Dim partner = PartnersSaveDB.loadPartner(pid)
+            For Each row In partnersurveys
+                row.Partner = partner
+            Next
         Catch ex As Exception
             MainWindow.QCMsgBox(ex, True)
         End Try

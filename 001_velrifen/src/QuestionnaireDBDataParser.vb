@@ -207,7 +207,7 @@ Public Class QuestionnaireDBDataParser
     Public Shared Sub Save_tbl_questionLang(ByVal q As QuestionModel, ByVal pBehaviour As String, ByVal pline As String, ByRef Query As String, ByVal language As String)
         Dim text As String = MainWindow.Nz(q.QuestionText, "")
         Dim kText As String = MainWindow.unformat(text.Substring(0, Math.Min(text.Length, 254)))
-        Dim old As Recordset = SaveRow("tbl_questions_t", {"qID", "isocode", "qText", "kText", "qStatus"}, {q.QuestionInternalId.ToString, LCase(language), q.QuestionText, kText, q.StatusLanguage}, 2)
+        Dim old As Recordset = SaveRow("tbl_questions_t", {"qID", "isocode", "qText", "kText", "qStatus"}, {q.QuestionInternalId.ToString, LCase(language), q.QuestionText, kText, MainWindow.Nz(q.StatusLanguage, "")}, 2)
         If old IsNot Nothing AndAlso Not old.EOF AndAlso MainWindow.Nz(Read(old, "qText"), "") <> text Then
             Query &= q.QuestionInternalId.ToString & " "
         End If

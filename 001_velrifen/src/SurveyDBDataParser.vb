@@ -41,9 +41,12 @@ Public Class SurveyDBDataParser
         Return LoadSurveys(" WHERE tbl_survey.SID NOT IN (SELECT sID FROM tbl_survey_partners WHERE pID = ?) ORDER BY tbl_survey.stext", {pid})
     End Function
 
-    ''' <summary>The survey with this SID, or Nothing.</summary>
+    ''' <summary>
+    ''' The survey with this SID, or the survey of the partner link whose QQGUID it is (the id that
+    ''' the survey mails give the questionnaire); Nothing when there is none.
+    ''' </summary>
     Public Shared Function DBTo1Survey(ByVal sid As String) As SurveyModel
-        Return LoadSurveys(" WHERE tbl_survey.SID = ?", {sid}).FirstOrDefault
+        Return LoadSurveys(" WHERE tbl_survey.SID = ? OR tbl_survey.SID IN (SELECT sID FROM tbl_survey_partners WHERE QQGUID = ?)", {sid, sid}).FirstOrDefault
     End Function
 
     ''' <summary>

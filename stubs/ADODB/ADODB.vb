@@ -196,7 +196,7 @@ Namespace ADODB
                     For Each p In params.List
                         Dim dp As DbParameter = cmd.CreateParameter()
                         dp.ParameterName = p.Name
-                        dp.DbType = ToDbType(p.Type)
+                        SetType(dp, p.Type)
                         If p.Size > 0 Then dp.Size = p.Size
                         dp.Value = If(p.Value Is Nothing, DBNull.Value, p.Value)
                         cmd.Parameters.Add(dp)
@@ -228,15 +228,23 @@ Namespace ADODB
             End Using
         End Sub
 
-        Private Shared Function ToDbType(ByVal t As DataTypeEnum) As DbType
+        ''' <summary>
+        ''' The parameter's type as ADO passes it: adDate as OLE DB's DATE, which Jet takes (a
+        ''' timestamp with fractions of a second it refuses; ODBC's own DateTime is ADO's mapping
+        ''' there), and adLongVarWChar as a long text, so texts over 255 characters bind.
+        ''' </summary>
+        Private Shared Sub SetType(ByVal dp As DbParameter, ByVal t As DataTypeEnum)
             Select Case t
-                Case DataTypeEnum.adInteger : Return DbType.Int32
-                Case DataTypeEnum.adDouble : Return DbType.Double
-                Case DataTypeEnum.adDate : Return DbType.DateTime
-                Case DataTypeEnum.adBoolean : Return DbType.Boolean
-                Case Else : Return DbType.String
+                Case DataTypeEnum.adInteger : dp.DbType = DbType.Int32
+                Case DataTypeEnum.adDouble : dp.DbType = DbType.Double
+                Case DataTypeEnum.adDate : dp.DbType = DbType.DateTime
+                Case DataTypeEnum.adBoolean : dp.DbType = DbType.Boolean
+                Case Else : dp.DbType = DbType.String
             End Select
-        End Function
+            If TypeOf dp Is OleDbParameter AndAlso t = DataTypeEnum.adDate Then DirectCast(dp, OleDbParameter).OleDbType = OleDbType.Date
+            If TypeOf dp Is OleDbParameter AndAlso t = DataTypeEnum.adLongVarWChar Then DirectCast(dp, OleDbParameter).OleDbType = OleDbType.LongVarWChar
+            If TypeOf dp Is OdbcParameter AndAlso t = DataTypeEnum.adLongVarWChar Then DirectCast(dp, OdbcParameter).OdbcType = OdbcType.NText
+        End Sub
     End Class
 
     ''' <summary>RecordsetClass is the same recordset, for callers that create it by that name.</summary>

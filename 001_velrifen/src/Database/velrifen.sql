@@ -1,4 +1,4 @@
-CREATE TABLE tbl_parameter (parameter TEXT(255), pvalue LONGTEXT, comment TEXT(255))
+CREATE TABLE tbl_parameter (parameter TEXT(255) PRIMARY KEY, pvalue LONGTEXT, comment TEXT(255))
 ;
 CREATE TABLE tbl_log (id COUNTER, sdate DATETIME, styp TEXT(50), stext TEXT(255), stechnical LONGTEXT, qcuser TEXT(255), qcstation TEXT(255), oobject TEXT(255), otype TEXT(255))
 ;
@@ -37,6 +37,8 @@ CREATE TABLE tbl_survey_status (sstatus TEXT(50), description TEXT(255), release
 CREATE TABLE tbl_survey_partners (sID TEXT(50), pID TEXT(50), slstatus TEXT(50), QQGUID TEXT(50), comment TEXT(255))
 ;
 CREATE TABLE tbl_survey_partner_status (pstatus TEXT(50), description TEXT(255), color TEXT(50), orderseq INTEGER)
+;
+INSERT INTO tbl_parameter (parameter, pvalue, comment) VALUES ('MAILSUBJECT', 'Questionnaire {0}', '{0} takes the name of the questionnaire')
 ;
 INSERT INTO tbl_langlist (isocode, active_data, active_sys) VALUES ('en', true, true)
 ;
