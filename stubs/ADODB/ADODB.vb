@@ -237,13 +237,16 @@ Namespace ADODB
             Select Case t
                 Case DataTypeEnum.adInteger : dp.DbType = DbType.Int32
                 Case DataTypeEnum.adDouble : dp.DbType = DbType.Double
-                Case DataTypeEnum.adDate : dp.DbType = DbType.DateTime
                 Case DataTypeEnum.adBoolean : dp.DbType = DbType.Boolean
+                Case DataTypeEnum.adDate
+                    dp.DbType = DbType.DateTime
+                    If TypeOf dp Is OleDbParameter Then DirectCast(dp, OleDbParameter).OleDbType = OleDbType.Date
+                Case DataTypeEnum.adLongVarWChar
+                    dp.DbType = DbType.String
+                    If TypeOf dp Is OleDbParameter Then DirectCast(dp, OleDbParameter).OleDbType = OleDbType.LongVarWChar
+                    If TypeOf dp Is OdbcParameter Then DirectCast(dp, OdbcParameter).OdbcType = OdbcType.NText
                 Case Else : dp.DbType = DbType.String
             End Select
-            If TypeOf dp Is OleDbParameter AndAlso t = DataTypeEnum.adDate Then DirectCast(dp, OleDbParameter).OleDbType = OleDbType.Date
-            If TypeOf dp Is OleDbParameter AndAlso t = DataTypeEnum.adLongVarWChar Then DirectCast(dp, OleDbParameter).OleDbType = OleDbType.LongVarWChar
-            If TypeOf dp Is OdbcParameter AndAlso t = DataTypeEnum.adLongVarWChar Then DirectCast(dp, OdbcParameter).OdbcType = OdbcType.NText
         End Sub
     End Class
 
