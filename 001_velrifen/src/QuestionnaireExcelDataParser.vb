@@ -92,9 +92,9 @@ Public Class QuestionnaireExcelDataParser
                         xlWs.Cells(iCnt + 2, 4) = ""
 
                         ' The cell starts as an empty string, so every option is appended after
-                        ' the previous one, each followed by a line break.
+                        ' the previous one, each followed by the ";" that the import splits on.
                         For Each Answer In Question.Answers
-                            xlWs.Cells(iCnt + 2, 4) = xlWs.Cells(iCnt + 2, 4).Value + Answer.AnswerText + ControlChars.NewLine
+                            xlWs.Cells(iCnt + 2, 4) = xlWs.Cells(iCnt + 2, 4).Value + Answer.AnswerText + ";"
                         Next
 
                         If Question.Answers.Count > 0 Then xlWs.Cells(iCnt + 2, 4).Value = xlWs.Cells(iCnt + 2, 4).Value.Substring(0, xlWs.Cells(iCnt + 2, 4).Value.Length - 1)
@@ -105,7 +105,7 @@ Public Class QuestionnaireExcelDataParser
                         xlWs.Cells(iCnt + 2, 4) = ""
 
                         For Each Answer In Question.Answers
-                            xlWs.Cells(iCnt + 2, 4) = xlWs.Cells(iCnt + 2, 4).Value + Answer.AnswerText + ControlChars.NewLine
+                            xlWs.Cells(iCnt + 2, 4) = xlWs.Cells(iCnt + 2, 4).Value + Answer.AnswerText + ";"
                         Next
 
                         If Question.Answers.Count > 0 Then xlWs.Cells(iCnt + 2, 4).Value = xlWs.Cells(iCnt + 2, 4).Value.Substring(0, xlWs.Cells(iCnt + 2, 4).Value.Length - 1)

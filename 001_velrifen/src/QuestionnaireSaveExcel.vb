@@ -37,14 +37,12 @@ Public Class QuestionnaireSaveExcel
 
     End Sub
     ''' <summary>
-    ''' Opens the file in a new Excel instance created by COM class id. ExcelToQuestionnaire
-    ''' closes the workbook.
+    ''' Opens the file in a new Excel instance. ExcelToQuestionnaire closes the workbook.
     ''' </summary>
     Public Shared Function LoadQuestionnair(filePath As String) As QuestionnaireModel
 
         Dim q As QuestionnaireModel = Nothing
-        Dim t As Type = Type.GetTypeFromCLSID(New Guid("00024500-0000-0000-C000-000000000046"))
-        Dim exApp As Excel.Application = CType(Activator.CreateInstance(t), Excel.Application)
+        Dim exApp As New Excel.Application
 
         Dim wb As Excel.Workbook = exApp.Workbooks.Open(filePath)
 

@@ -39,6 +39,8 @@ Public Class SurveyReportModel
         ' The report is built synchronously in the constructor. The wait cursor covers the
         ' database loads and the Excel automation.
         Cursor.Current = Cursors.WaitCursor
+        ' The shared questionnaire may still be another survey's, from an earlier report.
+        SurveyQL = Nothing
         _QM.CloneFrom(SM.Questionnair)
         _SurveyId = SM._SurveyId
         _SurveyStatus = SM.SurveyStatus

@@ -7,7 +7,7 @@ Public Class SurveyModel
     ''' <summary>
     ''' Shared across every SurveyModel, so the questionnaire is loaded once, using the SurveySQLId
     ''' of whichever instance first reads Questionnair, and that same object is returned for all
-    ''' surveys afterwards.
+    ''' surveys afterwards, until a survey report resets it.
     ''' </summary>
     Public Shared SurveyQL As QuestionnaireModel
     Public Shared SurveyStatus_List As New ObservableCollection(Of SurveyStatusModel)

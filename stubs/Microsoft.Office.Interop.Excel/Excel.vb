@@ -1,7 +1,8 @@
 ' Stand-in for Microsoft.Office.Interop.Excel (Excel automation), which can't be had here. There
 ' is no Excel behind it: cell values are kept in memory, Workbook.SaveAs writes them to a plain
 ' XML file (sheet name, row, column, value and its .NET type) and Workbooks.Open reads such a file
-' back. Formatting members only store what they are given. Only the members velrifen calls are here.
+' back. A visible application shows its unsaved workbooks as such files in the temporary folder.
+' Formatting members only store what they are given. Only the members velrifen calls are here.
 Imports System.Collections.Generic
 Imports System.Globalization
 Imports System.Xml.Linq
@@ -15,8 +16,20 @@ Namespace Microsoft.Office.Interop.Excel
     Public Class Application
         Private ReadOnly _workbooks As New Workbooks
 
-        ''' <summary>Only stored; nothing is shown.</summary>
+        ''' <summary>
+        ''' There is no Excel window: while True, each workbook held that was never saved to a file
+        ''' is shown to the user by writing it to the temporary folder, when this is set and again
+        ''' whenever one of its sheets is selected.
+        ''' </summary>
         Public Property Visible As Boolean
+            Get
+                Return _workbooks.Shown
+            End Get
+            Set(ByVal value As Boolean)
+                _workbooks.Shown = value
+                If value Then _workbooks.List.ForEach(Sub(wb) wb.Show())
+            End Set
+        End Property
 
         Public ReadOnly Property Workbooks As Workbooks
             Get
@@ -26,16 +39,21 @@ Namespace Microsoft.Office.Interop.Excel
     End Class
 
     Public Class Workbooks
+        ''' <summary>The open workbooks.</summary>
+        Friend ReadOnly List As New List(Of Workbook)
+        ''' <summary>Whether the application is visible.</summary>
+        Friend Shown As Boolean
+
         ''' <summary>A new workbook with one empty sheet, "Sheet1". The template is ignored.</summary>
         Public Function Add(ByVal Template As Object) As Workbook
-            Dim wb As New Workbook
+            Dim wb As New Workbook(Me)
             wb.Sheets.Add()
             Return wb
         End Function
 
         ''' <summary>Reads a file written by Workbook.SaveAs.</summary>
         Public Function Open(ByVal Filename As String) As Workbook
-            Dim wb As New Workbook
+            Dim wb As New Workbook(Me) With {.Saved = True}
             For Each xs In XDocument.Load(Filename).Root.Elements("sheet")
                 Dim ws As Worksheet = wb.Sheets.Add()
                 ws.Name = xs.@name
@@ -49,8 +67,18 @@ Namespace Microsoft.Office.Interop.Excel
     End Class
 
     Public Class Workbook
-        Private ReadOnly _sheets As New Sheets
+        Private ReadOnly _owner As Workbooks
+        Private ReadOnly _sheets As New Sheets(Me)
         Private ReadOnly _properties As New Microsoft.Office.Core.DocumentProperties
+        ''' <summary>Whether it was read from or written to a file of the user's.</summary>
+        Friend Saved As Boolean
+        ''' <summary>Where Show writes it, chosen on its first showing.</summary>
+        Private _shownFile As String
+
+        Friend Sub New(ByVal owner As Workbooks)
+            _owner = owner
+            owner.List.Add(Me)
+        End Sub
 
         Public ReadOnly Property Sheets As Sheets
             Get
@@ -67,6 +95,18 @@ Namespace Microsoft.Office.Interop.Excel
 
         ''' <summary>Writes every non-empty cell to Filename as XML, whatever its extension.</summary>
         Public Sub SaveAs(ByVal Filename As String)
+            Write(Filename)
+            Saved = True
+        End Sub
+
+        ''' <summary>While the application is visible and it was never saved, writes it to its file in the temporary folder.</summary>
+        Friend Sub Show()
+            If Not _owner.Shown OrElse Saved Then Return
+            If _shownFile Is Nothing Then _shownFile = IO.Path.Combine(IO.Path.GetTempPath(), "Book-" & Guid.NewGuid().ToString("N") & ".xml")
+            Write(_shownFile)
+        End Sub
+
+        Private Sub Write(ByVal Filename As String)
             Dim root As New XElement("workbook")
             For Each ws In _sheets.List
                 Dim xs As New XElement("sheet", New XAttribute("name", If(ws.Name, "")))
@@ -82,13 +122,19 @@ Namespace Microsoft.Office.Interop.Excel
             Call New XDocument(root).Save(Filename)
         End Sub
 
-        ''' <summary>Does nothing; there is no Excel window to close.</summary>
+        ''' <summary>Drops it from the application's workbooks; there is no Excel window to close.</summary>
         Public Sub Close()
+            _owner.List.Remove(Me)
         End Sub
     End Class
 
     Public Class Sheets
         Friend ReadOnly List As New List(Of Worksheet)
+        Private ReadOnly _owner As Workbook
+
+        Friend Sub New(ByVal owner As Workbook)
+            _owner = owner
+        End Sub
 
         ''' <summary>The sheet at a 1-based position.</summary>
         Default Public ReadOnly Property Item(ByVal Index As Integer) As Worksheet
@@ -99,7 +145,7 @@ Namespace Microsoft.Office.Interop.Excel
 
         ''' <summary>Adds an empty sheet at the end, named "SheetN".</summary>
         Public Function Add() As Worksheet
-            Dim ws As New Worksheet
+            Dim ws As New Worksheet With {.Owner = _owner}
             ws.Name = "Sheet" & (List.Count + 1)
             List.Add(ws)
             Return ws
@@ -110,6 +156,7 @@ Namespace Microsoft.Office.Interop.Excel
         Friend Const MaxRow As Integer = 1048576
         Friend Const MaxCol As Integer = 16384
         Friend ReadOnly Values As New Dictionary(Of Tuple(Of Integer, Integer), Object)
+        Friend Owner As Workbook
 
         Public Property Name As String
 
@@ -153,8 +200,9 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        ''' <summary>Does nothing; there is no window.</summary>
+        ''' <summary>Brings it to the front: its workbook is shown again, as it stands now.</summary>
         Public Sub [Select]()
+            Owner.Show()
         End Sub
 
         Friend Function GetValue(ByVal row As Integer, ByVal col As Integer) As Object

@@ -13,28 +13,13 @@ Public Class AnswerImportTests
     Public Sub ImportReadsTheFilledFormOfAnExportedQuestionnaire()
         Dim qqid = Guid.NewGuid, text = Guid.NewGuid, single_ = Guid.NewGuid, multi = Guid.NewGuid, yesno = Guid.NewGuid
         Dim red = Guid.NewGuid, blue = Guid.NewGuid
-        Dim doc As New Document With {.Title = qqid.ToString, .Producer = "Velrifen 2.1"}
-        doc.Pages.Add(New Page(PageSize.A4))
-        Dim table As New Table(New TableStyle(New PDFFont(StandardFonts.Helvetica, System.Drawing.FontStyle.Regular), 10, PDFColor.Black))
-        table.Columns.Add(500)
-        Dim rows = {Sub(r As Row) r.Cells.AddFlatText("QQAName", "Ann Answer"),
+        Dim rows As Action(Of Row)() = {Sub(r As Row) r.Cells.AddFlatText("QQAName", "Ann Answer"),
                     Sub(r As Row) r.Cells.AddFlatText("QQAEMail", "ann@example.org"),
                     Sub(r As Row) r.Cells.AddFlatText(text.ToString & "|T1", "free text"),
                     Sub(r As Row) r.Cells.AddSingleChoice(single_.ToString, New Dictionary(Of String, Choice) From {{single_.ToString & "!" & red.ToString, New Choice("Red", False)}, {single_.ToString & "!" & blue.ToString, New Choice("Blue", True)}}, New List(Of Boolean) From {True, True}),
                     Sub(r As Row) r.Cells.AddMultiChoice(multi.ToString, New Dictionary(Of String, Choice) From {{multi.ToString & "!" & red.ToString, New Choice("Red", True)}, {multi.ToString & "!" & blue.ToString, New Choice("Blue", True)}}, New List(Of Boolean) From {True, True}),
                     Sub(r As Row) r.Cells.AddYesNo(yesno.ToString, New Dictionary(Of String, Choice) From {{yesno.ToString & "!Yes", New Choice("Yes", False)}, {yesno.ToString & "!No", New Choice("No", True)}})}
-        For Each fill In rows
-            Dim row As New Row(table)
-            fill(row)
-            table.Rows.Add(row)
-        Next
-        doc.Pages(0).Graphics.DrawTable(40, 100, table)
-        Dim path = IO.Path.GetTempFileName()
-        Using fs As New IO.FileStream(path, IO.FileMode.Create)
-            doc.Generate(fs)
-        End Using
-
-        Dim answers = Importer.Import(path)
+        Dim answers = Importer.Import(WriteForm(qqid, rows))
         Assert.Equal(qqid, answers.QQID)
         Assert.Equal("2.1", answers.QCVERSION)
         Assert.Equal("Ann Answer", answers.QQAName)
@@ -45,6 +30,47 @@ Public Class AnswerImportTests
         Assert.Equal({red, blue}, answers.Answers(multi.ToString).Answers)
         Assert.Equal(PDFAnswerType.Choice, answers.Answers(multi.ToString).Type)
         Assert.Equal("No", answers.Answers(yesno.ToString).Value)
+    End Sub
+
+    ''' <summary>Writes the questionnaire's form with one table row for each fill, as Exporter does, and returns its path.</summary>
+    Private Shared Function WriteForm(ByVal qqid As Guid, ByVal rows As IEnumerable(Of Action(Of Row))) As String
+        Dim doc As New Document With {.Title = qqid.ToString, .Producer = "Velrifen 2.1"}
+        doc.Pages.Add(New Page(PageSize.A4))
+        Dim table As New Table(New TableStyle(New PDFFont(StandardFonts.Helvetica, System.Drawing.FontStyle.Regular), 10, PDFColor.Black))
+        table.Columns.Add(500)
+        For Each fill In rows
+            Dim row As New Row(table)
+            fill(row)
+            table.Rows.Add(row)
+        Next
+        doc.Pages(0).Graphics.DrawTable(40, 100, table)
+        Dim path = IO.Path.GetTempFileName()
+        Using fs As New IO.FileStream(path, IO.FileMode.Create)
+            doc.Generate(fs)
+        End Using
+        Return path
+    End Function
+
+    <Fact>
+    Public Sub ImportTakesTheAnswersAViewerAppendedWhenSavingTheForm()
+        Dim single_ = Guid.NewGuid, red = Guid.NewGuid, blue = Guid.NewGuid
+        Dim path = WriteForm(Guid.NewGuid, {Sub(r As Row) r.Cells.AddFlatText("QQAName", "Ann"),
+            Sub(r As Row) r.Cells.AddSingleChoice(single_.ToString, New Dictionary(Of String, Choice) From {{single_.ToString & "!" & red.ToString, New Choice("Red", False)}, {single_.ToString & "!" & blue.ToString, New Choice("Blue", True)}}, New List(Of Boolean) From {True, True})})
+        ' The viewer appends the changed fields under their own numbers, and a new appearance
+        ' stream whose length is an object of its own.
+        Dim latin1 = Text.Encoding.GetEncoding("ISO-8859-1")
+        Dim pdf = latin1.GetString(IO.File.ReadAllBytes(path))
+        Dim update As New Text.StringBuilder
+        For Each m As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(pdf, "\n([0-9]+ 0 obj\s*<<[^\n]*/T \((QQAName|" & single_.ToString & ")\).*?endobj)", Text.RegularExpressions.RegexOptions.Singleline)
+            update.Append(m.Groups(1).Value.Replace("(Ann)", "(Ann Answer)").Replace(blue.ToString, red.ToString)).Append(vbLf)
+        Next
+        update.Append("900 0 obj << /Length 901 0 R >> stream" & vbCrLf & "q Q" & vbCrLf & "endstream endobj" & vbLf & "901 0 obj 3 endobj" & vbLf)
+        update.Append("xref" & vbLf & "0 1" & vbLf & "0000000000 65535 f " & vbLf & pdf.Substring(pdf.LastIndexOf("trailer")))
+        IO.File.AppendAllText(path, update.ToString, latin1)
+
+        Dim answers = Importer.Import(path)
+        Assert.Equal("Ann Answer", answers.QQAName)
+        Assert.Equal({red}, answers.Answers(single_.ToString).Answers)
     End Sub
 
     <Fact>

@@ -10,8 +10,9 @@ Namespace dbAutoTrack.PDFWriter
 
     ''' <summary>
     ''' The indirect objects "n 0 obj &lt;&lt; ... &gt;&gt; [stream ... endstream] endobj" of a PDF, in
-    ''' file order. Only files this stand-in wrote are read: one body, a classic cross-reference
-    ''' table, dictionaries whose streams are uncompressed and have a direct /Length.
+    ''' file order. Only files this stand-in wrote are read, with the updates that a viewer appends
+    ''' when it saves a filled form: classic cross-reference tables, dictionaries whose streams are
+    ''' uncompressed.
     ''' </summary>
     Public NotInheritable Class PDFEditor
         Private Shared ReadOnly ObjectHeader As New Regex("([0-9]+) [0-9]+ obj\s*")
@@ -35,7 +36,7 @@ Namespace dbAutoTrack.PDFWriter
             End Using
         End Sub
 
-        ''' <summary>The objects read, in file order; a new list on every call.</summary>
+        ''' <summary>The newest version of each object read, in the order they first appear; a new list on every call.</summary>
         Public Function GetPdfObjects() As List(Of PdfObject)
             Return New List(Of PdfObject)(_objects)
         End Function
@@ -66,13 +67,21 @@ Namespace dbAutoTrack.PDFWriter
                 Dim pos As Integer = ReadDictionary(text, m.Index + m.Length, obj.Entries)
                 pos = SkipWhite(text, pos)
                 If String.CompareOrdinal(text, pos, "stream", 0, 6) = 0 Then
-                    pos += 7 ' "stream" and its line feed
-                    Dim length As Integer = Integer.Parse(obj.GetDictionaryItem("Length").RawData)
+                    pos += If(text(pos + 6) = ControlChars.Cr, 8, 7) ' "stream" and its end of line
+                    Dim length As Integer
+                    If Not Integer.TryParse(obj.GetDictionaryItem("Length").RawData, length) Then
+                        ' An indirect length ("n 0 R"): the data ends at the end of line before "endstream".
+                        length = text.IndexOf("endstream", pos, StringComparison.Ordinal) - pos
+                        If text(pos + length - 1) = ControlChars.Lf Then length -= 1
+                        If text(pos + length - 1) = ControlChars.Cr Then length -= 1
+                    End If
                     obj.StreamData = New Byte(length - 1) {}
                     Array.Copy(data, pos, obj.StreamData, 0, length)
                     pos += length
                 End If
-                _objects.Add(obj)
+                ' An object written again by an appended update replaces its earlier version.
+                Dim earlier As Integer = _objects.FindIndex(Function(o) o.Number = obj.Number)
+                If earlier < 0 Then _objects.Add(obj) Else _objects(earlier) = obj
                 m = ObjectHeader.Match(text, pos)
             End While
             Dim trailer As New List(Of KeyValuePair(Of String, String))
