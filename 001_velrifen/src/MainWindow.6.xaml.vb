@@ -383,7 +383,7 @@ Partial Public Class MainWindow
             Else
                 If (MsgBox(TranslateHelper.Translate(TranslationConstants.STARTER_NOT_FOUND_DOWNLOAD, selectedlanguage, "Starter not found. Download now?"), MsgBoxStyle.YesNo, TranslateHelper.Translate(TranslationConstants.STARTER_NOT_FOUND, selectedlanguage, "Starter not found.")) = MsgBoxResult.Yes) Then
                     Dim client As New System.Net.WebClient
-                    client.DownloadFile("http://updates.example/update/dependencies.xml", IO.Path.Combine(path, "dependencies.xml"))
+                    client.DownloadFile(LocalSettings.updatelink & "dependencies.xml", IO.Path.Combine(path, "dependencies.xml"))
 
                     Dim dependenciesList As New List(Of DependencyInfo)
                     Dim reader2 As New IO.StreamReader(IO.Path.Combine(path, "dependencies.xml"))
@@ -396,14 +396,14 @@ Partial Public Class MainWindow
 
                     For i = 0 To dependenciesList.Count - 1
                         If (dependenciesList(i).FileName.ToLower = "qcstarter.exe") Then
-                            client.DownloadFile("http://updates.example/update/" & dependenciesList(i).AliasName, IO.Path.Combine(path, "starter2.exe"))
+                            client.DownloadFile(LocalSettings.updatelink & dependenciesList(i).AliasName, IO.Path.Combine(path, "starter2.exe"))
                             Process.Start(IO.Path.Combine(path, "starter2.exe"))
                             End
                         End If
                     Next
 
                     If (MsgBox(TranslateHelper.Translate(TranslationConstants.ERROR_DOWNLOADING_STARTER, selectedlanguage, "Error downloading starter."), MsgBoxStyle.OkCancel, TranslateHelper.Translate(TranslationConstants.DOWNLOAD_ERROR, selectedlanguage, "Download error.")) = MsgBoxResult.Ok) Then
-                        System.Diagnostics.Process.Start("http://updates.example/update/QCstarter.exe")
+                        System.Diagnostics.Process.Start(LocalSettings.updatelink & "QCstarter.exe")
                     End If
                 End If
             End If
