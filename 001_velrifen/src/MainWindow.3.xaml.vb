@@ -403,7 +403,7 @@ Partial Public Class MainWindow
         End If
         If IsNothing(pSubject) Then
             ' MAILSUBJECT is a format string whose {0} receives the questionnaire description.
-            pSubject = String.Format(DBLayer.ReadParameter("MAILSUBJECT"), qm.Description.ToString())
+            pSubject = String.Format(DBLayer.ReadParameter("MAILSUBJECT", "Questionnaire {0}"), qm.Description.ToString())
         End If
         If IsNothing(pBody) Then
             pBody = DBLayer.ReadParameter("MAILBODY")
@@ -438,7 +438,7 @@ Partial Public Class MainWindow
         mapiMail.AddRecipientTo(sendto)
         ' The default subject is built from the first attachment name, so filenames must hold at
         ' least one entry.
-        If IsNothing(pSubject) Then pSubject = String.Format(DBLayer.ReadParameter("MAILSUBJECT"), filenames(0))
+        If IsNothing(pSubject) Then pSubject = String.Format(DBLayer.ReadParameter("MAILSUBJECT", "Questionnaire {0}"), filenames(0))
         If IsNothing(pBody) Then pBody = DBLayer.ReadParameter("MAILBODY")
         Dim result As Integer = mapiMail.SendMailPopup(pSubject, pBody)
         If result > 1 Then

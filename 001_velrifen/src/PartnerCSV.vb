@@ -92,7 +92,7 @@ Public Class PartnerCSV
                 Dim Sline As String = ""
                 Line = Line.Replace(Convert.ToString(ControlChars.Cr), "")
                 Dim items() As String = Line.Split(separator)
-                If items.Length >= 1 Then
+                If Trim(Line) <> "" Then ' a blank line, such as the one after the last row, is no partner
                     For J As Integer = 0 To headerItems.Length - 1 ' go through the header array as it is the longest i guess
                         Dim value = Trim(headerItems(J))
                         If value <> "" And value <> ControlChars.Cr Then

@@ -718,8 +718,8 @@ Public Class SurveyReportModel
                                 If AQ.BehaviourType = QuestionType.MultiChoice Or AQ.BehaviourType = QuestionType.SingleChoice Then
                                     ' Selected options are stored as one string joined by "|". For
                                     ' example, "Red|Blue" marks the Red and Blue option rows and
-                                    ' leaves the others blank.
-                                    Dim AW() As String = AQ.AnswerText.Split("|"c)
+                                    ' leaves the others blank. An unanswered choice (Nothing) marks none.
+                                    Dim AW() As String = If(AQ.AnswerText Is Nothing, New String() {}, AQ.AnswerText.Split("|"c))
                                     For Each AOP As AnswerModel In AQ.Answers
                                         For Each Aw1 As String In AW
                                             If Aw1 = AOP.AnswerText Then

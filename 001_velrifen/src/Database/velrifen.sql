@@ -8,7 +8,7 @@ CREATE TABLE stbl_translation ([key] TEXT(255), isocode TEXT(10), ttext LONGTEXT
 ;
 CREATE TABLE stbl_qctypes (qc_type TEXT(50), active YESNO, survey_by_partner YESNO)
 ;
-CREATE TABLE stbl_qctypes_values (qc_type TEXT(50), isocode TEXT(10), parameter TEXT(255), pvalue LONGTEXT)
+CREATE TABLE stbl_qctypes_values (qc_type TEXT(50), isocode TEXT(10), parameter TEXT(255), pvalue LONGTEXT, CONSTRAINT pk_qctypes_values PRIMARY KEY (qc_type, isocode, parameter))
 ;
 CREATE TABLE tbl_questions (qID TEXT(50), qText LONGTEXT, qType TEXT(50), qFormat TEXT(50), qStatus TEXT(50))
 ;

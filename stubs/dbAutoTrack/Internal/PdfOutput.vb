@@ -253,7 +253,7 @@ Namespace dbAutoTrack.StandIn
                 End While
                 Return Encoding.UTF8.GetString(bytes.ToArray())
             End If
-            If text.StartsWith("(") Then Return Regex.Replace(text.Substring(1, text.Length - 2), "\\(.)", "$1")
+            If text.StartsWith("(") Then Return Regex.Replace(text.Substring(1, text.Length - 2), "\\(?:([0-7]{1,3})|(\r\n|[\s\S]))", AddressOf DecodeEscape)
             If text.StartsWith("<FEFF") Then
                 Dim bytes(text.Length \ 2 - 4) As Byte
                 For i As Integer = 0 To bytes.Length - 1
@@ -262,6 +262,21 @@ Namespace dbAutoTrack.StandIn
                 Return Encoding.BigEndianUnicode.GetString(bytes)
             End If
             Return text
+        End Function
+
+        ''' <summary>A literal string's escape as PDF defines it: \n \r \t \b \f, octal \ddd, and a
+        ''' backslash before an end of line that continues the line; any other character stands for itself.</summary>
+        Private Shared Function DecodeEscape(m As Match) As String
+            If m.Groups(1).Success Then Return ChrW(Convert.ToInt32(m.Groups(1).Value, 8) And &HFF)
+            Select Case m.Groups(2).Value
+                Case "n" : Return vbLf
+                Case "r" : Return vbCr
+                Case "t" : Return vbTab
+                Case "b" : Return vbBack
+                Case "f" : Return vbFormFeed
+                Case vbCr, vbLf, vbCrLf : Return ""
+            End Select
+            Return m.Groups(2).Value
         End Function
     End Class
 
