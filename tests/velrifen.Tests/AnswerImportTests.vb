@@ -53,17 +53,20 @@ Public Class AnswerImportTests
 
     <Fact>
     Public Sub ImportTakesTheAnswersAViewerAppendedWhenSavingTheForm()
-        Dim single_ = Guid.NewGuid, red = Guid.NewGuid, blue = Guid.NewGuid, comment = Guid.NewGuid
+        Dim single_ = Guid.NewGuid, red = Guid.NewGuid, blue = Guid.NewGuid, comment = Guid.NewGuid, poppler = Guid.NewGuid, pdfjs = Guid.NewGuid
         Dim path = WriteForm(Guid.NewGuid, {Sub(r As Row) r.Cells.AddFlatText("QQAName", "Ann"),
             Sub(r As Row) r.Cells.AddFlatText(comment.ToString & "|T1", "free text"),
+            Sub(r As Row) r.Cells.AddFlatText(poppler.ToString & "|T1", "poppler"), Sub(r As Row) r.Cells.AddFlatText(pdfjs.ToString & "|T1", "pdfjs"),
             Sub(r As Row) r.Cells.AddSingleChoice(single_.ToString, New Dictionary(Of String, Choice) From {{single_.ToString & "!" & red.ToString, New Choice("Red", False)}, {single_.ToString & "!" & blue.ToString, New Choice("Blue", True)}}, New List(Of Boolean) From {True, True})})
         ' The viewer appends the changed fields under their own numbers, a line break escaped in a
-        ' text value, and a new appearance stream whose length is an object of its own.
+        ' text value, UTF-16BE text as poppler (lower-case hex) and pdf.js (raw bytes in a literal)
+        ' write it, and a new appearance stream whose length is an object of its own.
         Dim latin1 = Text.Encoding.GetEncoding("ISO-8859-1")
         Dim pdf = latin1.GetString(IO.File.ReadAllBytes(path))
         Dim update As New Text.StringBuilder
-        For Each m As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(pdf, "\n([0-9]+ 0 obj\s*<<[^\n]*/T \((QQAName|" & single_.ToString & "|" & comment.ToString & "\|T1)\).*?endobj)", Text.RegularExpressions.RegexOptions.Singleline)
-            update.Append(m.Groups(1).Value.Replace("(Ann)", "(Ann Answer)").Replace("(free text)", "(first line\nsecond \(line\))").Replace(blue.ToString, red.ToString)).Append(vbLf)
+        For Each m As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(pdf, "\n([0-9]+ 0 obj\s*<<[^\n]*/T \((QQAName|" & single_.ToString & "|" & comment.ToString & "\|T1|" & poppler.ToString & "\|T1|" & pdfjs.ToString & "\|T1)\).*?endobj)", Text.RegularExpressions.RegexOptions.Singleline)
+            update.Append(m.Groups(1).Value.Replace("(Ann)", "(Ann Answer)").Replace("(free text)", "(first line\nsecond \(line\))").Replace("(poppler)", "<feff0042006f00620020004d00fc006c006c00650072>") _
+                .Replace("(pdfjs)", "(" & ChrW(&HFE) & ChrW(&HFF) & ChrW(0) & "Z" & ChrW(0) & "o" & ChrW(0) & "\353)").Replace(blue.ToString, red.ToString)).Append(vbLf)
         Next
         update.Append("900 0 obj << /Length 901 0 R >> stream" & vbCrLf & "q Q" & vbCrLf & "endstream endobj" & vbLf & "901 0 obj 3 endobj" & vbLf)
         update.Append("xref" & vbLf & "0 1" & vbLf & "0000000000 65535 f " & vbLf & pdf.Substring(pdf.LastIndexOf("trailer")))
@@ -73,6 +76,8 @@ Public Class AnswerImportTests
         Assert.Equal("Ann Answer", answers.QQAName)
         Assert.Equal({red}, answers.Answers(single_.ToString).Answers)
         Assert.Equal("first line" & vbLf & "second (line)", answers.Answers(comment.ToString & "|T1").Value)
+        Assert.Equal("Bob Müller", answers.Answers(poppler.ToString & "|T1").Value)
+        Assert.Equal("Zoë", answers.Answers(pdfjs.ToString & "|T1").Value)
     End Sub
 
     <Fact>

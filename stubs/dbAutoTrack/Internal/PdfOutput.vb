@@ -240,7 +240,8 @@ Namespace dbAutoTrack.StandIn
         End Function
 
         ''' <summary>
-        ''' A value as written by Name or TextString decoded to text (a name without its slash);
+        ''' A value as written by Name or TextString decoded to text (a name without its slash), and
+        ''' a text string with the byte order mark as UTF-16BE in a literal or in hex of either case;
         ''' anything else is returned as written.
         ''' </summary>
         Friend Shared Function DecodeValue(text As String) As String
@@ -253,8 +254,13 @@ Namespace dbAutoTrack.StandIn
                 End While
                 Return Encoding.UTF8.GetString(bytes.ToArray())
             End If
-            If text.StartsWith("(") Then Return Regex.Replace(text.Substring(1, text.Length - 2), "\\(?:([0-7]{1,3})|(\r\n|[\s\S]))", AddressOf DecodeEscape)
-            If text.StartsWith("<FEFF") Then
+            If text.StartsWith("(") Then
+                Dim literal As String = Regex.Replace(text.Substring(1, text.Length - 2), "\\(?:([0-7]{1,3})|(\r\n|[\s\S]))", AddressOf DecodeEscape)
+                ' A literal whose bytes start with the byte order mark holds UTF-16BE text.
+                If Not literal.StartsWith(ChrW(&HFE) & ChrW(&HFF), StringComparison.Ordinal) Then Return literal
+                Return Encoding.BigEndianUnicode.GetString(Latin1Bytes(literal), 2, literal.Length - 2)
+            End If
+            If text.StartsWith("<FEFF", StringComparison.OrdinalIgnoreCase) Then
                 Dim bytes(text.Length \ 2 - 4) As Byte
                 For i As Integer = 0 To bytes.Length - 1
                     bytes(i) = Convert.ToByte(text.Substring(5 + i * 2, 2), 16)
