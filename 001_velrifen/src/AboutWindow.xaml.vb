@@ -162,9 +162,9 @@ Partial Public Class AboutWindow
                 Dim param, pval As String
                 While Not rs.EOF
                     param = ""
-                    If Not IsNothing(rs.Fields("parameter").Value) Then param = rs.Fields("parameter").Value
+                    If Not IsNothing(rs.Fields("parameter").Value) AndAlso Not IsDBNull(rs.Fields("parameter").Value) Then param = rs.Fields("parameter").Value
                     pval = ""
-                    If Not IsNothing(rs.Fields("pvalue").Value) Then pval = rs.Fields("pvalue").Value
+                    If Not IsNothing(rs.Fields("pvalue").Value) AndAlso Not IsDBNull(rs.Fields("pvalue").Value) Then pval = rs.Fields("pvalue").Value
                     txt &= " " & param & "=" & pval & vbNewLine
                     rs.MoveNext()
                 End While
@@ -175,13 +175,13 @@ Partial Public Class AboutWindow
                 Dim param1, param2, param3, param4 As String
                 While Not rs.EOF
                     param1 = ""
-                    If Not IsNothing(rs.Fields("qc_type").Value) Then param1 = rs.Fields("qc_type").Value
+                    If Not IsNothing(rs.Fields("qc_type").Value) AndAlso Not IsDBNull(rs.Fields("qc_type").Value) Then param1 = rs.Fields("qc_type").Value
                     param2 = ""
-                    If Not IsNothing(rs.Fields("isocode").Value) Then param2 = rs.Fields("isocode").Value
+                    If Not IsNothing(rs.Fields("isocode").Value) AndAlso Not IsDBNull(rs.Fields("isocode").Value) Then param2 = rs.Fields("isocode").Value
                     param3 = ""
-                    If Not IsNothing(rs.Fields("parameter").Value) Then param3 = rs.Fields("parameter").Value
+                    If Not IsNothing(rs.Fields("parameter").Value) AndAlso Not IsDBNull(rs.Fields("parameter").Value) Then param3 = rs.Fields("parameter").Value
                     param4 = ""
-                    If Not IsNothing(rs.Fields("pvalue").Value) Then param4 = rs.Fields("pvalue").Value
+                    If Not IsNothing(rs.Fields("pvalue").Value) AndAlso Not IsDBNull(rs.Fields("pvalue").Value) Then param4 = rs.Fields("pvalue").Value
                     txt &= " " & param1 & "/" & param2 & "/" & param3 & "=" & param4 & vbNewLine
                     rs.MoveNext()
                 End While
@@ -196,11 +196,11 @@ Partial Public Class AboutWindow
                     max = max + 1
 
                     Dim param6 As String = ""
-                    If Not IsNothing(rs.Fields("sdate").Value) Then param6 = rs.Fields("sdate").Value
+                    If Not IsNothing(rs.Fields("sdate").Value) AndAlso Not IsDBNull(rs.Fields("sdate").Value) Then param6 = rs.Fields("sdate").Value
                     Dim param7 As String = ""
-                    If Not IsNothing(rs.Fields("stext").Value) Then param7 = rs.Fields("stext").Value
+                    If Not IsNothing(rs.Fields("stext").Value) AndAlso Not IsDBNull(rs.Fields("stext").Value) Then param7 = rs.Fields("stext").Value
                     Dim param8 As String = ""
-                    If Not IsNothing(rs.Fields("styp").Value) Then param8 = rs.Fields("styp").Value
+                    If Not IsNothing(rs.Fields("styp").Value) AndAlso Not IsDBNull(rs.Fields("styp").Value) Then param8 = rs.Fields("styp").Value
 
                     Dim param9 As String = ""
                     Dim param10 As String = ""

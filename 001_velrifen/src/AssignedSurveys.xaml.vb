@@ -154,7 +154,7 @@ Public Class AssignedSurveys
 
     ''' <summary>
     ''' A container exists only for a realized row. UpdateLayout and ScrollIntoView force generation
-    ''' before the second lookup. Items(0) requires the grid to have at least one item.
+    ''' before the second lookup. Items(index) requires index to be within the grid's items.
     ''' </summary>
     Public Function GetRow(ByVal index As Integer) As DataGridRow
 
@@ -163,10 +163,10 @@ Public Class AssignedSurveys
 
         If (row Is Nothing) Then
             datagrid.UpdateLayout()
-            ' Bring the first row into view.
-            datagrid.ScrollIntoView(datagrid.Items(0))
+            ' Bring the row into view.
+            datagrid.ScrollIntoView(datagrid.Items(index))
             ' Try to load the row again.
-            row = CType(datagrid.ItemContainerGenerator.ContainerFromIndex(0), DataGridRow)
+            row = CType(datagrid.ItemContainerGenerator.ContainerFromIndex(index), DataGridRow)
         End If
         Return row
 
@@ -541,7 +541,7 @@ Public Class AssignedSurveys
         ps.PartnerName = Me.Partner.PartnerName
         ps.ShowDialog()
 
-        If ps.SelectedSID IsNot Nothing Or Not ps.SelectedSID = "" Then
+        If ps.SelectedSID IsNot Nothing AndAlso Not ps.SelectedSID = "" Then
 
 
             Dim pm As New PartnersSurveyModel
@@ -613,6 +613,7 @@ Public Class AssignedSurveys
                             ' "<Description>_<PartnerName>.pdf" after cleaning.
                             Dim FileName As String = System.IO.Path.GetTempPath() & cleanFileName(model.Description & "_" & Partner.PartnerName & ".pdf")
                             m_CreatePDF(model, FileName, selectedlanguage, companylogo, model.Description, "", PartnersSurveyModel.language)
+                            companylogo.Dispose()
 
                             If FsendEmailByOutlook(m_Partner.Partner.PartnerEmail, FileName, model, Nothing, Nothing) Then
 
@@ -657,6 +658,7 @@ Public Class AssignedSurveys
 
                             Dim FileName As String = System.IO.Path.GetTempPath() & cleanFileName(model.Description & "_" & Partner.PartnerName & ".pdf")
                             m_CreatePDF(model, FileName, selectedlanguage, companylogo, model.Description, "", PartnersSurveyModel.language)
+                            companylogo.Dispose()
                             email = m_Partner.Partner.PartnerEmail
                             files.Add(FileName)
                             ids.Add(m_Partner.QQGUID)

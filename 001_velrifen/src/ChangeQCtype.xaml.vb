@@ -73,6 +73,7 @@ Partial Public Class ChangeQCtype
     End Sub
 
     Private Sub btn2_change_Click(sender As Object, e As RoutedEventArgs) Handles btn2_change.Click
+        If cb_list.SelectedItem Is Nothing Then Return
         _selectedQCtype = cb_list.SelectedItem.ToString()
         _QM.QCTYPE = _selectedQCtype
         Me.Close()

@@ -54,6 +54,7 @@ Partial Public Class CreateSurvey
     Private Sub btn_insert_Click(sender As Object, e As RoutedEventArgs) Handles btn_insert.Click
         Dim selectedQL As New QuestionnaireModel
         selectedQL = cb_questionlist.SelectedItem
+        If selectedQL Is Nothing Then Return
         _selectedQM = selectedQL.QQGUID
         ' The GUID is stored in its default hyphenated 36-character string form.
         _newSurvey.SurveySQLId = _selectedQM.ToString

@@ -48,7 +48,8 @@ Public Class Parameters
         WindowState = WindowState.Normal
         Left = rLeft
         Top = rTop
-        RenderSize = New Size(rWidth, rHeight)
+        Width = rWidth
+        Height = rHeight
         Button2.Visibility = Windows.Visibility.Collapsed
         Button4.Visibility = Windows.Visibility.Visible
     End Sub

@@ -161,13 +161,14 @@ Partial Public Class PartnerSurvey
             ' Only a chosen status earlier in the list is written back to the survey. For example,
             ' with the list CREATED, ACTIVE, CLOSED, a survey at ACTIVE (1) and a chosen CREATED
             ' (0), the survey is saved as CREATED.
-            If s_idx > t_idx Then
+            If bt AndAlso s_idx > t_idx Then
                 s.SurveyStatus = _status
                 SurveyDBDataParser.SurveyToDB(s)
             End If
 
         Catch ex As Exception
             'probably no READED selected or no Survey selected
+            MainWindow.QCMsgBox(ex, True)
             Me._selectedSID = ""
             Me._comment = ""
             Me._status = ""

@@ -117,11 +117,10 @@ Public Class Partners
 
 
 
-        Dim x = e.GetPosition(datagrid)
-        Dim pos As Integer = CInt(((x.Y - e.GetPosition(datagrid).Y Mod 30) - 30) / 30) '30 header height- 30 for first row
+        Dim row = TryCast(ItemsControl.ContainerFromElement(datagrid, TryCast(e.OriginalSource, DependencyObject)), Microsoft.Windows.Controls.DataGridRow)
 
 
-        Me.datagrid.SelectedItem = datagrid.Items(pos)
+        Me.datagrid.SelectedItem = If(row Is Nothing, Nothing, row.Item)
 
 
         Try
@@ -366,6 +365,7 @@ Public Class Partners
             SetGridDatasource()
 
         Catch ex As Exception
+            MainWindow.QCMsgBox(ex, True)
         End Try
     End Sub
 

@@ -98,12 +98,10 @@ Public Class QUESTIONNAIRE_details
     End Sub
 
     Private Sub datagrid_MouseDoubleClick(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles datagrid.MouseDoubleClick
-        Dim Pos As Point
-        Dim cur_row As Integer
+        Dim cur_row As Microsoft.Windows.Controls.DataGridRow
 
-        Pos = e.GetPosition(datagrid)
-        cur_row = (Pos.Y - e.GetPosition(datagrid).Y Mod 30 - 30) / 30
-        datagrid.SelectedItem = datagrid.Items(cur_row)
+        cur_row = TryCast(ItemsControl.ContainerFromElement(datagrid, TryCast(e.OriginalSource, DependencyObject)), Microsoft.Windows.Controls.DataGridRow)
+        datagrid.SelectedItem = If(cur_row Is Nothing, Nothing, cur_row.Item)
         Try
             If datagrid.SelectedItem Is Nothing Then
                 ' sometimes we click on the column

@@ -51,6 +51,10 @@ Partial Public Class QuestionnaireDetails
     End Sub
 
     Private Sub Window_Loaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Me.Loaded
+        rLeft = Me.Left
+        rTop = Me.Top
+        rWidth = Me.ActualWidth
+        rHeight = Me.ActualHeight
 
         ' Without a connection string or with DB management off, the grid is never filled.
         If connectionstr = "" Or enableDB = False Then
@@ -95,7 +99,8 @@ Partial Public Class QuestionnaireDetails
         Me.WindowState = Windows.WindowState.Normal
         Me.Left = rLeft
         Me.Top = rTop
-        Me.RenderSize = New Size(rWidth, rHeight)
+        Me.Width = rWidth
+        Me.Height = rHeight
 
         Button2.Visibility = Visibility.Hidden
 
@@ -156,6 +161,7 @@ Partial Public Class QuestionnaireDetails
             ' Reloads whether or not the user agreed, so the grid always reflects the current
             ' mode.
             reload()
+            If answer <> MsgBoxResult.Yes Then Exit Sub
         ElseIf q.QActionKey = "RECOVER" Then
             Me.QM.QuestionnaireModeString = "QQ"
             reload()

@@ -71,6 +71,7 @@ Public Class SelectQuestionnaireLanguageForm
     End Sub
 
     Private Sub ListView1_SelectionChanged(sender As Object, e As Controls.SelectionChangedEventArgs) Handles ListView1.SelectionChanged
+        If ListView1.SelectedItem Is Nothing Then Return
         Canvas1.Background = MainWindow.GetLanguageFlag(ListView1.SelectedItem.ToString)
     End Sub
 

@@ -62,6 +62,7 @@ Partial Public Class insertQuestionList
     Private Sub btn_insert_Click(sender As Object, e As RoutedEventArgs) Handles btn_insert.Click
         Dim selectedQL As New QuestionnaireModel
         selectedQL = cb_questionlist.SelectedItem
+        If selectedQL Is Nothing Then Return
         ' The caller reads this choice through SelectedQM once the window has closed.
         _selectedQM = selectedQL.QQGUID
         Me.Close()
