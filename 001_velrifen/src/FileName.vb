@@ -84,6 +84,9 @@ Public Class FileName
         End If
 
     End Function
+    Public Overrides Function GetHashCode() As Integer
+        Return If(_fileName, "").GetHashCode()
+    End Function
     Property QQDate As String
         Get
             Return CType(_date, String)

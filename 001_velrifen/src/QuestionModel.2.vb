@@ -49,16 +49,16 @@ Public Class QuestionModel
     End Sub
     ''' <summary>
     ''' Only the text and type are taken from the loaded question, and QuestionInternalId stays
-    ''' Nothing. If loading throws, Answers stays Nothing as well.
+    ''' Nothing. If loading throws, Answers is still an empty collection.
     ''' </summary>
     Public Sub New(themeGUID As String, lang As String)
 
+        Me.Answers = New ObservableCollection(Of AnswerModel)()
+        AddHandler Me.Answers.CollectionChanged, AddressOf Answers_CollectionChanged
         Try
             Dim q As QuestionModel = QuestionnaireDBDataParser.DBToQuestion(themeGUID, lang)
             _questionText = q.QuestionText
             _behaviourType = q.BehaviourType
-            Me.Answers = New ObservableCollection(Of AnswerModel)()
-            AddHandler Me.Answers.CollectionChanged, AddressOf Answers_CollectionChanged
         Catch ex As Exception
             MainWindow.QCMsgBox(ex, True)
         End Try

@@ -259,15 +259,15 @@ Public Class SurveyDetails
     End Sub
 
     ''' <summary>
-    ''' When the requested row has no container, the layout is forced and the container of row 0 is
-    ''' returned instead. This throws on an empty grid.
+    ''' When the requested row has no container, the layout is forced and the row is scrolled into
+    ''' view before the second lookup. This throws when index is outside the grid's items.
     ''' </summary>
     Public Function GetRow(ByVal index As Integer) As DataGridRow
         Dim row As DataGridRow = DirectCast((datagrid.ItemContainerGenerator.ContainerFromIndex(index)), DataGridRow)
         If row Is Nothing Then
             datagrid.UpdateLayout()
-            datagrid.ScrollIntoView(datagrid.Items(0))
-            row = DirectCast((datagrid.ItemContainerGenerator.ContainerFromIndex(0)), DataGridRow)
+            datagrid.ScrollIntoView(datagrid.Items(index))
+            row = DirectCast((datagrid.ItemContainerGenerator.ContainerFromIndex(index)), DataGridRow)
         End If
         Return row
     End Function

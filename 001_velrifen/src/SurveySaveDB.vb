@@ -126,5 +126,8 @@ Public Class DependencyInfo
         Return True
 
     End Function
+    Public Overrides Function GetHashCode() As Integer
+        Return If(Me.FileName, "").GetHashCode() Xor If(Me.Version, "").GetHashCode() Xor If(Me.AliasName, "").GetHashCode()
+    End Function
 
 End Class

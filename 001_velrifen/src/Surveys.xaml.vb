@@ -52,7 +52,7 @@ Public Class Surveys
     Private Sub Surveys_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         ' Once the Save button has been used, closing never prompts again, even after later edits.
         If showSaveChanges = True Then
-            If Not CheckDataContextItems(surveys2) Then
+            If Me.DataContext IsNot Nothing AndAlso Not CheckDataContextItems(surveys2) Then
                 ' Only a Cancel result keeps the window open; No closes without saving.
                 Select Case MainWindow.QCMsgBoxQ("Do you want to save the changes?", "Save changes?", MainWindow.DisplayTypes.DisplayYesNo)
                     Case MsgBoxResult.Yes
@@ -569,7 +569,7 @@ Public Class Surveys
             ListPartnersList.SurveyText = selected.SurveyText
             ListPartnersList.ShowDialog()
 
-            If Not (ListPartnersList.SelectedPID Is Nothing) Or Not ListPartnersList.SelectedPID = "" Then
+            If Not (ListPartnersList.SelectedPID Is Nothing) AndAlso Not ListPartnersList.SelectedPID = "" Then
 
 
                 Dim q As New PartnersSurveyModel

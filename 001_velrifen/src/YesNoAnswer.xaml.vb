@@ -27,6 +27,9 @@ Public Class YesNoAnswer
     ''' </summary>
     ''' 
     Private Sub mainStackPanel_DataContextChanged(sender As Object, e As DependencyPropertyChangedEventArgs) Handles mainStackPanel.DataContextChanged
+        If TypeOf e.OldValue Is QuestionModel Then
+            RemoveHandler DirectCast(e.OldValue, QuestionModel).PropertyChanged, AddressOf qm_PropertyChanged
+        End If
         If TypeOf e.NewValue Is QuestionModel Then
             Dim qm As QuestionModel = DirectCast(e.NewValue, QuestionModel)
             If Not qm Is Nothing Then
@@ -219,7 +222,7 @@ Public Class YesNoAnswer
         Dim qm As QuestionModel = DirectCast(DirectCast(sender, DatePicker).Tag, QuestionModel)
         ' CStr formats the date with the current culture, and the picker reads it back through
         ' Text when the question is shown again, so both must use the same culture.
-        qm.AnswerText = CStr(DirectCast(sender, DatePicker).SelectedDate)
+        qm.AnswerText = If(DirectCast(sender, DatePicker).SelectedDate.HasValue, CStr(DirectCast(sender, DatePicker).SelectedDate), "")
 
         textChangedEventEnabled = True
 
@@ -286,11 +289,11 @@ Public Class YesNoAnswer
         'Falls wir Archivmodus sind, keine Nachfrage
         If qnm.QuestionnaireMode = QuestionnaireModel.ModeTypes.ArchiveMode Then
             saveButton.Visibility = Visibility.Collapsed
-            ' The flag is set again only in answer mode; in archive mode, or any other grid mode,
-            ' it stays cleared and later model changes no longer rebuild this control.
-            textChangedEventEnabled = False
+            textChangedEventEnabled = True
         ElseIf m.GetGridMode = MainWindow.GridMode.AnswerMode Then
             saveButton.Visibility = IIf(QuestionModel.answerChanged, Visibility.Visible, Visibility.Collapsed)
+            textChangedEventEnabled = True
+        Else
             textChangedEventEnabled = True
         End If
 

@@ -86,11 +86,15 @@ Public Class advancedConfigForm
         ' ShowDialog returns a nullable Boolean; both False and Nothing skip this block, so
         ' cancelling keeps the old logo.
         If dlg.ShowDialog() = True Then
-            Dim myimage As New System.Windows.Media.ImageBrush()
-            myimage.ImageSource = New System.Windows.Media.Imaging.BitmapImage(New Uri(dlg.FileName))
-            CanvasCompanyLogo.Background = myimage
-            ' OK saves this text, not the preview image.
-            TextBoxCompanyLogo.Text = dlg.FileName
+            Try
+                Dim myimage As New System.Windows.Media.ImageBrush()
+                myimage.ImageSource = New System.Windows.Media.Imaging.BitmapImage(New Uri(dlg.FileName))
+                CanvasCompanyLogo.Background = myimage
+                ' OK saves this text, not the preview image.
+                TextBoxCompanyLogo.Text = dlg.FileName
+            Catch ex As Exception
+                MainWindow.QCMsgBox(ex.Message, MainWindow.LogTypes.LogTypWarning)
+            End Try
         End If
 
     End Sub

@@ -116,6 +116,7 @@ Namespace ViewModels
                 ' A Nothing recordset yields an empty list, not Nothing.
                 If Not rs Is Nothing Then
                     While (Not rs.EOF)
+                        str = ""
                         If rs.Fields("answstatus").Value IsNot DBNull.Value Then
                             str = rs.Fields("answstatus").Value.ToString()
                         End If
