@@ -73,8 +73,11 @@ Partial Public Class Application
             Dim dependencies As List(Of DependencyInfo) = New List(Of DependencyInfo)
             reader = New StreamReader(dependencylocation)
             serializer = New XmlSerializer(dependencies.GetType())
-            dependencies = serializer.Deserialize(reader)
-            reader.Close()
+            Try
+                dependencies = serializer.Deserialize(reader)
+            Finally
+                reader.Close()
+            End Try
             'the properly indexable generic list
             Dim allDependencies As List(Of DependencyInfo) = dependencies.ToArray.ToList
 

@@ -55,12 +55,12 @@ Partial Public Class MainWindow
         If QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.EditMode And isMyDesignModeis Then
             QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.AnswerMode
             SetGridMode2(GridMode.AnswerMode, False)
-            helpFlag = "#edit"
+            helpFlag = "#answer"
         End If
         If QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.AnswerMode And Not isMyDesignModeis Then
             QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.EditMode
             SetGridMode2(GridMode.EditMode, False)
-            helpFlag = "#answer"
+            helpFlag = "#edit"
         End If
 
         Try
@@ -213,6 +213,7 @@ Partial Public Class MainWindow
 
                     SetQuestionnaireLanguage(comboBoxLanguage, True)
                 Else
+                    comboBoxLanguage = QMLanguage.ToUpper()
                     SetQuestionnaireLanguage(QMLanguage, True)
                 End If
             End If

@@ -536,7 +536,7 @@ Partial Public Class MainWindow
                 End If
 
             End If
-            If silent = False Then
+            If silent = False AndAlso Not IsNothing(qm) Then
                 QCMsgBox(
                 TranslateHelper.Translate(TranslationConstants.TXT_SAVED) + qm.Description)
             End If
@@ -705,6 +705,8 @@ Partial Public Class MainWindow
                      ex.Message + vbCr & Nz(ex.InnerException, ""), LogTypes.LogTypeError)
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             Return False
+        Finally
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         End Try
     End Function
 

@@ -326,6 +326,7 @@ Partial Public Class MainWindow
             Dim selectedAnswer = DirectCast(ctxMenu.DataContext, AnswerModel)
             Dim uppQuestion As QuestionModel = DirectCast(Me.datagrid.SelectedItem, QuestionModel)
             Dim i As Integer = uppQuestion.Answers.IndexOf(selectedAnswer)
+            If i < 0 Then Exit Sub
             ' With the answer at index 2, the new answer goes to index 2 and the clicked one moves
             ' to 3.
             uppQuestion.Answers.Insert(i, New AnswerModel)
@@ -622,13 +623,13 @@ Partial Public Class MainWindow
 
         Dim currentModel As QuestionnaireModel = CType(Me.DataContext, QuestionnaireModel)
         ' For a description D, the file is MyDocuments\Velrifen\$autosave + normalize(D) + .qq. It
-        ' is deleted on every close, whatever the user answers below.
+        ' is deleted on every close unless the user cancels below.
         Dim selectedAutoSaveName As String = IO.Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "Velrifen", "$autosave" & normalize(currentModel.Description) & ".qq")
-        DeleteFile(selectedAutoSaveName, "QUIT QC")
         If _hasChanged And currentModel.QuestionnaireMode <> ModeTypes.ArchiveMode Then
             Dim question As String = TranslateHelper.Translate(TranslationConstants.TXT_QUES_SAVE_MSG, selectedlanguage, "Do you want to save changes in current document ?")
             Dim title As String = TranslateHelper.Translate(TranslationConstants.TXT_QUES_SAVE_TITLE, selectedlanguage, "Save changes")
             Dim sb As MsgBoxResult = QCMsgBoxQ(question, title, DisplayTypes.DisplayYesNo)
+            If sb <> MsgBoxResult.Cancel Then DeleteFile(selectedAutoSaveName, "QUIT QC")
             If sb = MsgBoxResult.Yes Then
 
                 If LocalSettings.enableDB = False Then
@@ -658,9 +659,11 @@ Partial Public Class MainWindow
                 e.Cancel = True
 
             End If
-            ' The answer-changed flag is reset after Yes or No. After Cancel it is reset too,
-            ' although the window stays open.
-            QuestionModel.answerChanged = False
+            ' The answer-changed flag is reset after Yes or No. After Cancel it is kept, because
+            ' the window stays open.
+            If sb <> MsgBoxResult.Cancel Then QuestionModel.answerChanged = False
+        Else
+            DeleteFile(selectedAutoSaveName, "QUIT QC")
         End If
 
 

@@ -141,7 +141,7 @@ Partial Public Class MainWindow
                                         txt.TextWrapping = TextWrapping.Wrap
                                         ' The typed key replaces the whole cell text, and the
                                         ' caret moves to the end so further typing appends to it.
-                                        txt.Text = keychar
+                                        txt.Text = If(keychar.Value = ControlChars.NullChar, "", keychar.ToString)
                                         txt.CaretIndex = txt.Text.Length
                                         txt.Focus() ' Bug Fix für Zile 2's bug: Text can not be edited.
 
@@ -151,7 +151,7 @@ Partial Public Class MainWindow
                                         If TypeOf (sp.Children(0)) Is TextBox Then
                                             Dim ch0 As TextBox = DirectCast(sp.Children(0), TextBox)
                                             ch0.TextWrapping = TextWrapping.Wrap
-                                            ch0.Text = keychar
+                                            ch0.Text = If(keychar.Value = ControlChars.NullChar, "", keychar.ToString)
                                             ch0.CaretIndex = ch0.Text.Length
                                             ch0.Focus() ' Bug Fix für Zile 2's bug: Text can not be edited.
 
@@ -330,7 +330,8 @@ Partial Public Class MainWindow
                 For index = 0 To lqm.Questions.Count - 1
                     If (lqm.Questions(index).QuestionInternalId IsNot Nothing)
                         If Not exist.Contains(lqm.Questions(index).QuestionInternalId) Then
-                            exdataContext.Questions.Insert(selectedindex + index + 1, lqm.Questions(index))
+                            selectedindex += 1
+                            exdataContext.Questions.Insert(selectedindex, lqm.Questions(index))
                             ' Recording the id as well keeps a question that appears twice in the
                             ' template from being inserted twice. Questions without an id are
                             ' never inserted.

@@ -325,7 +325,7 @@ Partial Public Class MainWindow
         End If
         Dim executableKey As String = extension.Substring(1, extension.Length - 1)
         My.Computer.Registry.ClassesRoot.CreateSubKey(extension).SetValue("", executableKey, RegistryValueKind.String)
-        My.Computer.Registry.ClassesRoot.CreateSubKey(executableKey & "\shell\open\command").SetValue("", exePath & " ""%l"" ", RegistryValueKind.String)
+        My.Computer.Registry.ClassesRoot.CreateSubKey(executableKey & "\shell\open\command").SetValue("", """" & exePath & """ ""%l"" ", RegistryValueKind.String)
     End Sub
 
     Private Sub mbActivation_Click(sender As Object, e As RoutedEventArgs)

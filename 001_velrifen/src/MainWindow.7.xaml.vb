@@ -288,23 +288,22 @@ Partial Public Class MainWindow
         ' Only the first embedded file is imported, into the database when it is enabled,
         ' otherwise through QuestionnaireSave. With no embedded file this step is skipped, but
         ' answer import below is still attempted.
-        Dim embfiles As List(Of EmbeddedFile) = ReadEmbeddedFiles(filename)
-
-        If embfiles.Count > 0 Then
-            If LocalSettings.enableDB Then    ' Mode 4
-                Dim tmp As QuestionnaireModel = QuestionnaireSave.LoadQuestionnair(embfiles.Item(0).FileStream, True)
-                QuestionnaireSaveDB.SaveQuestionnair(tmp)
-                tmp.Cleanup()
-            Else    ' Mode 2
-                Dim dir As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.MyDocuments) & "\Velrifen\"
-                If Not System.IO.Directory.Exists(dir) Then System.IO.Directory.CreateDirectory(dir)
-                Dim tmp As QuestionnaireModel = QuestionnaireSave.LoadQuestionnair(embfiles.Item(0).FileStream, True)
-                QuestionnaireSave.SaveQuestionnair(True, tmp, dir & IO.Path.GetFileNameWithoutExtension(filename) & ".qq", selectedlanguage, False)
-                tmp.Cleanup()
-            End If
-        End If
-
         Try
+            Dim embfiles As List(Of EmbeddedFile) = ReadEmbeddedFiles(filename)
+
+            If embfiles.Count > 0 Then
+                If LocalSettings.enableDB Then    ' Mode 4
+                    Dim tmp As QuestionnaireModel = QuestionnaireSave.LoadQuestionnair(embfiles.Item(0).FileStream, True)
+                    QuestionnaireSaveDB.SaveQuestionnair(tmp)
+                    tmp.Cleanup()
+                Else    ' Mode 2
+                    Dim dir As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.MyDocuments) & "\Velrifen\"
+                    If Not System.IO.Directory.Exists(dir) Then System.IO.Directory.CreateDirectory(dir)
+                    Dim tmp As QuestionnaireModel = QuestionnaireSave.LoadQuestionnair(embfiles.Item(0).FileStream, True)
+                    QuestionnaireSave.SaveQuestionnair(True, tmp, dir & IO.Path.GetFileNameWithoutExtension(filename) & ".qq", selectedlanguage, False)
+                    tmp.Cleanup()
+                End If
+            End If
 
             If LocalSettings.enableDB Then
 
@@ -482,6 +481,7 @@ Partial Public Class MainWindow
             End If
 
         Catch ex As System.Exception
+            QCMsgBox(ex.Message, LogTypes.LogTypeError)
         End Try
 
     End Sub

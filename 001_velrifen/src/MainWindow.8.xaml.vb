@@ -229,7 +229,7 @@ Partial Public Class MainWindow
             If laststatus <> "" Then
                 ComboboxSurveyProgress.Text = laststatus
             Else
-                ComboboxSurveyProgress.Text = laststatus
+                ComboboxSurveyProgress.Text = Nz(slstatus, "")
             End If
         Else
             ComboboxSurveyProgress.Visibility = Visibility.Collapsed
@@ -532,7 +532,7 @@ Partial Public Class MainWindow
             Dim rs As Recordset = DBLayer.execute_Query("SELECT tbl_langlist.isocode, tbl_langlist.active_data " + _
                                                             "FROM(tbl_langlist) " + _
                                                             "WHERE (((tbl_langlist.active_data)=True));")
-            If Not IsNothing(rs) Then
+            If Not IsNothing(rs) AndAlso Not rs.EOF Then
                 rs.MoveFirst()
                 While Not rs.EOF
                     Dim ln As String = CStr(rs.Fields("isocode").Value)

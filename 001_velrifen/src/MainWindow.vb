@@ -52,7 +52,7 @@ Partial Public Class MainWindow
             ' RecordCount matching the rows returned.
             For i As Integer = 0 To rQuestion.RecordCount - 1 ' load all questions
                 Dim Question As QuestionModel = New QuestionModel
-                Dim QuestionFormat As String = ""
+                Dim QuestionFormat As String = Nz(rQuestion.Fields.Item("qFormat").Value, "")
                 ' A qID that is not a valid GUID makes Guid.Parse throw, which ends the whole
                 ' export in the Catch below without writing a file.
                 Question.QuestionInternalId = Guid.Parse(rQuestion.Fields.Item("qID").Value)
@@ -202,13 +202,13 @@ Partial Public Class MainWindow
                 For i As Integer = 0 To changeQuestion.Count - 1
                     ChangeResults = ChangeResults & CStr(changeQuestion(i).SaveQuestionDB)
                 Next
-            End If
-            ' The message depends on whether the joined SaveQuestionDB results are empty.
-            ' Declining also leaves them empty, so the first message is shown then.
-            If ChangeResults = "" Then
-                QCMsgBox("Template questions were imported.")
-            Else
-                QCMsgBox("The database was successfully updated.")
+                ' The message depends on whether the joined SaveQuestionDB results are empty.
+                ' Declining shows neither message.
+                If ChangeResults = "" Then
+                    QCMsgBox("Template questions were imported.")
+                Else
+                    QCMsgBox("The database was successfully updated.")
+                End If
             End If
         Else
             QCMsgBox("All template questions are up to date.")

@@ -398,7 +398,7 @@ Partial Public Class MainWindow
                 If cell Is Nothing Then
                     ' A virtualised cell has no container until it is scrolled into view. The
                     ' second lookup can still return Nothing.
-                    datagrid.ScrollIntoView(rowContainer, datagrid.Columns(column))
+                    datagrid.ScrollIntoView(rowContainer.Item, datagrid.Columns(column))
                     cell = DirectCast(presenter.ItemContainerGenerator.ContainerFromIndex(column), Microsoft.Windows.Controls.DataGridCell)
                     res = cell
                     Return res
