@@ -65,18 +65,23 @@ Partial Public Class Application
             If File.Exists(dependencylocation) Then
                 File.Delete(dependencylocation)
             End If
-            WebClient.DownloadFile(LocalSettings.updatelink & "dependencies.xml", dependencylocation)
-
-            'read the file
             Dim reader As StreamReader
             Dim serializer As XmlSerializer
             Dim dependencies As List(Of DependencyInfo) = New List(Of DependencyInfo)
-            reader = New StreamReader(dependencylocation)
-            serializer = New XmlSerializer(dependencies.GetType())
             Try
-                dependencies = serializer.Deserialize(reader)
-            Finally
-                reader.Close()
+                WebClient.DownloadFile(LocalSettings.updatelink & "dependencies.xml", dependencylocation)
+
+                'read the file
+                reader = New StreamReader(dependencylocation)
+                serializer = New XmlSerializer(dependencies.GetType())
+                Try
+                    dependencies = serializer.Deserialize(reader)
+                Finally
+                    reader.Close()
+                End Try
+            Catch ex As Exception
+                ' Without the list nothing needs updating, and the start goes on.
+                MsgBox(TranslateHelper.Translate(TranslationConstants.UPDATE_FAILED, language, "Update failed."))
             End Try
             'the properly indexable generic list
             Dim allDependencies As List(Of DependencyInfo) = dependencies.ToArray.ToList
@@ -154,8 +159,11 @@ Partial Public Class Application
                                 Dim updserializer As XmlSerializer
                                 Dim updatedependencies As List(Of DependencyInfo) = New List(Of DependencyInfo)
                                 updreader = New StreamReader(Path.Combine(dirpath, "dependencies.xml"))
-                                updatedependencies = serializer.Deserialize(updreader)
-                                updreader.Close()
+                                Try
+                                    updatedependencies = serializer.Deserialize(updreader)
+                                Finally
+                                    updreader.Close()
+                                End Try
                                 For idx = 0 To updatedependencies.Count - 1
                                     If updatedependencies.Item(idx).FileName.ToLower = "qcstarter.exe" Then
                                         WebClient.DownloadFile(LocalSettings.updatelink & updatedependencies.Item(idx).AliasName, Path.Combine(dirpath, "starter2.exe"))

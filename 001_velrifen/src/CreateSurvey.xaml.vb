@@ -96,6 +96,7 @@ Partial Public Class CreateSurvey
                     qlhReader.MoveNext()
                 End Try
             End While
+            qlhReader.Close()
 
         End If
 

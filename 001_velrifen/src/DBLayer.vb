@@ -154,6 +154,7 @@ Public Class DBLayer
             rs.LockType = ADODB.LockTypeEnum.adLockBatchOptimistic
             rs.Open(query, cn)
             count = rs.RecordCount()
+            rs.Close()
 
         Catch ex As Exception
             MainWindow.QCMsgBox(ex.Message, MainWindow.LogTypes.LogTypeError)

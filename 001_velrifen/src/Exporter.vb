@@ -265,12 +265,12 @@ Public Class Exporter
     End Function
 
     ''' <summary>
-    ''' Escapes single quotes, CR and LF for a single-quoted JavaScript literal; Nothing becomes an
-    ''' empty string.
+    ''' Escapes backslashes, single quotes, CR and LF for a single-quoted JavaScript literal;
+    ''' Nothing becomes an empty string.
     ''' </summary>
     Private Shared Function EscapeJavaScriptText(pValue As String) As String
         If pValue Is Nothing Then Return ""
-        Return pValue.Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n")
+        Return pValue.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n")
     End Function
 
     ''' <summary>
@@ -507,8 +507,8 @@ Public Class Exporter
             usedHeight += RowHeight
 
             ' The row that overflowed is taken out again and position is left on it, so that
-            ' question opens the next page.
-            If (usedHeight > height) Then
+            ' question opens the next page; a row taller than the whole budget stays on its own page.
+            If (usedHeight > height) And usedHeight > RowHeight Then
                 Try
                     Table.Rows.RemoveAt(Table.Rows.Count - 1)
                 Catch ex As Exception

@@ -57,7 +57,7 @@ Module FielExtension
     End Function
 
     ''' <summary>
-    ''' Registers a text-like file type: the extension key under the HKCU root with Content Type
+    ''' Registers a text-like file type: the extension key under HKCU\Software\Classes with Content Type
     ''' text/plain and PerceivedType text, and the type keys under HKCR. Returns False on any
     ''' exception.
     ''' </summary>
@@ -70,9 +70,9 @@ Module FielExtension
             'Namen des Dateityps festlegen
             Dim Namen As String = namedesdateityps
             'Pfad zur Dateiendung
-            Dim Pfad1 As String = endung
+            Dim Pfad1 As String = "Software\Classes\" & endung
             'Pfad zur ShellNew
-            Dim Pfad2 As String = endung & "\ShellNew"
+            Dim Pfad2 As String = Pfad1 & "\ShellNew"
             'Name von ContentType
             Dim NameContentType As String = "Content Type"
             'Wert von Content Type

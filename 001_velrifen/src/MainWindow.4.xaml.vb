@@ -343,6 +343,7 @@ Partial Public Class MainWindow
             Dim selectedAnswer = DirectCast(ctxMenu.DataContext, AnswerModel)
             Dim uppQuestion As QuestionModel = DirectCast(Me.datagrid.SelectedItem, QuestionModel)
             Dim i As Integer = uppQuestion.Answers.IndexOf(selectedAnswer)
+            If i < 0 Then Exit Sub
             ' With the answer at index 2, the new answer goes to index 3, directly below.
             uppQuestion.Answers.Insert(i + 1, New AnswerModel)
 

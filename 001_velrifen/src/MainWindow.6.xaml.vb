@@ -389,10 +389,13 @@ Partial Public Class MainWindow
                     Dim reader2 As New IO.StreamReader(IO.Path.Combine(path, "dependencies.xml"))
                     Dim deserializer2 As _
                       New XmlSerializer(dependenciesList.GetType)
-                    dependenciesList =
-                      CType(deserializer2.Deserialize(reader2),
-                            List(Of DependencyInfo))
-                    reader2.Close()
+                    Try
+                        dependenciesList =
+                          CType(deserializer2.Deserialize(reader2),
+                                List(Of DependencyInfo))
+                    Finally
+                        reader2.Close()
+                    End Try
 
                     For i = 0 To dependenciesList.Count - 1
                         If (dependenciesList(i).FileName.ToLower = "qcstarter.exe") Then

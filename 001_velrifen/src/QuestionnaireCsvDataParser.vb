@@ -51,15 +51,16 @@ Public Class QuestionnaireCsvDataParser
                     csv += "YesNo, ,"
                 Case QuestionType.SingleChoice
                     csv += "SingleChoice,"
+                    Dim answers As String = ""
                     For Each answer As AnswerModel In q.Answers
 
-                        csv += addEscChar(answer.AnswerText + ";")
+                        answers += answer.AnswerText + ";"
                     Next
                     ' Removes the last character the loop appended, so answers A and B give "A;B;"
                     ' and then "A;B". With no answers nothing is removed.
-                    If q.Answers.Count > 0 Then csv = csv.Substring(0, csv.Length - 1)
+                    If q.Answers.Count > 0 Then answers = answers.Substring(0, answers.Length - 1)
 
-                    csv += ","
+                    csv += addEscChar(answers) + ","
                 Case QuestionType.DateField
                     csv += "DateField, ,"
                 Case QuestionType.Chapter
@@ -70,12 +71,13 @@ Public Class QuestionnaireCsvDataParser
                     csv += "InfoText, ,"
                 Case QuestionType.MultiChoice
                     csv += "MultiChoice,"
+                    Dim answers As String = ""
                     For Each answer As AnswerModel In q.Answers
 
-                        csv += addEscChar(answer.AnswerText + ";")
+                        answers += answer.AnswerText + ";"
                     Next
-                    If q.Answers.Count > 0 Then csv = csv.Substring(0, csv.Length - 1)
-                    csv += ","
+                    If q.Answers.Count > 0 Then answers = answers.Substring(0, answers.Length - 1)
+                    csv += addEscChar(answers) + ","
             End Select
             csv += addEscChar(q.AnswerText) + ","
             csv += addEscChar(q.Theme) + ","
@@ -88,16 +90,15 @@ Public Class QuestionnaireCsvDataParser
     End Function
 
     ''' <summary>
-    ''' Doubles embedded quotes and wraps the value in quotes only when it holds a comma, so a,"b"
+    ''' Wraps the value in quotes, doubling its embedded quotes, only when it holds a comma, so a,"b"
     ''' becomes "a,""b""". Nothing stays Nothing, which concatenates as an empty field.
     ''' </summary>
     Public Shared Function addEscChar(ByVal data As String) As String
         If data Is Nothing Then
             Return Nothing
         End If
-        data = data.Replace("""", """""")
         If data.Contains(",") Then
-            data = """" & data & """"
+            data = """" & data.Replace("""", """""") & """"
         End If
         Return data
     End Function
@@ -157,9 +158,9 @@ Public Class QuestionnaireCsvDataParser
                         q.QuestionInternalId = Guid.NewGuid()
                     End Try
 
-                    ' When Rework found a quoted span, its text is used as question text instead
+                    ' When Rework found the question text quoted, the span's text is used instead
                     ' of the split field.
-                    If LQtext = "" Then
+                    If LQtext = "" OrElse Not rowArr(2).StartsWith("""") Then
                         q.QuestionText = rowArr(2)
                     Else
                         q.QuestionText = LQtext
@@ -230,7 +231,7 @@ Public Class QuestionnaireCsvDataParser
     ''' <summary>
     ''' Handles only the first span between a ,", and the next ", in the line, and only when it
     ''' starts after position 0. Commas inside it become spaces so Split(",") keeps the column
-    ''' count, and text taken from inside the span comes back through QText.
+    ''' count, and text taken from inside the span comes back through QText with its quotes undoubled.
     ''' </summary>
     Private Shared Sub Rework(ByRef finalLine As String, ByRef QText As String)
 
@@ -252,7 +253,7 @@ Public Class QuestionnaireCsvDataParser
             ' Replace acts on every occurrence of that text in the line, not only inside the
             ' quotes.
             finalLine = finalLine.Replace(okis.Substring(2, okis.Length - 2), NEWstring)
-            QText = okis.Substring(2, okis.Length - 2) ' String in "  chars with comma
+            QText = okis.Substring(2, okis.Length - 2).Replace("""""", """") ' String in "  chars with comma
         End If
 
     End Sub

@@ -139,7 +139,7 @@ Partial Public Class QuestionnaireDetails
             Dim frm2 As New SelectQuestionnaireLanguageForm()
             frm2.ShowDialog()
 
-            _QM.LANGUAGE = frm2.newLanguage
+            If Not IsNothing(frm2.newLanguage) Then _QM.LANGUAGE = frm2.newLanguage
             reload()
 
         ElseIf q.QActionKey = "QCTYPE" Then

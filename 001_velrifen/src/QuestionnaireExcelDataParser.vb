@@ -192,7 +192,7 @@ Public Class QuestionnaireExcelDataParser
                 Question.QuestionText = xlWs.Cells(iCnt, 2).Value
 
                 Select Case xlWs.Cells(iCnt, 3).Value
-                    Case "Flat Text"
+                    Case "Flat Text", "Text"
                         Question.BehaviourType = QuestionType.FlatText
                     Case "Numeric"
                         Question.BehaviourType = QuestionType.FlatTextNumeric
@@ -205,7 +205,7 @@ Public Class QuestionnaireExcelDataParser
 
                         ' Options are split on ";". Each piece gets a fresh GUID, so the same file
                         ' imported twice yields different answer ids.
-                        answers = xlWs.Cells(iCnt, 4).Value.Split(";")
+                        answers = Convert.ToString(xlWs.Cells(iCnt, 4).Value).Split(";")
 
                         Dim Answer As AnswerModel
                         For Each answertext As Object In answers
@@ -220,7 +220,7 @@ Public Class QuestionnaireExcelDataParser
                     Case "MultiChoice"
                         Question.BehaviourType = QuestionType.MultiChoice
 
-                        answers = xlWs.Cells(iCnt, 4).Value.Split(";")
+                        answers = Convert.ToString(xlWs.Cells(iCnt, 4).Value).Split(";")
 
 
                         Dim Answer As AnswerModel

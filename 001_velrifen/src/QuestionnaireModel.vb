@@ -358,7 +358,7 @@ Public Class QuestionnaireModel
                     For ii = i + 1 To (Questions.Count - 1)
                         lst = splitNumbering(Questions(ii).DirectQuestionId)
 
-                        If ((lst.Length < level - 1) Or (level = 0)) Then
+                        If (lst.Length < level - 1) Then
                         Else
                             If parent <> -1 Then
                                 If lst.Length + 1 >= level Then
@@ -672,8 +672,8 @@ Public Class QuestionnaireModel
     End Function
 
     ''' <summary>
-    ''' A plain text prefix test: "2.1" is under "2". An empty currentEnumID means no enumeration
-    ''' has been seen yet, and the result is False.
+    ''' A prefix test on whole number parts: "2.1" is under "2", "20" is not. An empty
+    ''' currentEnumID means no enumeration has been seen yet, and the result is False.
     ''' </summary>
     Private Function isunder(ByVal currentEnumID As String, ByVal DirectQuestionId As String) As Boolean
 
@@ -683,7 +683,7 @@ Public Class QuestionnaireModel
             Return False
         ElseIf x > DirectQuestionId.Length Then
             Return False
-        ElseIf DirectQuestionId.Substring(0, x) = currentEnumID Then
+        ElseIf (DirectQuestionId & ".").Substring(0, x + 1) = currentEnumID & "." Then
             Return True
         Else
             Return False

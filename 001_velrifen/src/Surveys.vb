@@ -13,7 +13,7 @@ Public Class SurveyModel
     Public Shared SurveyStatus_List As New ObservableCollection(Of SurveyStatusModel)
     Public Const SurveyIdPropertyName As String = "SurveyId"
     Friend _SurveyId As Guid?
-    Public Const SurveyQQdescriptionPropertyName As String = "QQ_description"
+    Public Const SurveyQQdescriptionPropertyName As String = "SurveyQQdescription"
     Private _QQ_description As String
     Public Const SurveyTextPropertyName As String = "SurveyText"
     Friend _SurveyText As String

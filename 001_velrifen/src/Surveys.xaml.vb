@@ -210,7 +210,7 @@ Public Class Surveys
     End Sub
     ''' <summary>
     ''' Rows are normally generated because virtualization is off in the XAML. The retry scrolls to
-    ''' the first item, not to index, and Items(0) throws on an empty grid.
+    ''' the item at index, which must be within the grid's items.
     ''' </summary>
     Public Function GetRow(index As Integer) As DataGridRow
 
@@ -218,7 +218,7 @@ Public Class Surveys
         If row Is Nothing Then
             ' May be virtualized, bring into view and try again.
             datagrid.UpdateLayout()
-            datagrid.ScrollIntoView(datagrid.Items(0))
+            datagrid.ScrollIntoView(datagrid.Items(index))
             row = DirectCast(datagrid.ItemContainerGenerator.ContainerFromIndex(index), DataGridRow)
         End If
         Return row

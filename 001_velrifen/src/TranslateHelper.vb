@@ -89,9 +89,9 @@ Public Class TranslateHelper
             Case TranslationConstants.PDF_QUESTIONING_COMPANY
                 Select Case pLanguageIsoCode
                     Case "ES"
-                        Return "Respuesta"
+                        Return "Empresa Preguntar"
                     Case "FR"
-                        Return "Répondre"
+                        Return "Société Questionner"
                 End Select
             Case TranslationConstants.PDF_ANSWERING_COMPANY
                 Select Case pLanguageIsoCode
@@ -105,14 +105,14 @@ Public Class TranslateHelper
                     Case "ES"
                         Return "Empresa"
                     Case "FR"
-                        Return "Répondre"
+                        Return "Société"
                 End Select
             Case TranslationConstants.PDF_NAME
                 Select Case pLanguageIsoCode
                     Case "ES"
                         Return "Nombre"
                     Case "FR"
-                        Return "Répondre"
+                        Return "Nom"
                 End Select
             Case TranslationConstants.PDF_EMAIL
                 Select Case pLanguageIsoCode
@@ -355,7 +355,7 @@ Public Class TranslateHelper
         enDectionary.Add(TranslationConstants.TXT_QUES_SAVE_TITLE, "Save changes?")
         ' VB string literals have no escape sequences, so \n here is the two characters backslash
         ' and n, not a line break. HELP_BROWSERTYPE uses vbCr where a real break is wanted.
-        enDectionary.Add(TranslationConstants.TXT_ERROR_SAVE_MESSAGE, "Saving not possible, please check error \n")
+        enDectionary.Add(TranslationConstants.TXT_ERROR_SAVE_MESSAGE, "Saving not possible, please check error " & vbCrLf)
         enDectionary.Add(TranslationConstants.TXT_ERROR_SAVE_TITLE, "Error")
         enDectionary.Add(TranslationConstants.TXT_ANSWER_QUESTIONNIRE, "Answer questionnaire")
         enDectionary.Add(TranslationConstants.TXT_ANSWERED_QUESTIONNIRE, "Answered questions")
@@ -580,7 +580,7 @@ Public Class TranslateHelper
         deDectionary.Add(TranslationConstants.TXT_ANSWER, "Antworten")
         deDectionary.Add(TranslationConstants.TXT_QUES_SAVE_MSG, "Änderungen im aktuellen Dokument sichern?")
         deDectionary.Add(TranslationConstants.TXT_QUES_SAVE_TITLE, "Änderungen sichern?")
-        deDectionary.Add(TranslationConstants.TXT_ERROR_SAVE_MESSAGE, "Speichern nicht möglich, bitte Meldung prüfen\n")
+        deDectionary.Add(TranslationConstants.TXT_ERROR_SAVE_MESSAGE, "Speichern nicht möglich, bitte Meldung prüfen" & vbCrLf)
         deDectionary.Add(TranslationConstants.TXT_ERROR_SAVE_TITLE, "Fehler")
         deDectionary.Add(TranslationConstants.TXT_ANSWER_QUESTIONNIRE, "Fragebogen beantworten")
         deDectionary.Add(TranslationConstants.TXT_ANSWERED_QUESTIONNIRE, "Beantwortete Fragen")

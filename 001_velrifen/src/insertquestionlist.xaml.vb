@@ -90,6 +90,7 @@ Partial Public Class insertQuestionList
             End Try
 
         End While
+        qlhReader.Close()
 
 
     End Sub

@@ -265,5 +265,6 @@ Public Class FormActivation
         ' waits until it closes.
         Dim request As New FormRequestTestAccount(selectedlanguage, helpURL, helpF, helpB)
         request.ShowDialog()
+        request.Dispose()
     End Sub
 End Class

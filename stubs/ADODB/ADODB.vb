@@ -176,6 +176,11 @@ Namespace ADODB
             Position += 1
         End Sub
 
+        ''' <summary>Lets go of the rows read.</summary>
+        Public Sub Close()
+            Names.Clear() : Tables.Clear() : Rows.Clear() : Position = 0
+        End Sub
+
         Public ReadOnly Property Fields As Fields
             Get
                 Return New Fields(Me)

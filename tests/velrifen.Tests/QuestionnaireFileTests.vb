@@ -83,10 +83,20 @@ Public Class QuestionnaireFileTests
     <Fact>
     Public Sub CsvImportKeepsTheWholeQuotedText()
         Dim rework = GetType(QuestionnaireCsvDataParser).GetMethod("Rework", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
-        Dim args As Object() = {"1,id,""a,b"",FlatText, ,x,,OPEN,", ""}
+        Dim args As Object() = {"1,id,""a,""""b"""""",FlatText, ,x,,OPEN,", ""}
         rework.Invoke(Nothing, args)
-        Assert.Equal("a,b", args(1))
-        Assert.Equal("1,id,""a b"",FlatText, ,x,,OPEN,", args(0))
+        Assert.Equal("a,""b""", args(1))
+        Assert.Equal("1,id,""a """"b"""""",FlatText, ,x,,OPEN,", args(0))
+    End Sub
+
+    <Fact>
+    Public Sub CsvExportQuotesTheWholeAnswerListAndLeavesUnquotedTextAsItIs()
+        Dim q As New QuestionnaireModel
+        Dim question As New QuestionModel With {.QuestionId = "1", .BehaviourType = QuestionType.SingleChoice, .AnswerText = "say ""hi"""}
+        question.Answers.Add(New AnswerModel With {.AnswerText = "a"})
+        question.Answers.Add(New AnswerModel With {.AnswerText = "c,d"})
+        q.Questions.Add(question)
+        Assert.Contains(",SingleChoice,""a;c,d"",say ""hi"",", QuestionnaireCsvDataParser.QuestionnaireToCsv(q))
     End Sub
 
 End Class

@@ -9,4 +9,13 @@ Public Class StartupTests
         Assert.Equal("Fehler beim Downloaden.", TranslateHelper.Translate(TranslationConstants.DOWNLOAD_ERROR, "DE", "Download error."))
     End Sub
 
+    <Fact>
+    Public Sub FrenchAndSpanishPdfLabelsNameTheirOwnField()
+        Assert.Equal("Société", TranslateHelper.Translate(TranslationConstants.PDF_COMPANY, "FR"))
+        Assert.Equal("Nom", TranslateHelper.Translate(TranslationConstants.PDF_NAME, "FR"))
+        For Each code In {"ES", "FR"}
+            Assert.NotEqual(TranslateHelper.Translate(TranslationConstants.PDF_ANSWER, code), TranslateHelper.Translate(TranslationConstants.PDF_QUESTIONING_COMPANY, code))
+        Next
+    End Sub
+
 End Class
