@@ -698,12 +698,10 @@ Partial Public Class MainWindow
                             System.Windows.Style)
             End If
 
-            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             Return True
         Catch ex As Exception
             QCMsgBox(filename + " " + TranslateHelper.Translate(TranslationConstants.TXT_ERROR_LOAD_FILE, selectedlanguage, "Couldn't load the specified file") + vbCr +
                      ex.Message + vbCr & Nz(ex.InnerException, ""), LogTypes.LogTypeError)
-            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             Return False
         Finally
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default

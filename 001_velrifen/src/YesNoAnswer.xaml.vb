@@ -289,13 +289,10 @@ Public Class YesNoAnswer
         'Falls wir Archivmodus sind, keine Nachfrage
         If qnm.QuestionnaireMode = QuestionnaireModel.ModeTypes.ArchiveMode Then
             saveButton.Visibility = Visibility.Collapsed
-            textChangedEventEnabled = True
         ElseIf m.GetGridMode = MainWindow.GridMode.AnswerMode Then
             saveButton.Visibility = IIf(QuestionModel.answerChanged, Visibility.Visible, Visibility.Collapsed)
-            textChangedEventEnabled = True
-        Else
-            textChangedEventEnabled = True
         End If
+        textChangedEventEnabled = True
 
     End Sub
 End Class

@@ -194,7 +194,7 @@ Namespace ADODB
         Friend Sub Load(ByVal cn As Connection, ByVal sql As String, ByVal params As Parameters)
             If cn Is Nothing OrElse cn.Db Is Nothing Then Throw New InvalidOperationException("The connection is not open.")
             If Regex.IsMatch(sql, "^\s*[\w\[\]\.]+\s*;?\s*$") Then sql = "SELECT * FROM " & sql.Trim().TrimEnd(";"c)
-            Names.Clear() : Tables.Clear() : Rows.Clear() : Position = 0
+            Close()
             Using cmd As DbCommand = cn.Db.CreateCommand()
                 cmd.CommandText = sql
                 If params IsNot Nothing Then
