@@ -212,7 +212,7 @@ Public Class FormActivation
 
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonManuellAktivieren.Click
+    Private Sub ButtonManuellAktivieren_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonManuellAktivieren.Click
         Dim formmanualaktivieren As New FormManualRegistration
         formmanualaktivieren.Show()
     End Sub

@@ -171,7 +171,7 @@ Public Class FormRequestTestAccount
 
   End Sub
 
-  Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
+  Private Sub btn_ONLINE_lICENCE_KEY_REQUSET_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
     Handles btn_ONLINE_lICENCE_KEY_REQUSET.Click
     ' Call Web Service and perform online test account request
     Try
@@ -222,7 +222,7 @@ Public Class FormRequestTestAccount
 
   '  Help
 
-  Private Sub Label2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lbl_COMPUTER_ID.Click
+  Private Sub lbl_COMPUTER_ID_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lbl_COMPUTER_ID.Click
 
   End Sub
 
