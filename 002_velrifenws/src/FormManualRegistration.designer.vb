@@ -26,7 +26,7 @@ Partial Class FormManualRegistration
         Me.txtPersonalAuthenification = New System.Windows.Forms.TextBox()
         Me.txtLicenceKey = New System.Windows.Forms.TextBox()
         Me.lblAuthKey = New System.Windows.Forms.Label()
-        Me.Label1 = New System.Windows.Forms.Label()
+        Me.lblLicenceKey = New System.Windows.Forms.Label()
         Me.LblCompanyLicense = New System.Windows.Forms.Label()
         Me.txtCompanyLicense = New System.Windows.Forms.TextBox()
         Me.chkCompany = New System.Windows.Forms.CheckBox()
@@ -59,14 +59,14 @@ Partial Class FormManualRegistration
         Me.lblAuthKey.TabIndex = 2
         Me.lblAuthKey.Text = "Authentification Key (PCID)"
         '
-        'Label1
+        'lblLicenceKey
         '
-        Me.Label1.AutoSize = True
-        Me.Label1.Location = New System.Drawing.Point(17, 96)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(87, 13)
-        Me.Label1.TabIndex = 3
-        Me.Label1.Text = "License Key (LK)"
+        Me.lblLicenceKey.AutoSize = True
+        Me.lblLicenceKey.Location = New System.Drawing.Point(17, 96)
+        Me.lblLicenceKey.Name = "lblLicenceKey"
+        Me.lblLicenceKey.Size = New System.Drawing.Size(87, 13)
+        Me.lblLicenceKey.TabIndex = 3
+        Me.lblLicenceKey.Text = "License Key (LK)"
         '
         'LblCompanyLicense
         '
@@ -130,7 +130,7 @@ Partial Class FormManualRegistration
         Me.Controls.Add(Me.chkCompany)
         Me.Controls.Add(Me.LblCompanyLicense)
         Me.Controls.Add(Me.txtCompanyLicense)
-        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.lblLicenceKey)
         Me.Controls.Add(Me.lblAuthKey)
         Me.Controls.Add(Me.txtLicenceKey)
         Me.Controls.Add(Me.txtPersonalAuthenification)
@@ -144,7 +144,7 @@ Partial Class FormManualRegistration
     Friend WithEvents txtPersonalAuthenification As System.Windows.Forms.TextBox
     Friend WithEvents txtLicenceKey As System.Windows.Forms.TextBox
     Friend WithEvents lblAuthKey As System.Windows.Forms.Label
-    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents lblLicenceKey As System.Windows.Forms.Label
     Friend WithEvents LblCompanyLicense As System.Windows.Forms.Label
     Friend WithEvents txtCompanyLicense As System.Windows.Forms.TextBox
     Friend WithEvents chkCompany As System.Windows.Forms.CheckBox
