@@ -66,7 +66,7 @@ Public Class FormRequestTestAccount
     chkContactUs.Text = TranslateHelper.Translate(TranslationConstants.PLEASE_CONTACT_ME_BE_EMAIL_TELEPHONE,
                                                   selectedlanguage, "Please contact me be email or telephone")
 
-    Me.Text = TranslateHelper.Translate(CStr(TranslationConstants.REQUESTTESTACCOUNT))
+    Me.Text = TranslateHelper.Translate(TranslationConstants.REQUESTTESTACCOUNT)
   End Sub
 
 
