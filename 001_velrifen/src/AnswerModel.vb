@@ -114,7 +114,7 @@ Public Class clsLanguage
         D
     End Enum
 
-    Public Shared Function GetQueryLanguages(ByVal mode As LanguageMode) As List(Of c1)
+    Public Shared Function GetQueryLanguages(ByVal mode As LanguageMode) As List(Of IdNameItem)
 
         Dim where As String = "active_data = true"
         ' Mode D filters on active_data and mode S on active_sys. The initial value is only a
@@ -129,12 +129,12 @@ Public Class clsLanguage
             DBLayer.open_connection("")
             Dim rs As ADODB.Recordset = DBLayer.execute_Query("select * from tbl_langlist where " & where)
 
-            Dim ary_lang As New List(Of c1)
+            Dim ary_lang As New List(Of IdNameItem)
             While Not (rs.EOF)
                 ' Rows with a null isocode are skipped. Names are upper-cased, and Id stays
                 ' Guid.Empty.
                 If rs.Fields("isocode").Value IsNot System.DBNull.Value Then
-                    Dim o As New c1
+                    Dim o As New IdNameItem
                     o.Name = rs.Fields("isocode").Value.ToString.ToUpper
                     ary_lang.Add(o)
                 End If
@@ -231,7 +231,7 @@ Public Class AnswerModel
 
 End Class
 
-Public Class c1
+Public Class IdNameItem
     Public Sub New()
 
     End Sub

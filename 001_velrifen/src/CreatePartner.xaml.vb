@@ -77,8 +77,8 @@ Partial Public Class CreatePartner
         For Each actTitle As String In _title_list
             cb_titlelist.Items.Add(actTitle)
         Next
-        Dim lang As List(Of c1) = clsLanguage.GetQueryLanguages(clsLanguage.LanguageMode.D)
-        For Each actLang As c1 In lang
+        Dim lang As List(Of IdNameItem) = clsLanguage.GetQueryLanguages(clsLanguage.LanguageMode.D)
+        For Each actLang As IdNameItem In lang
             cbLang.Items.Add(actLang.Name)
         Next
 

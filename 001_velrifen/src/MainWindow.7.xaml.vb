@@ -124,12 +124,12 @@ Partial Public Class MainWindow
 
     Private Sub txt1_TextChanged(sender As Object, e As TextChangedEventArgs)
         Dim s As TextBox = CType(sender, TextBox)
-        Dim poss As New List(Of c1)
+        Dim poss As New List(Of IdNameItem)
 
         Dim qm As QuestionModel = CType(datagrid.CurrentItem, QuestionModel)
         If qm Is Nothing Then Exit Sub
 
-        For Each con As c1 In qm.lst
+        For Each con As IdNameItem In qm.lst
             If con.Name.Contains(s.Text) Then poss.Add(con)
         Next
 
@@ -149,7 +149,7 @@ Partial Public Class MainWindow
         Dim cbox As ComboBox = CType(sender, ComboBox)
         txtFromSelection = True
         Dim s As TextBox = FindChild(Of TextBox)(cbox.Parent, "maintxt")
-        Dim c As c1 = (cbox.SelectedItem)
+        Dim c As IdNameItem = (cbox.SelectedItem)
         If c IsNot Nothing Then
             Dim qmodel As QuestionModel = CType(datagrid.CurrentItem, QuestionModel)
             ' The picked suggestion's question is loaded in the questionnaire's language and

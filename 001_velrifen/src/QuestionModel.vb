@@ -315,15 +315,15 @@ Public Class QuestionModel
     Private _status_language As String
     Private _status_question As String
     <DisplayName("lst")>
-    <Browsable(False)> Public Property lst() As List(Of c1)
+    <Browsable(False)> Public Property lst() As List(Of IdNameItem)
         Get
             Return _lst
         End Get
-        Set(value As List(Of c1))
+        Set(value As List(Of IdNameItem))
             _lst = value
         End Set
     End Property
-    Private _lst As List(Of c1)
+    Private _lst As List(Of IdNameItem)
     ''' <summary>
     ''' The <see cref="BehaviourType" /> property's name.
     ''' </summary>
