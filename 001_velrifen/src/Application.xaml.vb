@@ -258,9 +258,9 @@ Partial Public Class Application
         Dim app_path As String = GetType(Application).Assembly.Location
         Dim local_path As String = System.AppDomain.CurrentDomain.BaseDirectory
         Dim icon_path As String = local_path + "qqkl.ico"
-        Dim assoc1 As Boolean = FielExtension.registerExtensionForCurrentUser(".qq", app_path, icon_path, "Velrifen Questionnaire")
+        Dim assoc1 As Boolean = FileExtension.registerExtensionForCurrentUser(".qq", app_path, icon_path, "Velrifen Questionnaire")
         If assoc1 Then
-            FielExtension.registerExtensionForCurrentUser(".qqa", app_path, icon_path, "Velrifen Answers")
+            FileExtension.registerExtensionForCurrentUser(".qqa", app_path, icon_path, "Velrifen Answers")
         End If
     End Sub
 

@@ -1,5 +1,5 @@
 Imports System.Security.AccessControl
-Module FielExtension
+Module FileExtension
     ''' <summary>
     ''' Registers pExtension for the current user only, under HKCU\Software\Classes, so no admin
     ''' rights are needed. The ProgID is the extension minus its first character plus "_auto_file",
