@@ -299,7 +299,7 @@ Public Class SurveyPartnersModel
 
         ' Single quotes in sid are doubled before being placed in the SQL.
         Dim RSq As ADODB.Recordset = execute_Query("SELECT tbl_partners.pID, tbl_partners.pCompany, tbl_partners.PName, tbl_partners.pEMail, tbl_partners.pTelephone, tbl_partners.pStatus, tbl_partners.title, tbl_partners.isocode, tbl_survey_partners.QQGUID, tbl_survey_partners.sID,  tbl_survey_partners.slstatus FROM tbl_survey_partners INNER JOIN tbl_partners ON tbl_survey_partners.pID = tbl_partners.pID WHERE (((tbl_survey_partners.sID)='" & Replace(sid, "'", "''") & "'));")
-        oc = PartnersDBDataParser.DBToSParnter(RSq)
+        oc = PartnersDBDataParser.DBToSPartner(RSq)
 
         ' CREATEDonly takes precedence. sStatus filters only when CREATEDonly is False, and an
         ' empty sStatus keeps every row.

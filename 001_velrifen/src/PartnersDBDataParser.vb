@@ -22,7 +22,7 @@ Public Class PartnersDBDataParser
             ' countQuerry gives -2 on error, which is not 0, so a failed count takes the update
             ' branch.
             If DBLayer.countQuerry("select * from tbl_partners where pID = '" & DBLayer.SqlQuote(partner.PartnerId.ToString) & "'") = 0 Then
-                ' PartnerTitle.ToString writes the member name, M, F or C, which DBToSParnter maps
+                ' PartnerTitle.ToString writes the member name, M, F or C, which DBToSPartner maps
                 ' back.
                 success = DBLayer.execute_Command("insert into tbl_partners (pID, pCompany, pName, pEMail, pTelephone, pStatus, title, isocode) values(" &
                             "'" & DBLayer.SqlQuote(partner.PartnerId.ToString) & "'," &
@@ -59,10 +59,10 @@ Public Class PartnersDBDataParser
     ''' <summary>
     ''' Keeps only the partner of each row and drops the survey link fields.
     ''' </summary>
-    Public Shared Function DBToParnter(ByVal rs As ADODB.Recordset) As ObservableCollection(Of PartnersModel)
+    Public Shared Function DBToPartner(ByVal rs As ADODB.Recordset) As ObservableCollection(Of PartnersModel)
         Dim partners As New ObservableCollection(Of PartnersModel)
         Dim spartners As ObservableCollection(Of SurveyPartnersModel)
-        spartners = DBToSParnter(rs)
+        spartners = DBToSPartner(rs)
         For Each sp As SurveyPartnersModel In spartners
             partners.Add(sp.partner)
         Next
@@ -74,7 +74,7 @@ Public Class PartnersDBDataParser
     ''' Each row becomes one entry. DBNull columns leave the model defaults. If an error happens
     ''' midway, it is shown and the rows read so far are returned.
     ''' </summary>
-    Public Shared Function DBToSParnter(ByVal rs As ADODB.Recordset) As ObservableCollection(Of SurveyPartnersModel)
+    Public Shared Function DBToSPartner(ByVal rs As ADODB.Recordset) As ObservableCollection(Of SurveyPartnersModel)
         Dim partners As New ObservableCollection(Of SurveyPartnersModel)
         Try
             If Not rs Is Nothing Then

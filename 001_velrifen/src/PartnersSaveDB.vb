@@ -24,7 +24,7 @@ Public Class PartnersSaveDB
 
         ' Returns the first matching row, or Nothing when the parser yields Nothing or no rows.
         Dim recordset As Recordset = execute_Query("select pID , pCompany,PName,pEMail,pTelephone,pStatus,title,isocode from tbl_partners where pID = '" & Replace(pid, "'", "''") & "'")
-        partner = PartnersDBDataParser.DBToParnter(recordset)
+        partner = PartnersDBDataParser.DBToPartner(recordset)
         If partner Is Nothing = False AndAlso partner.Count > 0 Then
             retur = partner(0)
         Else
@@ -40,7 +40,7 @@ Public Class PartnersSaveDB
         ' to add to that survey.
         Dim recordset As Recordset = execute_Query("select pID , pCompany,PName,pEMail,pTelephone,pStatus,title, isocode from tbl_partners where pStatus = 'ACTIVE' and pID not in( select pID from tbl_survey_partners where sID ='" & Replace(sid, "'", "''") & "')")
 
-        partners = PartnersDBDataParser.DBToParnter(recordset)
+        partners = PartnersDBDataParser.DBToPartner(recordset)
 
         If partners Is Nothing = False Then
             retur = partners
@@ -56,7 +56,7 @@ Public Class PartnersSaveDB
         ' Returns only partners linked to sid. Each row also carries the link's sID, slstatus and
         ' QQGUID from tbl_survey_partners.
         Dim recordset As Recordset = execute_Query("SELECT tbl_partners.pID, tbl_partners.pCompany, tbl_partners.PName, tbl_partners.pEMail, tbl_partners.pTelephone, tbl_partners.pStatus, tbl_partners.title, tbl_survey_partners.sID, tbl_survey_partners.slstatus, tbl_survey_partners.QQGUID FROM tbl_survey_partners INNER JOIN tbl_partners ON tbl_survey_partners.pID = tbl_partners.pID WHERE (tbl_survey_partners.sID ='" & Replace(sid, "'", "''") & "');")
-        partners = PartnersDBDataParser.DBToParnter(recordset)
+        partners = PartnersDBDataParser.DBToPartner(recordset)
         If partners Is Nothing = False Then
             retur = partners
         Else
@@ -98,7 +98,7 @@ Public Class PartnersSaveDB
         Dim partner As ObservableCollection(Of PartnersModel) = Nothing
 
         Dim recordset As Recordset = execute_Query("select pID , pCompany,PName,pEMail,pTelephone,pStatus,title,isocode from tbl_partners " & s & " order by pID")
-        partner = PartnersDBDataParser.DBToParnter(recordset)
+        partner = PartnersDBDataParser.DBToPartner(recordset)
         If partner Is Nothing = False Then
             retur = partner
         Else

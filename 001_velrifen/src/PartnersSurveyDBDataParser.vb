@@ -13,7 +13,7 @@ Public Class PartnersSurveyDBDataParser
     ''' Returns Nothing when there are no rows, so callers must test for Nothing rather than Count.
     ''' An exception is shown to the user, and the rows read so far are returned.
     ''' </summary>
-    Public Shared Function DBToParntersSurvey(ByVal pid As String) As ObservableCollection(Of PartnersSurveyModel)
+    Public Shared Function DBToPartnersSurvey(ByVal pid As String) As ObservableCollection(Of PartnersSurveyModel)
         Dim partnersurveys As ObservableCollection(Of PartnersSurveyModel) = Nothing
         'load details
 

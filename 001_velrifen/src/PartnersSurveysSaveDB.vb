@@ -7,7 +7,7 @@ Public Class PartnersSurveysSaveDB
         Dim retur As ObservableCollection(Of PartnersSurveyModel)
         Dim partnersurvey As ObservableCollection(Of PartnersSurveyModel) = Nothing
 
-        partnersurvey = PartnersSurveyDBDataParser.DBToParntersSurvey(pid)
+        partnersurvey = PartnersSurveyDBDataParser.DBToPartnersSurvey(pid)
 
         If partnersurvey Is Nothing = False Then
             retur = partnersurvey
