@@ -75,7 +75,7 @@ Public Class PartnerCSV
     ''' <summary>
     ''' will create partners from a csv string
     ''' </summary>
-    Shared Function CsvToQuestionnaire(csv As String) As ObservableCollection(Of PartnersModel)
+    Shared Function CsvToPartners(csv As String) As ObservableCollection(Of PartnersModel)
         Dim separator As Char = CChar(comma)  ' if the string delimit is ; or , (comma) then it can be easily changed here to Char ";"
         Dim partners = New Collections.ObjectModel.ObservableCollection(Of PartnersModel)()
         Dim Allvaluesfound = True
@@ -135,7 +135,7 @@ Public Class PartnerCSV
                 'create partner from file
                 Using sr = New System.IO.StreamReader(openFileDialog1.FileName)
                     Dim sText = sr.ReadToEnd()
-                    Return CsvToQuestionnaire(sText)
+                    Return CsvToPartners(sText)
                 End Using
             End If
         Catch ex As Exception
