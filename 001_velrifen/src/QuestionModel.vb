@@ -81,7 +81,7 @@ Public Class QuestionModel
     ''' <summary>
     ''' The <see cref="Parent" /> property's name.
     ''' </summary>
-    Public Const ParentlePropertyName As String = "Parent"
+    Public Const ParentPropertyName As String = "Parent"
 
 
     ''' <summary>
@@ -94,7 +94,7 @@ Public Class QuestionModel
             Return _parent
         End Get
         Set(value As String)
-            [Set](Of String)(ParentlePropertyName, _parent, value)
+            [Set](Of String)(ParentPropertyName, _parent, value)
         End Set
     End Property
     Private _parent As String
