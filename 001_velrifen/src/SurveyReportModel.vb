@@ -1,7 +1,6 @@
 Imports Microsoft.Office.Interop
 Imports Microsoft.Office.Interop.Excel
 Imports Microsoft.Win32
-Imports System.Repository
 Imports System.Windows.Markup
 Imports System.ComponentModel
 Imports System.Collections.ObjectModel
