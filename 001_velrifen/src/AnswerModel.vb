@@ -48,8 +48,7 @@ Public Class AnswerHeader
     ''' Lists and combo boxes display the answer date.
     ''' </summary>
     Public Overrides Function ToString() As String
-        Dim s As String = adate
-        Return s
+        Return adate
     End Function
 
     Public Sub New(ByVal messenger As IMessenger)
@@ -170,9 +169,7 @@ Public Class AnswerModel
         Set(value As String)
             ' The "[br]" marker is stored as a line feed, so the getter never returns "[br]". The
             ' value must not be Nothing, because Replace is called on it.
-            Dim taw As String = CType(value, String)
-
-            value = taw.Replace("[br]", vbLf)
+            value = value.Replace("[br]", vbLf)
 
             [Set](AnswerTextPropertyName, _answerText, value)
         End Set

@@ -287,9 +287,8 @@ Public Class Exporter
 
         Dim iHeight As Integer = Math.Min(80, pImg.Height)
         Dim iWidth As Integer = Math.Min(120, pImg.Width)
-        Dim img As System.Drawing.Image = pImg
         ' The logo is zoomed into a 90 x 60 box at 40, 10 whatever its own size.
-        pPage.Graphics.DrawImage(img, 40, 10, 90, 60, PictureAlignment.Left, SizeMode.ZoomToFit)
+        pPage.Graphics.DrawImage(pImg, 40, 10, 90, 60, PictureAlignment.Left, SizeMode.ZoomToFit)
         Dim headerFont As New dbAutoTrack.PDFWriter.PDFFont(fontboldname, False)
         Dim linestylePage As New dbAutoTrack.PDFWriter.Border(1, ReadParameterColor("TABLEHEADERBORDERCOLOR", dbAutoTrack.PDFWriter.Graphics.PDFColor.Transparent, questionnaire), dbAutoTrack.PDFWriter.LineStyle.Solid)
         ' Titles over 50 characters use 16 instead of 20 to fit the 300-wide cell.
@@ -684,8 +683,7 @@ Public Class Exporter
     ''' </summary>
     Private Shared Function CountNewLines(pString As String) As Integer
         Dim Lines() As String = pString.Split(vbLf)
-        Dim nX As Integer = Lines.Count - 1
-        Return nX
+        Return Lines.Count - 1
     End Function
 
     ''' <summary>

@@ -8,7 +8,7 @@ Public Class HeaderDetectionConverter
 
         ' A MaxWidth of exactly 501 marks the column whose header is shown; all others collapse.
         ' value must be a DataGridTemplateColumn, or the cast throws.
-        If CType(col, Microsoft.Windows.Controls.DataGridColumn).MaxWidth = 501 Then
+        If col.MaxWidth = 501 Then
             Return Windows.Visibility.Visible
         Else
             Return Windows.Visibility.Collapsed

@@ -74,8 +74,7 @@ Public Class PartnersModel
 
 
     Public Overrides Function ToString() As String
-        Dim txt As String = _PartnerCompany & " / " & _PartnerName
-        Return txt
+        Return _PartnerCompany & " / " & _PartnerName
     End Function
     ''' <summary>
     ''' This constructor fills neither the title list nor the status list. PartnerTitleList is then
@@ -156,8 +155,7 @@ Public Class PartnersModel
 
     Public ReadOnly Property PartnerStatusList() As ArrayList
         Get
-            Dim ary As ArrayList = GetPartnerStatusList()
-            Return ary
+            Return GetPartnerStatusList()
         End Get
     End Property
 
@@ -252,16 +250,14 @@ Public Class SurveyPartnersModel
 
 
         ' The base constructor also runs, so the shared status list is loaded twice per instance.
-        Dim PartnerModel As New PartnersModel
-        _partner = PartnerModel
+        _partner = New PartnersModel
     End Sub
 
     ''' <summary>
     ''' The display text is the nested partner's id, not the inherited PartnerId.
     ''' </summary>
     Public Overrides Function ToString() As String
-        Dim s As String = _partner.PartnerId
-        Return s
+        Return _partner.PartnerId
     End Function
 
     Private _QQGUID As String
@@ -367,10 +363,8 @@ Public Class PartnersSurveyModel
     Public Sub New()
 
 
-        Dim surveyModel As New SurveyModel
-        _Survey = surveyModel
-        Dim PartnerModel As New PartnersModel
-        _Partner = PartnerModel
+        _Survey = New SurveyModel
+        _Partner = New PartnersModel
     End Sub
 
     ''' <summary>

@@ -9,13 +9,11 @@ Public Class PartnersSaveDB
 
     Public Shared Function SavePartner(ByVal partner As PartnersModel) As String
 
-        Dim sb As String = PartnersDBDataParser.PartnerToDB(partner)
-        Return sb
+        Return PartnersDBDataParser.PartnerToDB(partner)
     End Function
     Public Shared Function DeletePartner(ByVal pid As String) As String
 
-        Dim sb As String = PartnersDBDataParser.RemovePartnerFromDB(pid)
-        Return sb
+        Return PartnersDBDataParser.RemovePartnerFromDB(pid)
     End Function
 
     Public Shared Function loadPartner(ByVal pid As String) As PartnersModel
@@ -70,8 +68,7 @@ Public Class PartnersSaveDB
     ''' loadPartners(False, True).
     ''' </summary>
     Public Shared Function loadPartners() As ObservableCollection(Of PartnersModel)
-        Dim retur As ObservableCollection(Of PartnersModel) = loadPartners(False, True)
-        Return retur
+        Return loadPartners(False, True)
     End Function
     ''' <summary>
     ''' The flags map to filters as follows. (False, False) gives ACTIVE only, and (False, True)

@@ -353,8 +353,7 @@ Public Class QuestionModel
     Public ReadOnly Property BehaviourTypeStrInternal As String
         Get
 
-            Dim txt As String = _behaviourType.ToString()
-            Return txt
+            Return _behaviourType.ToString()
         End Get
     End Property
 

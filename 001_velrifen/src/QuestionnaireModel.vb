@@ -58,7 +58,7 @@ Public Class QuestionnaireModel
             For Each val As ModeTypes In arr
                 Dim check As String = sModeTypes(val)
                 If check = value Then
-                    _QuestionnaireMode = CType(val, ModeTypes)
+                    _QuestionnaireMode = val
                 End If
 
             Next
@@ -692,8 +692,7 @@ Public Class QuestionnaireModel
     End Function
 
     Friend Function Clone() As QuestionnaireModel
-        Dim res As QuestionnaireModel = QuestionnaireCloner.Clone(Me)
-        Return res
+        Return QuestionnaireCloner.Clone(Me)
     End Function
 
     ''' <summary>

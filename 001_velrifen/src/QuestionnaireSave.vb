@@ -58,9 +58,7 @@ Public Class QuestionnaireSave
 
                 ' SetAttributes replaces all attributes, so the file ends up with Hidden alone;
                 ' flags such as ReadOnly or Archive are cleared.
-                Dim attr As New FileAttributes
-                attr = FileAttributes.Hidden
-                File.SetAttributes(outputPath, attr)
+                File.SetAttributes(outputPath, FileAttributes.Hidden)
             End If
 
         End If
@@ -102,8 +100,7 @@ Public Class QuestionnaireSave
 
         outString = QuestionnaireXmlDataParser.QuestionnaireToXml(outputQuestion)
         ' The stream holds UTF-8 bytes without a byte order mark and starts at position 0.
-        Dim memstream As MemoryStream = New MemoryStream(Text.Encoding.UTF8.GetBytes(outString))
-        Return memstream
+        Return New MemoryStream(Text.Encoding.UTF8.GetBytes(outString))
 
     End Function
 

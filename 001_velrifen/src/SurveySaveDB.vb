@@ -49,13 +49,10 @@ Public Class SurveySaveDB
     End Function
     Public Shared Function SaveSurvey(survey As SurveyModel) As String
         ' sla de inhoud van de surevy op in de database
-        Dim outp As String = SurveyDBDataParser.SurveyToDB(survey)
-        Return outp
+        Return SurveyDBDataParser.SurveyToDB(survey)
     End Function
     Public Shared Function DeleteSurveys(ByVal sid As String) As String
-        Dim outp As String
-        outp = SurveyDBDataParser.RemoveSurveyFromDB(sid)
-        Return outp
+        Return SurveyDBDataParser.RemoveSurveyFromDB(sid)
     End Function
 
     Public Shared Function loadQuestionnairList() As ArrayList
