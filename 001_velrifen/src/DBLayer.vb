@@ -68,7 +68,6 @@ Public Class DBLayer
     ''' </summary>
     Shared Function execute_Query(ByVal query As String) As ADODB.Recordset
         Dim rs As New ADODB.Recordset
-        Dim DBquery As String
         Dim CMD As ADODB.Command
 
         Try
@@ -77,10 +76,8 @@ Public Class DBLayer
                 open_connection("")
             End If
 
-            DBquery = query
-
             CMD = New ADODB.Command
-            CMD.CommandText = DBquery
+            CMD.CommandText = query
             CMD.ActiveConnection = cn
             ' This is set on the shared connection, so it also applies to later recordsets opened
             ' through cn.
@@ -178,7 +175,6 @@ Public Class DBLayer
         'auf leere connection prüfen:
         If IsNothing(cn.ConnectionString) Then
             LocalSettings.enableDB = False
-            LocalSettings.enableDB = False
             MainWindow.QCMsgBox("ODBC connection string not defined", MainWindow.LogTypes.LogTypeError)
             Return Nothing
         Else
@@ -216,25 +212,22 @@ Public Class DBLayer
     ''' </summary>
     Shared Function execute_Command(ByVal command As String, ByVal makeLog As Boolean) As Boolean
         Dim dt As New DataTable
-        Dim hoinsert As String
-        Dim hoQuery As String
+        Dim loggedCommand As String
         Dim CMD As ADODB.Command
 
         'auf leere connection prüfen:
         If IsNothing(cn) Then
             LocalSettings.enableDB = False
-            LocalSettings.enableDB = False
             MainWindow.QCMsgBox("ODBC connection string not defined", MainWindow.LogTypes.LogTypeError)
             Return False
         End If
         Try
-            hoinsert = command
             CMD = New ADODB.Command
-            CMD.CommandText = hoinsert
+            CMD.CommandText = command
             CMD.ActiveConnection = cn
             CMD.Execute()
-            hoQuery = command.Replace("'", "°")
-            If makeLog Then MainWindow.LogEntry("SQL command", MainWindow.LogTypes.LogTypInformation, hoQuery)
+            loggedCommand = command.Replace("'", "°")
+            If makeLog Then MainWindow.LogEntry("SQL command", MainWindow.LogTypes.LogTypInformation, loggedCommand)
         Catch ex As Exception
             MainWindow.QCMsgBox(ex, False)
             Return False
