@@ -236,24 +236,24 @@ Public Class QuestionnaireCsvDataParser
     Private Shared Sub Rework(ByRef finalLine As String, ByRef QText As String)
 
         Dim StartPos As Integer
-        Dim AnfString As String
+        Dim StartString As String
         Dim EndString As String
-        Dim okis, NEWstring As String
+        Dim quotedPart, NEWstring As String
 
-        AnfString = ",""" 'fixed subtring (marking start position)
+        StartString = ",""" 'fixed subtring (marking start position)
         EndString = """," 'fixed subtring (marking end position)
 
-        StartPos = finalLine.IndexOf(AnfString) ' Start position
+        StartPos = finalLine.IndexOf(StartString) ' Start position
         Dim EndPos = finalLine.IndexOf(EndString) ' End position
 
         If (StartPos > 0 And EndPos > StartPos) Then
-            okis = finalLine.Substring(StartPos, EndPos - StartPos)
-            NEWstring = okis.Substring(2, okis.Length - 2)
+            quotedPart = finalLine.Substring(StartPos, EndPos - StartPos)
+            NEWstring = quotedPart.Substring(2, quotedPart.Length - 2)
             NEWstring = NEWstring.Replace(",", " ") ' remove comma from string (to get proper CSV line)
             ' Replace acts on every occurrence of that text in the line, not only inside the
             ' quotes.
-            finalLine = finalLine.Replace(okis.Substring(2, okis.Length - 2), NEWstring)
-            QText = okis.Substring(2, okis.Length - 2).Replace("""""", """") ' String in "  chars with comma
+            finalLine = finalLine.Replace(quotedPart.Substring(2, quotedPart.Length - 2), NEWstring)
+            QText = quotedPart.Substring(2, quotedPart.Length - 2).Replace("""""", """") ' String in "  chars with comma
         End If
 
     End Sub
