@@ -20,8 +20,8 @@ Public Class FileName
 		End Set
 	End Property
 
-    Public Sub New(p1 As String)
-        _fileName = p1
+    Public Sub New(fullName As String)
+        _fileName = fullName
     End Sub
 
 	Private _qqguid As String
