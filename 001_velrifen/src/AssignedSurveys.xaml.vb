@@ -619,7 +619,7 @@ Public Class AssignedSurveys
 
                                 ' The status becomes SENT only when the Outlook call reports
                                 ' success, so a cancelled or failed send leaves the row unchanged.
-                                PartnersSurveysSaveDB.SetStatus(m_Partner.QQGUID, "SENT", m_Partner.Survey.SurveyGUIId.ToString)
+                                PartnersSurveysSaveDB.SetStatus(m_Partner.QQGUID, "SENT", m_Partner.Survey.SurveyGUID.ToString)
                             End If
 
 
@@ -662,7 +662,7 @@ Public Class AssignedSurveys
                             email = m_Partner.Partner.PartnerEmail
                             files.Add(FileName)
                             ids.Add(m_Partner.QQGUID)
-                            sids.Add(m_Partner.Survey.SurveyGUIId.ToString)
+                            sids.Add(m_Partner.Survey.SurveyGUID.ToString)
 
                         End If
                     Next

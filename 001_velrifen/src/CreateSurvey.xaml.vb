@@ -58,7 +58,7 @@ Partial Public Class CreateSurvey
         _selectedQM = selectedQL.QQGUID
         ' The GUID is stored in its default hyphenated 36-character string form.
         _newSurvey.SurveySQLId = _selectedQM.ToString
-        _newSurvey.SurveyGUIId = Guid.NewGuid ' a new survey gets its id here, so Add new can save it
+        _newSurvey.SurveyGUID = Guid.NewGuid ' a new survey gets its id here, so Add new can save it
         _newSurvey.SurveyText = txtText.Text
         _newSurvey.SurveyQQdescription = selectedQL.Description
         _newSurvey.SurveyStatus = SurveySaveDB.loadStatusList().FirstOrDefault()?.Status ' a new survey starts in the first status

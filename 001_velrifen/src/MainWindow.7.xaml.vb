@@ -438,7 +438,7 @@ Partial Public Class MainWindow
                 ' one.
                 If Nz(answers.LANGUAGE, "").ToString.Length > 0 Then y.LANGUAGE = answers.LANGUAGE
                 y.XNAME = u.SurveyText
-                y.XID = u.SurveyGUIId.ToString
+                y.XID = u.SurveyGUID.ToString
 
                 Return y
             End If

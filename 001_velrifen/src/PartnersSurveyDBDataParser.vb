@@ -185,7 +185,7 @@ Public Class PartnersSurveyDBDataParser
                         ps.QQGUID = rs.Fields("QQGUID").Value.ToString
                     End If
                     If rs.Fields("sID").Value Is DBNull.Value = False Then
-                        ps.Survey.SurveyGUIId = Guid.Parse(rs.Fields("sID").Value.ToString)
+                        ps.Survey.SurveyGUID = Guid.Parse(rs.Fields("sID").Value.ToString)
                     End If
                     If rs.Fields("pID").Value Is DBNull.Value = False Then
                         ps.Partner.PartnerId = rs.Fields("pID").Value.ToString

@@ -75,7 +75,7 @@ Public Class SurveyDBDataParser
     ''' </summary>
     Public Shared Function SurveyToDB(ByVal s As SurveyModel) As String
         If s.SurveyId = "" Then
-            s.SurveyGUIId = Guid.NewGuid
+            s.SurveyGUID = Guid.NewGuid
         End If
         If QuestionnaireDBDataParser.SaveRow("tbl_survey", {"SID", "stext", "sstatus", "sdate_begin", "sdate_end", "sqlID", "comment"},
                                              {s.SurveyId, s.SurveyText, s.SurveyStatus, s.SurveyBeginDate, s.SurveyEndDate, s.SurveySQLId, s.SurveyComment}) Is Nothing Then

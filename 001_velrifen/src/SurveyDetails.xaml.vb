@@ -670,7 +670,7 @@ Public Class SurveyDetails
                     ' The status becomes SENT only when Outlook reports success. The grid reloads
                     ' either way, but the bar is not recomputed here.
                     If mailsent Then
-                        PartnersSurveysSaveDB.SetStatus(spqm.QQGUID, "SENT", Survey.SurveyGUIId.ToString())
+                        PartnersSurveysSaveDB.SetStatus(spqm.QQGUID, "SENT", Survey.SurveyGUID.ToString())
                     End If
                     SetGridDatasource(True)
                 Else
@@ -698,7 +698,7 @@ Public Class SurveyDetails
         Try
             If (IsNothing(dgp) = False) AndAlso IsNothing(dgp.SelectedItem) = False Then
                 Dim spqm As SurveyPartnersModel = dgp.SelectedItem
-                PartnersSurveysSaveDB.SetStatus(spqm.QQGUID, spqm.slstatus, Survey.SurveyGUIId.ToString())
+                PartnersSurveysSaveDB.SetStatus(spqm.QQGUID, spqm.slstatus, Survey.SurveyGUID.ToString())
             End If
         Catch ex As Exception
         End Try

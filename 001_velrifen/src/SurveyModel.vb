@@ -54,7 +54,7 @@ Public Class SurveyModel
             Me.Set(SurveyIdPropertyName, _SurveyId, Guid.Parse(value))
         End Set
     End Property
-    Public Property SurveyGUIId As Guid?
+    Public Property SurveyGUID As Guid?
         Get
             Return _SurveyId
         End Get
