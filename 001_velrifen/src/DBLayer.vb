@@ -141,7 +141,7 @@ Public Class DBLayer
     ''' A static client cursor makes RecordCount exact. It returns -2 on error, which callers
     ''' comparing with 0 read as "rows exist".
     ''' </summary>
-    Shared Function countQuerry(query As String) As Long
+    Shared Function countQuery(query As String) As Long
 
         Dim rs As New ADODB.Recordset
         Dim count As Long
@@ -164,7 +164,7 @@ Public Class DBLayer
     ''' <summary>
     ''' make a SELECT and give bak the first record field without any logging
     ''' </summary>
-    Shared Function LookUpQuerry(ByVal query As String, Optional ByVal ExceptionMsg As Boolean = True) As String
+    Shared Function LookUpQuery(ByVal query As String, Optional ByVal ExceptionMsg As Boolean = True) As String
 
         ' Gives a value only when the query returns exactly one row. No row, several rows, DBNull
         ' or an error all give Nothing. cn must already exist, because its ConnectionString is
@@ -262,7 +262,7 @@ Public Class DBLayer
         Dim query As String
         Dim result As String
         query = "select pvalue from tbl_parameter where parameter = '" & SqlQuote(Parameter) & "'"
-        result = LookUpQuerry(query, True)
+        result = LookUpQuery(query, True)
 
         Return result
 
@@ -326,15 +326,15 @@ Public Class DBLayer
         Dim result As String
 
         query = "select pvalue from stbl_qctypes_values where parameter = '" & SqlQuote(Parameter) & "' and isocode = '" & SqlQuote(language) & "' and qc_type = '" & SqlQuote(qc_type) & "'"
-        result = LookUpQuerry(query, True)
+        result = LookUpQuery(query, True)
 
         ' VB string comparison treats Nothing as "", so both a missing row and an empty value fall
         ' back to the row for any language.
         If result = "" Then
-            ' If several languages have a row, there is more than one match, and LookUpQuerry
+            ' If several languages have a row, there is more than one match, and LookUpQuery
             ' returns Nothing.
             query = "select pvalue from stbl_qctypes_values where parameter = '" & SqlQuote(Parameter) & "' and qc_type = '" & SqlQuote(qc_type) & "'"
-            result = LookUpQuerry(query, True)
+            result = LookUpQuery(query, True)
 
             If result = "" Then
                 'fehler loggen, optionaler Parameter fehlt in tabelle !

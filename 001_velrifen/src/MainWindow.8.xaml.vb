@@ -223,9 +223,9 @@ Partial Public Class MainWindow
                 SurveyProgressOptions.Add(liststatus)
                 ComboboxSurveyProgress.Items.Add(liststatus.Status)
             Next
-            Dim slstatus = DBLayer.LookUpQuerry("select slstatus from tbl_survey_partners where QQGUID = '" & model.QQGUID.ToString() & "'", True)
+            Dim slstatus = DBLayer.LookUpQuery("select slstatus from tbl_survey_partners where QQGUID = '" & model.QQGUID.ToString() & "'", True)
             ' Nz turns a missing header row or a null status into "".
-            Dim laststatus As String = Nz(DBLayer.LookUpQuerry("select sastatus from tbl_answerheader where aID = '" & model.QQAGUID.ToString() & "'", True), "")
+            Dim laststatus As String = Nz(DBLayer.LookUpQuery("select sastatus from tbl_answerheader where aID = '" & model.QQAGUID.ToString() & "'", True), "")
             If laststatus <> "" Then
                 ComboboxSurveyProgress.Text = laststatus
             Else

@@ -105,7 +105,7 @@ Partial Public Class MainWindow
                             ' A translation for this language takes precedence. If the lookup
                             ' returns Nothing, the base answer text is used. If both are missing,
                             ' AnswerText keeps its default.
-                            Dim AnswerText_t As String = DBLayer.LookUpQuerry("SELECT Answertext FROM tbl_answeroptions_t where aid = '" _
+                            Dim AnswerText_t As String = DBLayer.LookUpQuery("SELECT Answertext FROM tbl_answeroptions_t where aid = '" _
                                                                               & answer.AnswerInternalId.ToString & "' and isocode = '" _
                                                                               & Question.QM_language.ToLower.Replace("'", "''") & "'", True)
                             If IsNothing(AnswerText_t) Then
@@ -129,7 +129,7 @@ Partial Public Class MainWindow
                             Else
                                 answer.AnswerInternalId = New Guid
                             End If
-                            Dim AnswerText_t As String = DBLayer.LookUpQuerry("SELECT Answertext FROM tbl_answeroptions_t where aid = '" _
+                            Dim AnswerText_t As String = DBLayer.LookUpQuery("SELECT Answertext FROM tbl_answeroptions_t where aid = '" _
                                                                               & answer.AnswerInternalId.ToString & "' and isocode = '" _
                                                                               & Question.QM_language.ToLower.Replace("'", "''") & "'", True)
                             If IsNothing(AnswerText_t) Then
@@ -184,7 +184,7 @@ Partial Public Class MainWindow
             ' Each question is compared with the base text in tbl_questions, not with a
             ' translation.
             Dim searchQuestion = "SELECT qText FROM tbl_questions WHERE qID='" & CStr(mQuestions(i).QuestionInternalId.ToString) & "'"
-            Dim qX = DBLayer.LookUpQuerry(searchQuestion, True)
+            Dim qX = DBLayer.LookUpQuery(searchQuestion, True)
             ' A question with no stored text, or no row at all, counts as new and is queued.
             If String.IsNullOrEmpty(qX) Then
                 changeQuestion.Add(mQuestions(i))

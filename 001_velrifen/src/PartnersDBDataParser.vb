@@ -16,12 +16,12 @@ Public Class PartnersDBDataParser
         Try
             ' Reads max(ID) as a string, and + converts it to a number, so "41" gives 42.
             If MainWindow.Nz(partner.PartnerId.ToString, "") = "" Then
-                myID = DBLayer.LookUpQuerry("select max(ID) from tbl_partners")
+                myID = DBLayer.LookUpQuery("select max(ID) from tbl_partners")
                 partner.PartnerId = myID + 1
             End If
-            ' countQuerry gives -2 on error, which is not 0, so a failed count takes the update
+            ' countQuery gives -2 on error, which is not 0, so a failed count takes the update
             ' branch.
-            If DBLayer.countQuerry("select * from tbl_partners where pID = '" & DBLayer.SqlQuote(partner.PartnerId.ToString) & "'") = 0 Then
+            If DBLayer.countQuery("select * from tbl_partners where pID = '" & DBLayer.SqlQuote(partner.PartnerId.ToString) & "'") = 0 Then
                 ' PartnerTitle.ToString writes the member name, M, F or C, which DBToSPartner maps
                 ' back.
                 success = DBLayer.execute_Command("insert into tbl_partners (pID, pCompany, pName, pEMail, pTelephone, pStatus, title, isocode) values(" &

@@ -150,7 +150,7 @@ Public Class PartnersSurveyDBDataParser
     Public Shared Function SurveyPartnerToDB(ByVal ps As PartnersSurveyModel) As Boolean
         Try
 
-            If DBLayer.countQuerry("select * from tbl_survey_partners where sID = '" & Replace(ps.Survey.SurveyId, "'", "''") & "' and pID = '" & Replace(ps.Partner.PartnerId, "'", "''") & "'") > 0 Then
+            If DBLayer.countQuery("select * from tbl_survey_partners where sID = '" & Replace(ps.Survey.SurveyId, "'", "''") & "' and pID = '" & Replace(ps.Partner.PartnerId, "'", "''") & "'") > 0 Then
                 Return False
             End If
 

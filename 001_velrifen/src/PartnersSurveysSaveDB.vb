@@ -47,11 +47,11 @@ Public Class PartnersSurveysSaveDB
         End If
         If SID = "" Then
             ' When SID is omitted, it is resolved from the link row that was just updated.
-            SID = LookUpQuerry("select sID from tbl_survey_partners where QQGUID = '" & Replace(QQGUID, "'", "''") & "'", True)
+            SID = LookUpQuery("select sID from tbl_survey_partners where QQGUID = '" & Replace(QQGUID, "'", "''") & "'", True)
         End If
         ' Counting runs after the update, so the link just changed already matches newstatus and
         ' is not counted.
-        Dim c As Integer = CInt(countQuerry("select  * from tbl_survey_partners where slstatus <> '" & Replace(newstatus, "'", "''") & "' and sID = '" & Replace(SID, "'", "''") & "' "))
+        Dim c As Integer = CInt(countQuery("select  * from tbl_survey_partners where slstatus <> '" & Replace(newstatus, "'", "''") & "' and sID = '" & Replace(SID, "'", "''") & "' "))
         If c = 0 Then
             b = execute_Command("UPDATE tbl_survey set sstatus = '" & Replace(newstatus, "'", "''") & "' where SID = '" & Replace(SID, "'", "''") & "'")
         End If

@@ -116,7 +116,7 @@ Public Class Reorg
                         hashKeyQ = GuIDQ.ToString
                         ' A missing translation is detected by Nothing for this question ID and
                         ' the lower-cased questionnaire language.
-                        isCheck = DBLayer.LookUpQuerry("SELECT  tbl_questions_t.qID FROM tbl_questions_t WHERE (((tbl_questions_t.qID)='" + hashKeyQ + "') AND ((tbl_questions_t.isocode)='" + qm.LANGUAGE.ToLower.Replace("'", "''") + "'));", True)
+                        isCheck = DBLayer.LookUpQuery("SELECT  tbl_questions_t.qID FROM tbl_questions_t WHERE (((tbl_questions_t.qID)='" + hashKeyQ + "') AND ((tbl_questions_t.isocode)='" + qm.LANGUAGE.ToLower.Replace("'", "''") + "'));", True)
                         If IsNothing(isCheck) Then
                             RLogEntry("Insert questions into DB for " + description + " Question: " + q.QuestionText + " Language: " + qm.LANGUAGE, MainWindow.LogTypes.LogTypWarning)
 

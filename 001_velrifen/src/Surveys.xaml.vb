@@ -647,7 +647,7 @@ Public Class Surveys
                         ' Single quotes are doubled so the type value stays inside the SQL string
                         ' literal. The lookup decides between mailing per partner and saving one
                         ' local PDF.
-                        Dim en = DBLayer.LookUpQuerry("select survey_by_partner from stbl_qctypes where qc_type = '" & finalQuest.QCTYPE.ToString.Replace("'", "''") & "'", True)
+                        Dim en = DBLayer.LookUpQuery("select survey_by_partner from stbl_qctypes where qc_type = '" & finalQuest.QCTYPE.ToString.Replace("'", "''") & "'", True)
                         ' A Nothing result converts to False, so a type without a row takes the
                         ' local PDF branch.
                         If CType(en, Boolean) Then

@@ -781,7 +781,7 @@ Public Class TranslateHelper
         ' stays one SQL string literal. A Nothing code throws here at ToLower before any fallback
         ' is tried.
         If DBLayer.connection Is Nothing Then Return Nothing ' no connection yet, as at the update check
-        Return DBLayer.LookUpQuerry("select ttext from stbl_translation where key = '" & Replace(key, "'", "''") & "' and isocode = '" & Replace(pLanguageIsoCode.ToLower(), "'", "''") & "'", False)
+        Return DBLayer.LookUpQuery("select ttext from stbl_translation where key = '" & Replace(key, "'", "''") & "' and isocode = '" & Replace(pLanguageIsoCode.ToLower(), "'", "''") & "'", False)
     End Function
 
 End Class
