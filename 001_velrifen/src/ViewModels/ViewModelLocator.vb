@@ -59,11 +59,11 @@ Namespace ViewModels
                     End If
 
                     Dim mField As System.Reflection.FieldInfo = enumKey.[GetType]().GetField(enumKey.ToString())
-                    Dim DecripAttributes As Global.System.ComponentModel.DescriptionAttribute() = TryCast(mField.GetCustomAttributes(GetType(System.ComponentModel.DescriptionAttribute), False), Global.System.ComponentModel.DescriptionAttribute())
-                    If DecripAttributes.Length > 0 Then
+                    Dim descriptionAttributes As Global.System.ComponentModel.DescriptionAttribute() = TryCast(mField.GetCustomAttributes(GetType(System.ComponentModel.DescriptionAttribute), False), Global.System.ComponentModel.DescriptionAttribute())
+                    If descriptionAttributes.Length > 0 Then
                         ' Only the first Description attribute is used. Its text serves as both
                         ' the translation key and the fallback.
-                        value = TranslateHelper.Translate(DecripAttributes(0).Description, LocalSettings.LANGUAGE, DecripAttributes(0).Description) ' first one
+                        value = TranslateHelper.Translate(descriptionAttributes(0).Description, LocalSettings.LANGUAGE, descriptionAttributes(0).Description) ' first one
                     Else
                         value = enumKey.ToString()
                     End If
