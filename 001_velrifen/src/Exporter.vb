@@ -256,12 +256,11 @@ Public Class Exporter
         ' Every value goes into a single-quoted literal through EscapeJavaScriptText. Without a CC
         ' address no line break follows, which still parses because each statement ends in a
         ' semicolon.
-        Dim result As String =
+        Return _
             "var cToAddr = '" & EscapeJavaScriptText(pToAddress) & "';" & vbCrLf &
             If(pToCCAddress <> "", "var cCCAddr = '" & EscapeJavaScriptText(pToCCAddress) & "';" & vbCrLf, "var cCCAddr = '';") &
             "var cSubLine = '" & EscapeJavaScriptText(pHeader) & "';" & vbCrLf &
             "var cBody = '" & EscapeJavaScriptText(pBody) & "';" & vbCrLf & If(pAttachPDF = True, "this.mailDoc({bUI: true, cTo: cToAddr, cCc: cCCAddr, cSubject: cSubLine, cMsg: cBody});", "app.mailMsg({bUI: true, cTo: cToAddr, cCc: cCCAddr, cSubject: cSubLine, cMsg: cBody});")
-        Return result
     End Function
 
     ''' <summary>

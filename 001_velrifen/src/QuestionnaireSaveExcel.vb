@@ -41,12 +41,10 @@ Public Class QuestionnaireSaveExcel
     ''' </summary>
     Public Shared Function LoadQuestionnair(filePath As String) As QuestionnaireModel
 
-        Dim q As QuestionnaireModel = Nothing
         Dim exApp As New Excel.Application
 
         Dim wb As Excel.Workbook = exApp.Workbooks.Open(filePath)
 
-        q = QuestionnaireExcelDataParser.ExcelToQuestionnaire(wb)
-        Return q
+        Return QuestionnaireExcelDataParser.ExcelToQuestionnaire(wb)
     End Function
 End Class
