@@ -68,7 +68,6 @@ Public Class DBLayer
     ''' </summary>
     Shared Function execute_Query(ByVal query As String) As ADODB.Recordset
         Dim rs As New ADODB.Recordset
-        Dim DBquery As String
         Dim CMD As ADODB.Command
 
         Try
@@ -77,10 +76,8 @@ Public Class DBLayer
                 open_connection("")
             End If
 
-            DBquery = query
-
             CMD = New ADODB.Command
-            CMD.CommandText = DBquery
+            CMD.CommandText = query
             CMD.ActiveConnection = cn
             ' This is set on the shared connection, so it also applies to later recordsets opened
             ' through cn.
@@ -144,7 +141,7 @@ Public Class DBLayer
     ''' A static client cursor makes RecordCount exact. It returns -2 on error, which callers
     ''' comparing with 0 read as "rows exist".
     ''' </summary>
-    Shared Function countQuerry(query As String) As Long
+    Shared Function countQuery(query As String) As Long
 
         Dim rs As New ADODB.Recordset
         Dim count As Long
@@ -167,7 +164,7 @@ Public Class DBLayer
     ''' <summary>
     ''' make a SELECT and give bak the first record field without any logging
     ''' </summary>
-    Shared Function LookUpQuerry(ByVal query As String, Optional ByVal ExceptionMsg As Boolean = True) As String
+    Shared Function LookUpQuery(ByVal query As String, Optional ByVal ExceptionMsg As Boolean = True) As String
 
         ' Gives a value only when the query returns exactly one row. No row, several rows, DBNull
         ' or an error all give Nothing. cn must already exist, because its ConnectionString is
@@ -177,7 +174,6 @@ Public Class DBLayer
         result = ""
         'auf leere connection prüfen:
         If IsNothing(cn.ConnectionString) Then
-            LocalSettings.enableDB = False
             LocalSettings.enableDB = False
             MainWindow.QCMsgBox("ODBC connection string not defined", MainWindow.LogTypes.LogTypeError)
             Return Nothing
@@ -216,25 +212,22 @@ Public Class DBLayer
     ''' </summary>
     Shared Function execute_Command(ByVal command As String, ByVal makeLog As Boolean) As Boolean
         Dim dt As New DataTable
-        Dim hoinsert As String
-        Dim hoQuery As String
+        Dim loggedCommand As String
         Dim CMD As ADODB.Command
 
         'auf leere connection prüfen:
         If IsNothing(cn) Then
             LocalSettings.enableDB = False
-            LocalSettings.enableDB = False
             MainWindow.QCMsgBox("ODBC connection string not defined", MainWindow.LogTypes.LogTypeError)
             Return False
         End If
         Try
-            hoinsert = command
             CMD = New ADODB.Command
-            CMD.CommandText = hoinsert
+            CMD.CommandText = command
             CMD.ActiveConnection = cn
             CMD.Execute()
-            hoQuery = command.Replace("'", "°")
-            If makeLog Then MainWindow.LogEntry("SQL command", MainWindow.LogTypes.LogTypInformation, hoQuery)
+            loggedCommand = command.Replace("'", "°")
+            If makeLog Then MainWindow.LogEntry("SQL command", MainWindow.LogTypes.LogTypInformation, loggedCommand)
         Catch ex As Exception
             MainWindow.QCMsgBox(ex, False)
             Return False
@@ -269,7 +262,7 @@ Public Class DBLayer
         Dim query As String
         Dim result As String
         query = "select pvalue from tbl_parameter where parameter = '" & SqlQuote(Parameter) & "'"
-        result = LookUpQuerry(query, True)
+        result = LookUpQuery(query, True)
 
         Return result
 
@@ -333,15 +326,15 @@ Public Class DBLayer
         Dim result As String
 
         query = "select pvalue from stbl_qctypes_values where parameter = '" & SqlQuote(Parameter) & "' and isocode = '" & SqlQuote(language) & "' and qc_type = '" & SqlQuote(qc_type) & "'"
-        result = LookUpQuerry(query, True)
+        result = LookUpQuery(query, True)
 
         ' VB string comparison treats Nothing as "", so both a missing row and an empty value fall
         ' back to the row for any language.
         If result = "" Then
-            ' If several languages have a row, there is more than one match, and LookUpQuerry
+            ' If several languages have a row, there is more than one match, and LookUpQuery
             ' returns Nothing.
             query = "select pvalue from stbl_qctypes_values where parameter = '" & SqlQuote(Parameter) & "' and qc_type = '" & SqlQuote(qc_type) & "'"
-            result = LookUpQuerry(query, True)
+            result = LookUpQuery(query, True)
 
             If result = "" Then
                 'fehler loggen, optionaler Parameter fehlt in tabelle !

@@ -256,12 +256,11 @@ Public Class Exporter
         ' Every value goes into a single-quoted literal through EscapeJavaScriptText. Without a CC
         ' address no line break follows, which still parses because each statement ends in a
         ' semicolon.
-        Dim result As String =
+        Return _
             "var cToAddr = '" & EscapeJavaScriptText(pToAddress) & "';" & vbCrLf &
             If(pToCCAddress <> "", "var cCCAddr = '" & EscapeJavaScriptText(pToCCAddress) & "';" & vbCrLf, "var cCCAddr = '';") &
             "var cSubLine = '" & EscapeJavaScriptText(pHeader) & "';" & vbCrLf &
             "var cBody = '" & EscapeJavaScriptText(pBody) & "';" & vbCrLf & If(pAttachPDF = True, "this.mailDoc({bUI: true, cTo: cToAddr, cCc: cCCAddr, cSubject: cSubLine, cMsg: cBody});", "app.mailMsg({bUI: true, cTo: cToAddr, cCc: cCCAddr, cSubject: cSubLine, cMsg: cBody});")
-        Return result
     End Function
 
     ''' <summary>
@@ -287,9 +286,8 @@ Public Class Exporter
 
         Dim iHeight As Integer = Math.Min(80, pImg.Height)
         Dim iWidth As Integer = Math.Min(120, pImg.Width)
-        Dim img As System.Drawing.Image = pImg
         ' The logo is zoomed into a 90 x 60 box at 40, 10 whatever its own size.
-        pPage.Graphics.DrawImage(img, 40, 10, 90, 60, PictureAlignment.Left, SizeMode.ZoomToFit)
+        pPage.Graphics.DrawImage(pImg, 40, 10, 90, 60, PictureAlignment.Left, SizeMode.ZoomToFit)
         Dim headerFont As New dbAutoTrack.PDFWriter.PDFFont(fontboldname, False)
         Dim linestylePage As New dbAutoTrack.PDFWriter.Border(1, ReadParameterColor("TABLEHEADERBORDERCOLOR", dbAutoTrack.PDFWriter.Graphics.PDFColor.Transparent, questionnaire), dbAutoTrack.PDFWriter.LineStyle.Solid)
         ' Titles over 50 characters use 16 instead of 20 to fit the 300-wide cell.
@@ -684,8 +682,7 @@ Public Class Exporter
     ''' </summary>
     Private Shared Function CountNewLines(pString As String) As Integer
         Dim Lines() As String = pString.Split(vbLf)
-        Dim nX As Integer = Lines.Count - 1
-        Return nX
+        Return Lines.Count - 1
     End Function
 
     ''' <summary>

@@ -74,8 +74,7 @@ Public Class PartnersModel
 
 
     Public Overrides Function ToString() As String
-        Dim txt As String = _PartnerCompany & " / " & _PartnerName
-        Return txt
+        Return _PartnerCompany & " / " & _PartnerName
     End Function
     ''' <summary>
     ''' This constructor fills neither the title list nor the status list. PartnerTitleList is then
@@ -156,8 +155,7 @@ Public Class PartnersModel
 
     Public ReadOnly Property PartnerStatusList() As ArrayList
         Get
-            Dim ary As ArrayList = GetPartnerStatusList()
-            Return ary
+            Return GetPartnerStatusList()
         End Get
     End Property
 
@@ -252,16 +250,14 @@ Public Class SurveyPartnersModel
 
 
         ' The base constructor also runs, so the shared status list is loaded twice per instance.
-        Dim PartnerModel As New PartnersModel
-        _partner = PartnerModel
+        _partner = New PartnersModel
     End Sub
 
     ''' <summary>
     ''' The display text is the nested partner's id, not the inherited PartnerId.
     ''' </summary>
     Public Overrides Function ToString() As String
-        Dim s As String = _partner.PartnerId
-        Return s
+        Return _partner.PartnerId
     End Function
 
     Private _QQGUID As String
@@ -299,7 +295,7 @@ Public Class SurveyPartnersModel
 
         ' Single quotes in sid are doubled before being placed in the SQL.
         Dim RSq As ADODB.Recordset = execute_Query("SELECT tbl_partners.pID, tbl_partners.pCompany, tbl_partners.PName, tbl_partners.pEMail, tbl_partners.pTelephone, tbl_partners.pStatus, tbl_partners.title, tbl_partners.isocode, tbl_survey_partners.QQGUID, tbl_survey_partners.sID,  tbl_survey_partners.slstatus FROM tbl_survey_partners INNER JOIN tbl_partners ON tbl_survey_partners.pID = tbl_partners.pID WHERE (((tbl_survey_partners.sID)='" & Replace(sid, "'", "''") & "'));")
-        oc = PartnersDBDataParser.DBToSParnter(RSq)
+        oc = PartnersDBDataParser.DBToSPartner(RSq)
 
         ' CREATEDonly takes precedence. sStatus filters only when CREATEDonly is False, and an
         ' empty sStatus keeps every row.
@@ -367,10 +363,8 @@ Public Class PartnersSurveyModel
     Public Sub New()
 
 
-        Dim surveyModel As New SurveyModel
-        _Survey = surveyModel
-        Dim PartnerModel As New PartnersModel
-        _Partner = PartnerModel
+        _Survey = New SurveyModel
+        _Partner = New PartnersModel
     End Sub
 
     ''' <summary>

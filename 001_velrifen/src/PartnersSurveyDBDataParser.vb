@@ -13,7 +13,7 @@ Public Class PartnersSurveyDBDataParser
     ''' Returns Nothing when there are no rows, so callers must test for Nothing rather than Count.
     ''' An exception is shown to the user, and the rows read so far are returned.
     ''' </summary>
-    Public Shared Function DBToParntersSurvey(ByVal pid As String) As ObservableCollection(Of PartnersSurveyModel)
+    Public Shared Function DBToPartnersSurvey(ByVal pid As String) As ObservableCollection(Of PartnersSurveyModel)
         Dim partnersurveys As ObservableCollection(Of PartnersSurveyModel) = Nothing
         'load details
 
@@ -150,7 +150,7 @@ Public Class PartnersSurveyDBDataParser
     Public Shared Function SurveyPartnerToDB(ByVal ps As PartnersSurveyModel) As Boolean
         Try
 
-            If DBLayer.countQuerry("select * from tbl_survey_partners where sID = '" & Replace(ps.Survey.SurveyId, "'", "''") & "' and pID = '" & Replace(ps.Partner.PartnerId, "'", "''") & "'") > 0 Then
+            If DBLayer.countQuery("select * from tbl_survey_partners where sID = '" & Replace(ps.Survey.SurveyId, "'", "''") & "' and pID = '" & Replace(ps.Partner.PartnerId, "'", "''") & "'") > 0 Then
                 Return False
             End If
 
@@ -185,7 +185,7 @@ Public Class PartnersSurveyDBDataParser
                         ps.QQGUID = rs.Fields("QQGUID").Value.ToString
                     End If
                     If rs.Fields("sID").Value Is DBNull.Value = False Then
-                        ps.Survey.SurveyGUIId = Guid.Parse(rs.Fields("sID").Value.ToString)
+                        ps.Survey.SurveyGUID = Guid.Parse(rs.Fields("sID").Value.ToString)
                     End If
                     If rs.Fields("pID").Value Is DBNull.Value = False Then
                         ps.Partner.PartnerId = rs.Fields("pID").Value.ToString

@@ -6,7 +6,7 @@ Public Class QuestionnaireSave
     ''' Writes the questionnaire as XML to outputPath. Nothing happens when the path is empty or
     ''' Nothing.
     ''' </summary>
-    Public Shared Sub SaveQuestionnair(ByVal isDesginMode As Boolean, ByVal q As QuestionnaireModel, ByVal outputPath As String, ByVal selectedlanguage As Integer, Optional pCheck As Boolean = True, Optional pSaveAsHidden As Boolean = False)
+    Public Shared Sub SaveQuestionnair(ByVal isDesignMode As Boolean, ByVal q As QuestionnaireModel, ByVal outputPath As String, ByVal selectedlanguage As Integer, Optional pCheck As Boolean = True, Optional pSaveAsHidden As Boolean = False)
 
         If Not String.IsNullOrEmpty(outputPath) Then
 
@@ -26,7 +26,7 @@ Public Class QuestionnaireSave
             ' All changes below apply to the clone, so q keeps its answers and identifiers. Each
             ' save makes a new QQGUID, so saving the same questionnaire twice gives two different
             ' identifiers.
-            If Not isDesginMode Then
+            If Not isDesignMode Then
                 outputQuestion.LK = LocalSettings.LK
                 outputQuestion.QQGUID = Guid.NewGuid
                 outputQuestion.QQAGUID = Nothing
@@ -58,9 +58,7 @@ Public Class QuestionnaireSave
 
                 ' SetAttributes replaces all attributes, so the file ends up with Hidden alone;
                 ' flags such as ReadOnly or Archive are cleared.
-                Dim attr As New FileAttributes
-                attr = FileAttributes.Hidden
-                File.SetAttributes(outputPath, attr)
+                File.SetAttributes(outputPath, FileAttributes.Hidden)
             End If
 
         End If
@@ -70,7 +68,7 @@ Public Class QuestionnaireSave
     ''' Same steps as the file overload but without a path check. It returns Nothing when the
     ''' company and name check fails, so callers must test for that.
     ''' </summary>
-    Public Shared Function SaveQuestionnair(ByVal isDesginMode As Boolean, ByVal q As QuestionnaireModel, ByVal selectedlanguage As Integer, Optional pCheck As Boolean = True) As System.IO.Stream
+    Public Shared Function SaveQuestionnair(ByVal isDesignMode As Boolean, ByVal q As QuestionnaireModel, ByVal selectedlanguage As Integer, Optional pCheck As Boolean = True) As System.IO.Stream
 
         q.DateAndTime = Date.Now
         LocalSettings.LK = ws.Lizenz.LK
@@ -82,7 +80,7 @@ Public Class QuestionnaireSave
 
         Dim outputQuestion As QuestionnaireModel = QuestionnaireCloner.Clone(q)
         Dim outString As String
-        If Not isDesginMode Then
+        If Not isDesignMode Then
             outputQuestion.LK = LocalSettings.LK
             outputQuestion.QQGUID = Guid.NewGuid
             outputQuestion.QQAGUID = Nothing
@@ -102,8 +100,7 @@ Public Class QuestionnaireSave
 
         outString = QuestionnaireXmlDataParser.QuestionnaireToXml(outputQuestion)
         ' The stream holds UTF-8 bytes without a byte order mark and starts at position 0.
-        Dim memstream As MemoryStream = New MemoryStream(Text.Encoding.UTF8.GetBytes(outString))
-        Return memstream
+        Return New MemoryStream(Text.Encoding.UTF8.GetBytes(outString))
 
     End Function
 
