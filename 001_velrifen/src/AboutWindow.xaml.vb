@@ -78,9 +78,9 @@ Partial Public Class AboutWindow
         MyBase.OnApplyTemplate()
         ' PART_TitleBar may be missing from the template. It is only recoloured when it exists and
         ' the title bar is shown.
-        Dim mah As UIElement = Me.GetTemplateChild("PART_TitleBar")
-        If (Me.ShowTitleBar And mah IsNot Nothing) Then
-            mah.SetValue(Panel.BackgroundProperty, New SolidColorBrush(Colors.White))
+        Dim titleBar As UIElement = Me.GetTemplateChild("PART_TitleBar")
+        If (Me.ShowTitleBar And titleBar IsNot Nothing) Then
+            titleBar.SetValue(Panel.BackgroundProperty, New SolidColorBrush(Colors.White))
         End If
 
     End Sub
@@ -172,17 +172,17 @@ Partial Public Class AboutWindow
 
                 txt &= vbNewLine & "stbl_qctypes_values: " & vbNewLine
                 rs = DBLayer.execute_Query("stbl_qctypes_values")
-                Dim param1, param2, param3, param4 As String
+                Dim qcType, isoCode, parameter, qcValue As String
                 While Not rs.EOF
-                    param1 = ""
-                    If Not IsNothing(rs.Fields("qc_type").Value) AndAlso Not IsDBNull(rs.Fields("qc_type").Value) Then param1 = rs.Fields("qc_type").Value
-                    param2 = ""
-                    If Not IsNothing(rs.Fields("isocode").Value) AndAlso Not IsDBNull(rs.Fields("isocode").Value) Then param2 = rs.Fields("isocode").Value
-                    param3 = ""
-                    If Not IsNothing(rs.Fields("parameter").Value) AndAlso Not IsDBNull(rs.Fields("parameter").Value) Then param3 = rs.Fields("parameter").Value
-                    param4 = ""
-                    If Not IsNothing(rs.Fields("pvalue").Value) AndAlso Not IsDBNull(rs.Fields("pvalue").Value) Then param4 = rs.Fields("pvalue").Value
-                    txt &= " " & param1 & "/" & param2 & "/" & param3 & "=" & param4 & vbNewLine
+                    qcType = ""
+                    If Not IsNothing(rs.Fields("qc_type").Value) AndAlso Not IsDBNull(rs.Fields("qc_type").Value) Then qcType = rs.Fields("qc_type").Value
+                    isoCode = ""
+                    If Not IsNothing(rs.Fields("isocode").Value) AndAlso Not IsDBNull(rs.Fields("isocode").Value) Then isoCode = rs.Fields("isocode").Value
+                    parameter = ""
+                    If Not IsNothing(rs.Fields("parameter").Value) AndAlso Not IsDBNull(rs.Fields("parameter").Value) Then parameter = rs.Fields("parameter").Value
+                    qcValue = ""
+                    If Not IsNothing(rs.Fields("pvalue").Value) AndAlso Not IsDBNull(rs.Fields("pvalue").Value) Then qcValue = rs.Fields("pvalue").Value
+                    txt &= " " & qcType & "/" & isoCode & "/" & parameter & "=" & qcValue & vbNewLine
                     rs.MoveNext()
                 End While
 
@@ -195,32 +195,32 @@ Partial Public Class AboutWindow
 
                     max = max + 1
 
-                    Dim param6 As String = ""
-                    If Not IsNothing(rs.Fields("sdate").Value) AndAlso Not IsDBNull(rs.Fields("sdate").Value) Then param6 = rs.Fields("sdate").Value
-                    Dim param7 As String = ""
-                    If Not IsNothing(rs.Fields("stext").Value) AndAlso Not IsDBNull(rs.Fields("stext").Value) Then param7 = rs.Fields("stext").Value
-                    Dim param8 As String = ""
-                    If Not IsNothing(rs.Fields("styp").Value) AndAlso Not IsDBNull(rs.Fields("styp").Value) Then param8 = rs.Fields("styp").Value
+                    Dim logDate As String = ""
+                    If Not IsNothing(rs.Fields("sdate").Value) AndAlso Not IsDBNull(rs.Fields("sdate").Value) Then logDate = rs.Fields("sdate").Value
+                    Dim logText As String = ""
+                    If Not IsNothing(rs.Fields("stext").Value) AndAlso Not IsDBNull(rs.Fields("stext").Value) Then logText = rs.Fields("stext").Value
+                    Dim logType As String = ""
+                    If Not IsNothing(rs.Fields("styp").Value) AndAlso Not IsDBNull(rs.Fields("styp").Value) Then logType = rs.Fields("styp").Value
 
-                    Dim param9 As String = ""
-                    Dim param10 As String = ""
-                    Dim param11 As String = ""
-                    Dim param12 As String = ""
-                    Dim param13 As String = ""
+                    Dim technical As String = ""
+                    Dim objectName As String = ""
+                    Dim objectType As String = ""
+                    Dim user As String = ""
+                    Dim station As String = ""
                     ' These columns are read inside their own Try, so a failure still produces the
                     ' line. The column that failed and every later one stay empty.
                     Try
-                        If Not IsNothing(rs.Fields("stechnical").Value) Then param9 = rs.Fields("stechnical").Value
-                        If Not IsNothing(rs.Fields("oobject").Value) Then param10 = rs.Fields("oobject").Value
-                        If Not IsNothing(rs.Fields("otype").Value) Then param11 = rs.Fields("otype").Value
-                        If Not IsNothing(rs.Fields("qcuser").Value) Then param12 = rs.Fields("qcuser").Value
-                        If Not IsNothing(rs.Fields("qcstation").Value) Then param13 = rs.Fields("qcstation").Value
+                        If Not IsNothing(rs.Fields("stechnical").Value) Then technical = rs.Fields("stechnical").Value
+                        If Not IsNothing(rs.Fields("oobject").Value) Then objectName = rs.Fields("oobject").Value
+                        If Not IsNothing(rs.Fields("otype").Value) Then objectType = rs.Fields("otype").Value
+                        If Not IsNothing(rs.Fields("qcuser").Value) Then user = rs.Fields("qcuser").Value
+                        If Not IsNothing(rs.Fields("qcstation").Value) Then station = rs.Fields("qcstation").Value
                     Catch ex As Exception
 
                     End Try
 
                     ' Line format: date/type/text=technical | otype/object/user/station.
-                    txt &= " " & param6 & "/" & param8 & "/" & param7 & "=" & param9 & " | " & param11 & "/" & param10 & "/" & param12 & "/" & param13 & vbNewLine
+                    txt &= " " & logDate & "/" & logType & "/" & logText & "=" & technical & " | " & objectType & "/" & objectName & "/" & user & "/" & station & vbNewLine
 
                     rs.MoveNext()
                 End While
@@ -238,7 +238,7 @@ Partial Public Class AboutWindow
 
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As RoutedEventArgs) Handles btnDisclaimer.Click
+    Private Sub btnDisclaimer_Click(sender As Object, e As RoutedEventArgs) Handles btnDisclaimer.Click
         System.Diagnostics.Process.Start(LocalSettings.termsandconditionslink)
     End Sub
 
