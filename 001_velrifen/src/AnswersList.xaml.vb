@@ -89,8 +89,8 @@ Class AnswersList
         Try
             ' With nothing selected the cast gives Nothing and reading AID throws, so OK without a
             ' selection returns "".
-            Dim selectedquel As AnswerHeader = CType(cb_answerslist.SelectedItem, AnswerHeader)
-            _selectedAID = selectedquel.AID
+            Dim selectedHeader As AnswerHeader = CType(cb_answerslist.SelectedItem, AnswerHeader)
+            _selectedAID = selectedHeader.AID
         Catch ex As Exception
             _selectedAID = ""
         End Try
@@ -145,7 +145,7 @@ Class AnswersList
 
     Private Sub cb_answerslist_SelectionChanged(sender As Object, e As Controls.SelectionChangedEventArgs) Handles cb_answerslist.SelectionChanged
 
-        Dim selectedquel As AnswerHeader = CType(cb_answerslist.SelectedItem, AnswerHeader)
+        Dim selectedHeader As AnswerHeader = CType(cb_answerslist.SelectedItem, AnswerHeader)
 
     End Sub
 

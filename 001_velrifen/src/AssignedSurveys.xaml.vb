@@ -582,9 +582,9 @@ Public Class AssignedSurveys
                 If dg.SelectedItems.Count = 1 Then
 
                     If dg.SelectedItem IsNot Nothing Then
-                        Dim m_Partner = DirectCast(dg.SelectedItem, PartnersSurveyModel)
+                        Dim assignedSurvey = DirectCast(dg.SelectedItem, PartnersSurveyModel)
                         Dim model As QuestionnaireModel =
-                                QuestionnaireSaveDB.LoadQuestionnair(m_Partner.Survey.SurveySQLId)
+                                QuestionnaireSaveDB.LoadQuestionnair(assignedSurvey.Survey.SurveySQLId)
                         If Not model Is Nothing Then
 
                             model.QQCompany = Nz(LocalSettings.company, "")
@@ -597,7 +597,7 @@ Public Class AssignedSurveys
 
                             ' Guid.Parse throws on a malformed QQGUID. The outer Catch then shows
                             ' the error before any PDF is written or mail is sent.
-                            model.QQGUID = Guid.Parse(m_Partner.QQGUID)
+                            model.QQGUID = Guid.Parse(assignedSurvey.QQGUID)
                             Dim companylogo As System.Drawing.Image
                             Try
 
@@ -615,11 +615,11 @@ Public Class AssignedSurveys
                             m_CreatePDF(model, FileName, selectedlanguage, companylogo, model.Description, "", PartnersSurveyModel.language)
                             companylogo.Dispose()
 
-                            If FsendEmailByOutlook(m_Partner.Partner.PartnerEmail, FileName, model, Nothing, Nothing) Then
+                            If FsendEmailByOutlook(assignedSurvey.Partner.PartnerEmail, FileName, model, Nothing, Nothing) Then
 
                                 ' The status becomes SENT only when the Outlook call reports
                                 ' success, so a cancelled or failed send leaves the row unchanged.
-                                PartnersSurveysSaveDB.SetStatus(m_Partner.QQGUID, "SENT", m_Partner.Survey.SurveyGUID.ToString)
+                                PartnersSurveysSaveDB.SetStatus(assignedSurvey.QQGUID, "SENT", assignedSurvey.Survey.SurveyGUID.ToString)
                             End If
 
 
@@ -635,9 +635,9 @@ Public Class AssignedSurveys
                     Dim files, ids, sids As New List(Of String)
                     For i = 0 To dg.SelectedItems.Count - 1
 
-                        Dim m_Partner = DirectCast(dg.SelectedItems(i), PartnersSurveyModel)
+                        Dim assignedSurvey = DirectCast(dg.SelectedItems(i), PartnersSurveyModel)
                         Dim model As QuestionnaireModel =
-                                QuestionnaireSaveDB.LoadQuestionnair(m_Partner.Survey.SurveySQLId)
+                                QuestionnaireSaveDB.LoadQuestionnair(assignedSurvey.Survey.SurveySQLId)
                         If Not IsNothing(model) Then
                             model.QQCompany = Nz(LocalSettings.company, "")
                             model.QQName = Nz(LocalSettings.username, "")
@@ -645,7 +645,7 @@ Public Class AssignedSurveys
                             model.QQTelphone = Nz(LocalSettings.telephone, "")
                             model.QQAName = Partner.PartnerName
                             model.QQACompany = Partner.PartnerCompany
-                            model.QQGUID = Guid.Parse(m_Partner.QQGUID)
+                            model.QQGUID = Guid.Parse(assignedSurvey.QQGUID)
                             Dim companylogo As System.Drawing.Image
 
                             Try
@@ -659,10 +659,10 @@ Public Class AssignedSurveys
                             Dim FileName As String = System.IO.Path.GetTempPath() & cleanFileName(model.Description & "_" & Partner.PartnerName & ".pdf")
                             m_CreatePDF(model, FileName, selectedlanguage, companylogo, model.Description, "", PartnersSurveyModel.language)
                             companylogo.Dispose()
-                            email = m_Partner.Partner.PartnerEmail
+                            email = assignedSurvey.Partner.PartnerEmail
                             files.Add(FileName)
-                            ids.Add(m_Partner.QQGUID)
-                            sids.Add(m_Partner.Survey.SurveyGUID.ToString)
+                            ids.Add(assignedSurvey.QQGUID)
+                            sids.Add(assignedSurvey.Survey.SurveyGUID.ToString)
 
                         End If
                     Next
@@ -702,10 +702,9 @@ Public Class AssignedSurveys
                 Exit Sub
             End If
 
-            Dim partnerKey = DirectCast(datagrid.SelectedItem, PartnersSurveyModel)
+            Dim assignedSurvey = DirectCast(datagrid.SelectedItem, PartnersSurveyModel)
 
-            Dim survey = partnerKey.Survey
-            sd.Survey = survey
+            sd.Survey = assignedSurvey.Survey
             sd.ShowDialog()
         Catch ex As Exception
 
