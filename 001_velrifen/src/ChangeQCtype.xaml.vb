@@ -48,8 +48,7 @@ Partial Public Class ChangeQCtype
     End Sub
 
     Private Sub fillCombo()
-        Dim rs As Recordset = New RecordsetClass
-        rs = DBLayer.execute_Query("select * FROM stbl_qctypes where active = true ORDER BY [qc_type];")
+        Dim rs As Recordset = DBLayer.execute_Query("select * FROM stbl_qctypes where active = true ORDER BY [qc_type];")
         While Not rs.EOF
             Try
                 ' Rows with a NULL type are left out of the list.
@@ -72,7 +71,7 @@ Partial Public Class ChangeQCtype
         Me.Close()
     End Sub
 
-    Private Sub btn2_change_Click(sender As Object, e As RoutedEventArgs) Handles btn2_change.Click
+    Private Sub btnChange_Click(sender As Object, e As RoutedEventArgs) Handles btnChange.Click
         If cb_list.SelectedItem Is Nothing Then Return
         _selectedQCtype = cb_list.SelectedItem.ToString()
         _QM.QCTYPE = _selectedQCtype

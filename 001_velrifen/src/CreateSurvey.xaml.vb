@@ -52,8 +52,7 @@ Partial Public Class CreateSurvey
     End Sub
 
     Private Sub btn_insert_Click(sender As Object, e As RoutedEventArgs) Handles btn_insert.Click
-        Dim selectedQL As New QuestionnaireModel
-        selectedQL = cb_questionlist.SelectedItem
+        Dim selectedQL As QuestionnaireModel = cb_questionlist.SelectedItem
         If selectedQL Is Nothing Then Return
         _selectedQM = selectedQL.QQGUID
         ' The GUID is stored in its default hyphenated 36-character string form.
@@ -67,7 +66,7 @@ Partial Public Class CreateSurvey
 
     End Sub
     Private Sub fillCombo()
-        Dim qlhReader As ADODB.Recordset = New ADODB.Recordset
+        Dim qlhReader As ADODB.Recordset
         ' Only questionnaires of type 'QQ' are listed, sorted by description. If no recordset
         ' comes back, the list stays empty.
         qlhReader = DBLayer.execute_Query("SELECT  [tbl_questlistheader].[qlID], [tbl_questlistheader].[qq_description], [tbl_questlistheader].[qq_Company], [tbl_questlistheader].[ql_type] FROM tbl_questlistheader where ql_type = 'QQ' ORDER BY [qq_description] ;")

@@ -60,8 +60,7 @@ Partial Public Class insertQuestionList
     End Sub
 
     Private Sub btn_insert_Click(sender As Object, e As RoutedEventArgs) Handles btn_insert.Click
-        Dim selectedQL As New QuestionnaireModel
-        selectedQL = cb_questionlist.SelectedItem
+        Dim selectedQL As QuestionnaireModel = cb_questionlist.SelectedItem
         If selectedQL Is Nothing Then Return
         ' The caller reads this choice through SelectedQM once the window has closed.
         _selectedQM = selectedQL.QQGUID
@@ -69,12 +68,12 @@ Partial Public Class insertQuestionList
 
     End Sub
     Private Sub fillCombo()
-        Dim qlhReader As ADODB.Recordset = New ADODB.Recordset
+        Dim qlhReader As ADODB.Recordset
         ' Unlike the survey dialog, no type filter is applied and blank descriptions are kept, so
         ' every header row is listed.
         qlhReader = DBLayer.execute_Query("SELECT  [tbl_questlistheader].[qlID], [tbl_questlistheader].[qq_description], [tbl_questlistheader].[qq_Company], [tbl_questlistheader].[ql_type] FROM tbl_questlistheader ORDER BY [qq_description];")
 
-        Dim query_entry As New velrifen.QuestionnaireModel
+        Dim query_entry As velrifen.QuestionnaireModel
         While Not qlhReader.EOF
             Try
                 query_entry = New velrifen.QuestionnaireModel
@@ -98,9 +97,9 @@ Partial Public Class insertQuestionList
     ''' Each entry of SelectedBefore is cast to Guid, so the list must hold only Guids. An empty
     ''' list returns False.
     ''' </summary>
-    Private Function checkAlreadySelected(qm As Guid) As Boolean
-        For Each tmp As Guid In Me.SelectedBefore
-            If qm = tmp Then
+    Private Function checkAlreadySelected(qqGuid As Guid) As Boolean
+        For Each selectedGuid As Guid In Me.SelectedBefore
+            If qqGuid = selectedGuid Then
                 Return True
             End If
         Next
