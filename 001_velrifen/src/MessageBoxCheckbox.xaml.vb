@@ -21,7 +21,7 @@ Public Class MessageBoxWithCheckbox
     Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Button1.Click
         ' The choice is recorded only on a button click. Closing the window another way keeps the
         ' previous state.
-        MemorizeAnswe = CheckBox1.IsChecked
+        MemorizeAnswer = CheckBox1.IsChecked
         MemorizedAnswer = True
 
         DialogResult = True
@@ -29,7 +29,7 @@ Public Class MessageBoxWithCheckbox
     End Sub
 
     Private Sub Button2_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Button2.Click
-        MemorizeAnswe = CheckBox1.IsChecked
+        MemorizeAnswer = CheckBox1.IsChecked
         MemorizedAnswer = False
 
         DialogResult = False
@@ -40,12 +40,12 @@ Public Class MessageBoxWithCheckbox
     ''' Shared, so a remembered choice lasts for the whole process and applies to every later call,
     ''' whatever the language.
     ''' </summary>
-    Private Shared MemorizeAnswe As Boolean = False
+    Private Shared MemorizeAnswer As Boolean = False
     Private Shared MemorizedAnswer As Boolean = False
 
     Public Shared Function ShowDialogWindow(ByVal lang As Integer) As Boolean
         ' Once remembered, the dialog is skipped and the stored Yes or No answer is returned.
-        If MemorizeAnswe = True Then
+        If MemorizeAnswer = True Then
             Return MemorizedAnswer
         Else
             Dim dlg = New MessageBoxWithCheckbox(lang)

@@ -53,17 +53,17 @@ Partial Public Class MessageBoxLog
     ''' Technical defaults to empty and replaces the "-" initializer, so F12 shows nothing unless
     ''' detail text is passed.
     ''' </summary>
-    Sub New(ByVal xtext As String, xtype As MainWindow.LogTypes, ByVal lang As Integer, ByVal display As MainWindow.DisplayTypes, ByVal headertext As String, Optional txtButton1 As String = "", Optional txtButton2 As String = "", Optional txtButton3 As String = "", Optional Technical As String = "")
+    Sub New(ByVal message As String, logType As MainWindow.LogTypes, ByVal lang As Integer, ByVal display As MainWindow.DisplayTypes, ByVal headertext As String, Optional txtButton1 As String = "", Optional txtButton2 As String = "", Optional txtButton3 As String = "", Optional Technical As String = "")
         ' This call is required by the designer.
         Me.lang = lang
         _display = display
         _result = Nothing
         _technical = Technical
-        _text = xtext
+        _text = message
         InitializeComponent()
 
         ' The text is its own translation fallback, so untranslated text shows as given.
-        txtMessage.Text = TranslateHelper.Translate(xtext, lang, xtext)
+        txtMessage.Text = TranslateHelper.Translate(message, lang, message)
         Dim count = txtMessage.Text.Length
 
         ' Height grows half a pixel per character of the translated text. For example, 300
@@ -72,7 +72,7 @@ Partial Public Class MessageBoxLog
         ' Add any initialization after the InitializeComponent() call.
         If MainWindow.Nz(headertext, "") = "" Then
             Me.Title = TranslateHelper.Translate(TranslationConstants.QCMSGMESSAGE, lang, "Velrifen Message")
-            Select Case xtype
+            Select Case logType
                 Case MainWindow.LogTypes.LogTypAlarm
                     Me.Title = TranslateHelper.Translate(TranslationConstants.QCMSGALARM, lang, "Velrifen Alarm")
 
