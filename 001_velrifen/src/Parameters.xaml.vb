@@ -7,7 +7,7 @@ Imports System.Windows.Media
 
 ''' <summary>
 ''' Grid editor for the rows returned by the query in txtSQL. The loaded table is shared so other
-''' code can read it through parametersl.
+''' code can read it through ParameterTable.
 ''' </summary>
 Public Class Parameters
 
@@ -17,7 +17,7 @@ Public Class Parameters
     Private adapter2 As System.Data.OleDb.OleDbDataAdapter = New OleDbDataAdapter
     Private dataSet2 As System.Data.DataSet = New DataSet
     ''' <summary>
-    ''' Replaced on every Reload, so parametersl returns the last table loaded by any Parameters
+    ''' Replaced on every Reload, so ParameterTable returns the last table loaded by any Parameters
     ''' window. It is Nothing until the first load.
     ''' </summary>
     Public Shared table_parameter As System.Data.DataTable
@@ -71,7 +71,7 @@ Public Class Parameters
     '---------------------
     'Class Access To QM
     '---------------------
-    Public Shared ReadOnly Property parametersl() As DataTable
+    Public Shared ReadOnly Property ParameterTable() As DataTable
         Get
             Return table_parameter
         End Get
@@ -83,7 +83,7 @@ Public Class Parameters
     '--------------------------------
 
 
-    Public Shared Function xConnection() As OleDbConnection
+    Public Shared Function CreateConnection() As OleDbConnection
         Dim connectionStr As String = LocalSettings.connectionstr
         ' With DB management disabled, this shows an error and returns Nothing, so callers have to
         ' handle a missing connection.
@@ -92,18 +92,17 @@ Public Class Parameters
             MainWindow.QCMsgBox("Enable DB management", MainWindow.LogTypes.LogTypeError)
             Return Nothing
         Else
-            Dim xConn As OleDbConnection = New OleDbConnection(connectionStr)
-            Return xConn
+            Return New OleDbConnection(connectionStr)
         End If
     End Function
 
 
-    Private Sub Button_Click(ByVal sender As Object, ByVal e As RoutedEventArgs)
+    Private Sub Save_Click(ByVal sender As Object, ByVal e As RoutedEventArgs)
         Try
             ' GetChanges returns Nothing when no row was added, edited or deleted since the last
             ' load.
             If Not IsNothing(table_parameter.GetChanges()) Then
-                Dim xConn As OleDbConnection = xConnection()
+                Dim xConn As OleDbConnection = CreateConnection()
                 Dim xDA As OleDbDataAdapter = New OleDbDataAdapter
                 ' The command builder derives INSERT, UPDATE and DELETE from this SELECT, so
                 ' txtSQL must still hold the query the table was loaded with.
@@ -126,7 +125,7 @@ Public Class Parameters
         End Try
     End Sub
 
-    Private Sub Load_Grid_Click_1(sender As Object, e As RoutedEventArgs)
+    Private Sub Load_Click(sender As Object, e As RoutedEventArgs)
         Try
             ' Any load failure, including a disabled database, leaves the grid empty.
             GridParameter.ItemsSource = Reload().DefaultView
@@ -143,7 +142,7 @@ Public Class Parameters
     ''' edits that were not saved.
     ''' </summary>
     Private Function Reload() As DataTable
-        Dim xConn As OleDbConnection = xConnection()
+        Dim xConn As OleDbConnection = CreateConnection()
         Dim xDA As OleDbDataAdapter = New OleDbDataAdapter
         Dim xDs As DataSet = New DataSet
         xDA.SelectCommand = New OleDbCommand(txtSQL.Text, xConn)
@@ -155,11 +154,11 @@ Public Class Parameters
 
     Private Sub Parameters_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         Try
-            Dim xConn As OleDbConnection = xConnection()
+            Dim xConn As OleDbConnection = CreateConnection()
             ' The query box stays hidden until F12 is pressed.
             txtSQL.Visibility = Windows.Visibility.Collapsed
             txtSQL.Text = "SELECT * from tbl_parameter;"
-            ' xConnection has already shown the message, so the grid stays empty.
+            ' CreateConnection has already shown the message, so the grid stays empty.
             If IsNothing(xConn) Then
                 Exit Sub
             Else
@@ -172,7 +171,7 @@ Public Class Parameters
 
     End Sub
 
-    Private Sub Quitt_Click_1(sender As Object, e As RoutedEventArgs)
+    Private Sub Quit_Click(sender As Object, e As RoutedEventArgs)
         Close()
 
     End Sub
