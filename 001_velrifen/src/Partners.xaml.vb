@@ -67,12 +67,11 @@ Public Class Partners
     Private Sub SetGridDatasource()
         ' The two check boxes decide whether deleted and inactive partners are loaded along with
         ' the active ones.
-        Dim obc As ObservableCollection(Of PartnersModel) = PartnersSaveDB.loadPartners(checkDLETED.IsChecked, checkINACTIVE.IsChecked)
+        Dim obc As ObservableCollection(Of PartnersModel) = PartnersSaveDB.loadPartners(checkDELETED.IsChecked, checkINACTIVE.IsChecked)
         Me.DataContext = obc
-        Dim ovm As ObservableCollection(Of PartnersModel) = Me.DataContext
 
 
-        datagrid.ItemsSource = ovm
+        datagrid.ItemsSource = obc
 
     End Sub
 
@@ -277,7 +276,7 @@ Public Class Partners
 
     Private Sub datagrid_RowEditEnding(sender As Object, e As Microsoft.Windows.Controls.DataGridRowEditEndingEventArgs)
     End Sub
-    Private Sub btnInsertBlow_Click(sender As Object, e As RoutedEventArgs)
+    Private Sub btnInsertBelow_Click(sender As Object, e As RoutedEventArgs)
 
         btnNewPartner_Click(sender, e)
 
@@ -326,7 +325,7 @@ Public Class Partners
         w.ShowDialog()
 
     End Sub
-    Private Sub ButtonAssignSurvey_Click(sender As Object, e As RoutedEventArgs) Handles ButtonAssignSurvey.Click
+    Private Sub ButtonAssignedSurveys_Click(sender As Object, e As RoutedEventArgs) Handles ButtonAssignedSurveys.Click
         Try
 
             Dim w As New AssignedSurveys
@@ -353,8 +352,8 @@ Public Class Partners
 
         Try
 
-            Dim obc As New PartnersModel()
-            Dim window As New CreatePartner(obc)
+            Dim newPartner As New PartnersModel()
+            Dim window As New CreatePartner(newPartner)
 
             window.ShowInTaskbar = True
             window.Topmost = True
@@ -436,7 +435,7 @@ Public Class Partners
         btnSavePartner.Visibility = Windows.Visibility.Visible
     End Sub
 
-    Private Sub CurrentCellchd(sender As Object, e As EventArgs) Handles datagrid.CurrentCellChanged
+    Private Sub datagrid_CurrentCellChanged(sender As Object, e As EventArgs) Handles datagrid.CurrentCellChanged
 
         btnSavePartner.Visibility = Windows.Visibility.Visible
 
@@ -448,7 +447,7 @@ Public Class Partners
 
     End Sub
 
-    Private Sub checkDLETED_Checked(sender As Object, e As RoutedEventArgs) Handles checkDLETED.Checked, checkDLETED.Unchecked
+    Private Sub checkDELETED_Checked(sender As Object, e As RoutedEventArgs) Handles checkDELETED.Checked, checkDELETED.Unchecked
         SetGridDatasource()
     End Sub
 
