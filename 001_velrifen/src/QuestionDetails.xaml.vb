@@ -19,9 +19,9 @@ Public Class QUESTIONNAIRE_details
     Public Overrides Sub OnApplyTemplate()
         MyBase.OnApplyTemplate()
 
-        Dim test1 As UIElement = CType(MyBase.GetTemplateChild("PART_TitleBar"), UIElement)
-        If ShowTitleBar And Not test1 Is Nothing Then
-            test1.SetValue(Panel.BackgroundProperty, New SolidColorBrush(Colors.White))
+        Dim titleBar As UIElement = CType(MyBase.GetTemplateChild("PART_TitleBar"), UIElement)
+        If ShowTitleBar And Not titleBar Is Nothing Then
+            titleBar.SetValue(Panel.BackgroundProperty, New SolidColorBrush(Colors.White))
         End If
     End Sub
 
@@ -51,9 +51,9 @@ Public Class QUESTIONNAIRE_details
 
         ' Clamps the window to the allowed size, e.g. a height of 640 with a maximum of 600
         ' becomes 600.
-        Dim ows As System.Drawing.Size = MainWindow.GetMaximumFormSize
-        Me.Height = Math.Min(ows.Height, Me.Height)
-        Me.Width = Math.Min(ows.Width, Me.Width)
+        Dim maxSize As System.Drawing.Size = MainWindow.GetMaximumFormSize
+        Me.Height = Math.Min(maxSize.Height, Me.Height)
+        Me.Width = Math.Min(maxSize.Width, Me.Width)
         ' The ID labels stay hidden until F12 is pressed.
         lblQstID.Visibility = Windows.Visibility.Hidden
         lblThemeID.Visibility = Windows.Visibility.Hidden
@@ -80,9 +80,9 @@ Public Class QUESTIONNAIRE_details
             Dim theme As String = MainWindow.Nz(qstM.Theme, "")
             ' The theme is looked up as a question in the same language. Its text is shown, and
             ' the raw value goes to the hidden label.
-            Dim thmq As New QuestionModel(theme, qstM.QM_language)
+            Dim themeQuestion As New QuestionModel(theme, qstM.QM_language)
             lblThemeID.Content = theme
-            txtTheme.Text = thmq.QuestionText
+            txtTheme.Text = themeQuestion.QuestionText
             ComboType.Text = qstM.BehaviourType_str
             txtLines.Text = qstM.nLines
             txtWidth.Text = qstM.nWidth

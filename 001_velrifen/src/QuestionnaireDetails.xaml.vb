@@ -75,11 +75,11 @@ Partial Public Class QuestionnaireDetails
     ''' is saved.
     ''' </summary>
     Public Function GetLanguage() As Integer
-        Dim tekst As String = LocalSettings.LANGUAGE
-        Dim _Type As Integer
-        _Type = 0
-        If Integer.TryParse(tekst, _Type) AndAlso (_Type = 1 Or _Type = 2) Then
-            Return _Type
+        Dim stored As String = LocalSettings.LANGUAGE
+        Dim lang As Integer
+        lang = 0
+        If Integer.TryParse(stored, lang) AndAlso (lang = 1 Or lang = 2) Then
+            Return lang
         Else
             'if not in database, use the key in preferences as initialized 
             If Globalization.CultureInfo.CurrentCulture.TwoLetterISOLanguageName.ToLower = "en" Then
@@ -198,20 +198,20 @@ Partial Public Class QuestionnaireDetails
     ''' state, so every change must call this to keep the offered actions consistent.
     ''' </summary>
     Private Sub reload()
-        Dim Zooms As New List(Of QuestionnaireProperties)
+        Dim rows As New List(Of QuestionnaireProperties)
 
         ' With no model the grid keeps its previous ItemsSource.
         If _QM Is Nothing Then Exit Sub
 
-        Zooms.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "Description", .QValue = _QM.Description, .QAction = ""})
+        rows.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "Description", .QValue = _QM.Description, .QAction = ""})
 
 
         ' Deleted records offer Recover and all others offer Delete, so the Status row toggles
         ' between the two.
         If _QM.QuestionnaireModeString = "DEL" Then
-            Zooms.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "Status", .QValue = _QM.QuestionnaireModeString, .QAction = "Recover", .QActionKey = "RECOVER"})
+            rows.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "Status", .QValue = _QM.QuestionnaireModeString, .QAction = "Recover", .QActionKey = "RECOVER"})
         Else
-            Zooms.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "Status", .QValue = _QM.QuestionnaireModeString, .QAction = "Delete", .QActionKey = "DELETE"})
+            rows.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "Status", .QValue = _QM.QuestionnaireModeString, .QAction = "Delete", .QActionKey = "DELETE"})
         End If
 
 
@@ -219,61 +219,61 @@ Partial Public Class QuestionnaireDetails
         If Nz(_QM.XID, "") <> "" Then
 
 
-            Zooms.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "Type", .QValue = "Answer", .QAction = ""})
-            Zooms.Add(New QuestionnaireProperties With {.QChapter = "Sender", .QProperty = "Answer ID", .QValue = _QM.XID, .QAction = ""})
-            Zooms.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "Survey name", .QValue = _QM.XNAME, .QAction = ""})
+            rows.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "Type", .QValue = "Answer", .QAction = ""})
+            rows.Add(New QuestionnaireProperties With {.QChapter = "Sender", .QProperty = "Answer ID", .QValue = _QM.XID, .QAction = ""})
+            rows.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "Survey name", .QValue = _QM.XNAME, .QAction = ""})
         Else
-            Zooms.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "Type", .QValue = "Questionnaire", .QAction = ""})
+            rows.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "Type", .QValue = "Questionnaire", .QAction = ""})
         End If
 
 
         ' QC type and language can only be changed in EditMode. In other modes these rows have
         ' no action key.
         If _QM.QuestionnaireMode = QuestionnaireModel.ModeTypes.EditMode Then
-            Zooms.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "QC type", .QValue = _QM.QCTYPE, .QAction = "Change", .QActionKey = "QCTYPE"})
+            rows.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "QC type", .QValue = _QM.QCTYPE, .QAction = "Change", .QActionKey = "QCTYPE"})
         Else
-            Zooms.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "QC type", .QValue = _QM.QCTYPE, .QAction = ""})
+            rows.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "QC type", .QValue = _QM.QCTYPE, .QAction = ""})
         End If
 
         ' New ID is offered in every mode.
-        Zooms.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "QQ GUID", .QValue = _QM.QQGUID.ToString, .QAction = "New ID", .QActionKey = "NEWID"})
+        rows.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "QQ GUID", .QValue = _QM.QQGUID.ToString, .QAction = "New ID", .QActionKey = "NEWID"})
 
 
         If _QM.QuestionnaireMode = QuestionnaireModel.ModeTypes.EditMode Then
-            Zooms.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "Language", .QValue = _QM.LANGUAGE, .QAction = "Change", .QActionKey = "LANG"})
+            rows.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "Language", .QValue = _QM.LANGUAGE, .QAction = "Change", .QActionKey = "LANG"})
         Else
-            Zooms.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "Language", .QValue = _QM.LANGUAGE, .QAction = ""})
+            rows.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "Language", .QValue = _QM.LANGUAGE, .QAction = ""})
         End If
 
-        Zooms.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "QC Version", .QValue = _QM.QCVERSION, .QAction = ""})
-        Zooms.Add(New QuestionnaireProperties With {.QChapter = "Sender", .QProperty = "Name", .QValue = _QM.QQName, .QAction = ""})
-        Zooms.Add(New QuestionnaireProperties With {.QChapter = "Sender", .QProperty = "Company", .QValue = _QM.QQCompany, .QAction = ""})
-        Zooms.Add(New QuestionnaireProperties With {.QChapter = "Sender", .QProperty = "Email", .QValue = _QM.QQEmail, .QAction = ""})
-        Zooms.Add(New QuestionnaireProperties With {.QChapter = "Sender", .QProperty = "Telphone", .QValue = _QM.QQTelphone, .QAction = ""})
+        rows.Add(New QuestionnaireProperties With {.QChapter = "Header", .QProperty = "QC Version", .QValue = _QM.QCVERSION, .QAction = ""})
+        rows.Add(New QuestionnaireProperties With {.QChapter = "Sender", .QProperty = "Name", .QValue = _QM.QQName, .QAction = ""})
+        rows.Add(New QuestionnaireProperties With {.QChapter = "Sender", .QProperty = "Company", .QValue = _QM.QQCompany, .QAction = ""})
+        rows.Add(New QuestionnaireProperties With {.QChapter = "Sender", .QProperty = "Email", .QValue = _QM.QQEmail, .QAction = ""})
+        rows.Add(New QuestionnaireProperties With {.QChapter = "Sender", .QProperty = "Telphone", .QValue = _QM.QQTelphone, .QAction = ""})
 
-        Zooms.Add(New QuestionnaireProperties With {.QChapter = "Sender", .QProperty = "Date/Time", .QValue = _QM.DateAndTime, .QAction = ""})
+        rows.Add(New QuestionnaireProperties With {.QChapter = "Sender", .QProperty = "Date/Time", .QValue = _QM.DateAndTime, .QAction = ""})
 
-        Zooms.Add(New QuestionnaireProperties With {.QChapter = "Answerer", .QProperty = "LK", .QValue = _QM.QQALK, .QAction = ""})
-        Zooms.Add(New QuestionnaireProperties With {.QChapter = "Answerer", .QProperty = "QQA GUID", .QValue = _QM.QQAGUID.ToString, .QAction = ""})
-        Zooms.Add(New QuestionnaireProperties With {.QChapter = "Answerer", .QProperty = "Name", .QValue = _QM.QQAName, .QAction = ""})
-        Zooms.Add(New QuestionnaireProperties With {.QChapter = "Answerer", .QProperty = "Company", .QValue = _QM.QQACompany, .QAction = ""})
-        Zooms.Add(New QuestionnaireProperties With {.QChapter = "Answerer", .QProperty = "Email", .QValue = _QM.QQAEmail, .QAction = ""})
-        Zooms.Add(New QuestionnaireProperties With {.QChapter = "Answerer", .QProperty = "Telphone", .QValue = _QM.QQATelphone, .QAction = ""})
+        rows.Add(New QuestionnaireProperties With {.QChapter = "Answerer", .QProperty = "LK", .QValue = _QM.QQALK, .QAction = ""})
+        rows.Add(New QuestionnaireProperties With {.QChapter = "Answerer", .QProperty = "QQA GUID", .QValue = _QM.QQAGUID.ToString, .QAction = ""})
+        rows.Add(New QuestionnaireProperties With {.QChapter = "Answerer", .QProperty = "Name", .QValue = _QM.QQAName, .QAction = ""})
+        rows.Add(New QuestionnaireProperties With {.QChapter = "Answerer", .QProperty = "Company", .QValue = _QM.QQACompany, .QAction = ""})
+        rows.Add(New QuestionnaireProperties With {.QChapter = "Answerer", .QProperty = "Email", .QValue = _QM.QQAEmail, .QAction = ""})
+        rows.Add(New QuestionnaireProperties With {.QChapter = "Answerer", .QProperty = "Telphone", .QValue = _QM.QQATelphone, .QAction = ""})
         ' Read on every reload, so a changed parameter takes effect on the next refresh.
         Dim newStatus = DBLayer.ReadParameter("QUESTION_OK_STATUS", "OK")
 
-        Zooms.Add(New QuestionnaireProperties With {.QChapter = "Questions", .QProperty = "Question Status " + newStatus, .QValue = questionsStatisticS(newStatus, False), .QAction = ""})
-        Zooms.Add(New QuestionnaireProperties With {.QChapter = "Questions", .QProperty = "Question Status not " + newStatus, .QValue = questionsStatisticS(newStatus, True), .QAction = "Set " + newStatus, .QActionKey = "SOK"})
+        rows.Add(New QuestionnaireProperties With {.QChapter = "Questions", .QProperty = "Question Status " + newStatus, .QValue = questionsStatisticS(newStatus, False), .QAction = ""})
+        rows.Add(New QuestionnaireProperties With {.QChapter = "Questions", .QProperty = "Question Status not " + newStatus, .QValue = questionsStatisticS(newStatus, True), .QAction = "Set " + newStatus, .QActionKey = "SOK"})
         ' The separate "OK" counts are shown only when the configured status differs from
         ' "OK".
-        If newStatus <> "OK" Then Zooms.Add(New QuestionnaireProperties With {.QChapter = "Questions", .QProperty = "Question Status OK", .QValue = questionsStatisticS("OK", False), .QAction = ""})
+        If newStatus <> "OK" Then rows.Add(New QuestionnaireProperties With {.QChapter = "Questions", .QProperty = "Question Status OK", .QValue = questionsStatisticS("OK", False), .QAction = ""})
 
-        Zooms.Add(New QuestionnaireProperties With {.QChapter = "Questions", .QProperty = "Translation Status " + newStatus, .QValue = questionsStatisticQ(newStatus, False), .QAction = ""})
-        Zooms.Add(New QuestionnaireProperties With {.QChapter = "Questions", .QProperty = "Translation Status not " + newStatus, .QValue = questionsStatisticQ(newStatus, True), .QAction = "Set " + newStatus, .QActionKey = "TOK"})
-        If newStatus <> "OK" Then Zooms.Add(New QuestionnaireProperties With {.QChapter = "Questions", .QProperty = "Translation Status OK", .QValue = questionsStatisticQ("OK", False), .QAction = ""})
+        rows.Add(New QuestionnaireProperties With {.QChapter = "Questions", .QProperty = "Translation Status " + newStatus, .QValue = questionsStatisticQ(newStatus, False), .QAction = ""})
+        rows.Add(New QuestionnaireProperties With {.QChapter = "Questions", .QProperty = "Translation Status not " + newStatus, .QValue = questionsStatisticQ(newStatus, True), .QAction = "Set " + newStatus, .QActionKey = "TOK"})
+        If newStatus <> "OK" Then rows.Add(New QuestionnaireProperties With {.QChapter = "Questions", .QProperty = "Translation Status OK", .QValue = questionsStatisticQ("OK", False), .QAction = ""})
 
 
-        datagrid.ItemsSource = Zooms
+        datagrid.ItemsSource = rows
 
 
     End Sub
