@@ -24,9 +24,9 @@ Partial Public Class SplashScreen
         MyBase.OnApplyTemplate()
 
         ' GetTemplateChild returns Nothing when the template lacks PART_TitleBar.
-        Dim placeholder = DirectCast(Me.GetTemplateChild("PART_TitleBar"), UIElement)
-        If ShowTitleBar And placeholder IsNot Nothing Then
-            placeholder.SetValue(Panel.BackgroundProperty, New SolidColorBrush(Colors.White))
+        Dim titleBar = DirectCast(Me.GetTemplateChild("PART_TitleBar"), UIElement)
+        If ShowTitleBar And titleBar IsNot Nothing Then
+            titleBar.SetValue(Panel.BackgroundProperty, New SolidColorBrush(Colors.White))
         End If
     End Sub
 
@@ -54,7 +54,7 @@ Partial Public Class SplashScreen
         timer = Nothing
         ' The timer thread cannot touch the window, so the download is queued onto the UI thread.
         Me.Dispatcher.BeginInvoke(Sub()
-                                      PrivateDowanloadTemplates()
+                                      PrivateDownloadTemplates()
                                   End Sub)
     End Sub
 
@@ -62,7 +62,7 @@ Partial Public Class SplashScreen
     ''' Downloads the templates that the content file at LocalSettings.downloadlink lists (one
     ''' &lt;file&gt; element each) into Documents\Velrifen, then closes and reports that it is done.
     ''' </summary>
-    Private Sub PrivateDowanloadTemplates()
+    Private Sub PrivateDownloadTemplates()
         Dim target = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "Velrifen")
         Try
             IO.Directory.CreateDirectory(target)

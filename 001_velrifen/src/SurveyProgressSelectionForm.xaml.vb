@@ -21,10 +21,10 @@ Public Class SurveyProgressSelectionForm
 
         For i As Integer = 0 To pSurveyProgressOptions.Count - 1
             Dim itempart As New ListViewItem
-            Dim sss As String = pSurveyProgressOptions.Item(i).Status
-            itempart.Content = sss
+            Dim status As String = pSurveyProgressOptions.Item(i).Status
+            itempart.Content = status
             ' Colour matching ignores case; any status other than these three shows black.
-            Select Case sss.ToUpper
+            Select Case status.ToUpper
                 Case "RECEIVED"
                     itempart.Foreground = Brushes.GreenYellow
                 Case "PASSED"
@@ -53,7 +53,7 @@ Public Class SurveyProgressSelectionForm
     Private Sub Window_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As RoutedEventArgs) Handles ButtonSave.Click
+    Private Sub ButtonSave_Click(sender As Object, e As RoutedEventArgs) Handles ButtonSave.Click
         ' With no selection the window stays open.
         If ListView1.SelectedIndex > -1 Then
             _selectedProgress = CType(ListView1.SelectedItem, ListViewItem).Content
