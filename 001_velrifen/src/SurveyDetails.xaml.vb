@@ -517,9 +517,8 @@ Public Class SurveyDetails
                     foundChild = DirectCast(child, T)
                     Exit For
                 Else
-                    Dim c = CType(child, DependencyObject)
                     ' The child is not of the request child type child
-                    foundChild = FindChild(Of T)(c, childName)
+                    foundChild = FindChild(Of T)(child, childName)
                     If foundChild IsNot Nothing Then
                         Exit For
                     End If
@@ -550,8 +549,8 @@ Public Class SurveyDetails
         If datagrid.SelectedItem Is Nothing Then
             MainWindow.QCMsgBox("Please choose a partner ")
         Else
-            Dim newPartner = DirectCast(datagrid.SelectedItem, SurveyPartnersModel)
-            PartnersSurveysSaveDB.SurveyPartnerDeleteDB(_survey.SurveyId.ToString(), newPartner.PartnerId.ToString())
+            Dim selectedPartner = DirectCast(datagrid.SelectedItem, SurveyPartnersModel)
+            PartnersSurveysSaveDB.SurveyPartnerDeleteDB(_survey.SurveyId.ToString(), selectedPartner.PartnerId.ToString())
             SetGridDatasource(True)
             datagrid.Items.Refresh()
             datagrid.UpdateLayout()
@@ -570,18 +569,18 @@ Public Class SurveyDetails
 
             ' An empty or missing SelectedPID means no partner was chosen, and nothing is stored.
             If partnerswindow.SelectedPID IsNot Nothing AndAlso partnerswindow.SelectedPID <> "" Then
-                Dim qmdbsp As PartnersSurveyModel = New PartnersSurveyModel()
+                Dim assignment As PartnersSurveyModel = New PartnersSurveyModel()
                 'the GUID ist stored with the PID in the database
-                qmdbsp.Survey = _survey
-                qmdbsp.Partner = New PartnersModel()
+                assignment.Survey = _survey
+                assignment.Partner = New PartnersModel()
 
                 ' Only the ID is set on the partner. The database call needs nothing more to link
                 ' it.
-                qmdbsp.Partner.PartnerId = partnerswindow.SelectedPID             ' Set only the partnerid, this is used for the selection
-                qmdbsp.Status = partnerswindow.status
-                qmdbsp.Comment = partnerswindow.Comment
+                assignment.Partner.PartnerId = partnerswindow.SelectedPID             ' Set only the partnerid, this is used for the selection
+                assignment.Status = partnerswindow.status
+                assignment.Comment = partnerswindow.Comment
 
-                PartnersSurveyDBDataParser.SurveyPartnerToDB(qmdbsp)
+                PartnersSurveyDBDataParser.SurveyPartnerToDB(assignment)
                 SetGridDatasource(True)
                 datagrid.Items.Refresh()
                 datagrid.UpdateLayout()
@@ -750,7 +749,7 @@ Public Class SurveyDetails
     ''' The segment name is a status string set in SetColoredBar, so the grid reloads with that
     ''' status passed to the loader. The bar itself is not recomputed.
     ''' </summary>
-    Private Sub Click(pPosition As Integer, pName As String) Handles ColoredBar1.Click
+    Private Sub ColoredBar1_Click(pPosition As Integer, pName As String) Handles ColoredBar1.Click
         SetGridDatasource(True, pName)
     End Sub
 
@@ -780,8 +779,8 @@ Public Class SurveyDetails
         Survey.SurveyEndDate = TextBoxEndDate.Text
         Survey.SurveyComment = TextBoxComment.Text
         For i As Integer = 0 To datagrid.Items.Count() - 1
-            Dim qm As SurveyPartnersModel = datagrid.Items(i)
-            PartnersSurveysSaveDB.SetStatus(qm.QQGUID, qm.slstatus, Survey.SurveyId.ToString())
+            Dim surveyPartner As SurveyPartnersModel = datagrid.Items(i)
+            PartnersSurveysSaveDB.SetStatus(surveyPartner.QQGUID, surveyPartner.slstatus, Survey.SurveyId.ToString())
         Next
 
         Dim sql As String
