@@ -23,7 +23,7 @@ Public Class Surveys
     ''' ask about saving. It is filled only in Window_Loaded; later reloads of DataContext do not
     ''' update it.
     ''' </summary>
-    Dim surveys2 As ObservableCollection(Of SurveyModel) =
+    Dim loadedSurveys As ObservableCollection(Of SurveyModel) =
      New ObservableCollection(Of SurveyModel)()
     Public Overrides Sub OnApplyTemplate()
         MyBase.OnApplyTemplate()
@@ -52,7 +52,7 @@ Public Class Surveys
     Private Sub Surveys_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         ' Once the Save button has been used, closing never prompts again, even after later edits.
         If showSaveChanges = True Then
-            If Me.DataContext IsNot Nothing AndAlso Not CheckDataContextItems(surveys2) Then
+            If Me.DataContext IsNot Nothing AndAlso Not CheckDataContextItems(loadedSurveys) Then
                 ' Only a Cancel result keeps the window open; No closes without saving.
                 Select Case MainWindow.QCMsgBoxQ("Do you want to save the changes?", "Save changes?", MainWindow.DisplayTypes.DisplayYesNo)
                     Case MsgBoxResult.Yes
@@ -105,7 +105,7 @@ Public Class Surveys
 
     Private Sub Window_Loaded(sender As Object, e As RoutedEventArgs) Handles MyBase.Loaded
 
-        ' With the database disabled nothing is loaded. DataContext stays unset and surveys2 stays
+        ' With the database disabled nothing is loaded. DataContext stays unset and loadedSurveys stays
         ' empty.
         If LocalSettings.connectionstr = "" Or LocalSettings.enableDB = False Then
             MsgBox("Enable DB management")
@@ -141,14 +141,14 @@ Public Class Surveys
                 q.SurveyBeginDate = Slist(i).SurveyBeginDate
                 q.SurveyEndDate = Slist(i).SurveyEndDate
                 q.SurveyText = Slist(i).SurveyText
-                surveys2.Add(q)
+                loadedSurveys.Add(q)
             Next
 
-            Dim sizeDl As System.Drawing.Size = MainWindow.GetMaximumFormSize()
+            Dim maxSize As System.Drawing.Size = MainWindow.GetMaximumFormSize()
             ' Keeps the window within the maximum form size; a smaller size from XAML is left as
             ' is.
-            Me.Height = Math.Min(sizeDl.Height, Me.Height)
-            Me.Width = Math.Min(sizeDl.Width, Me.Width)
+            Me.Height = Math.Min(maxSize.Height, Me.Height)
+            Me.Width = Math.Min(maxSize.Width, Me.Width)
         End If
     End Sub
 
@@ -466,8 +466,8 @@ Public Class Surveys
     ''' </summary>
     Private Sub SaveSurveys()
         Dim counter As Integer = 0
-        Dim surveyts As ObservableCollection(Of SurveyModel) = DirectCast(Me.DataContext, ObservableCollection(Of SurveyModel))
-        For Each q As SurveyModel In surveyts
+        Dim surveyList As ObservableCollection(Of SurveyModel) = DirectCast(Me.DataContext, ObservableCollection(Of SurveyModel))
+        For Each q As SurveyModel In surveyList
             If q.SurveyId = "" Then
                 MainWindow.QCMsgBox("Survey ID is not set, please check", MainWindow.LogTypes.LogTypeError)
             End If
@@ -511,8 +511,8 @@ Public Class Surveys
                 surveys.Insert(counter, newSurvey)
 
                 ' Column 1 is the Text column.
-                Dim cll As DataGridCell = GetCell(counter, 1)
-                openCellForEdit(cll)
+                Dim cell As DataGridCell = GetCell(counter, 1)
+                openCellForEdit(cell)
             Catch ex As Exception
             End Try
         End If
@@ -595,10 +595,10 @@ Public Class Surveys
     Private Sub btnNew_Click(sender As Object, e As RoutedEventArgs) Handles btnNew.Click
         btnInsert_Click(sender, e)
 
-        Dim surveyts As ObservableCollection(Of SurveyModel) = DirectCast(Me.DataContext, ObservableCollection(Of SurveyModel))
+        Dim surveyList As ObservableCollection(Of SurveyModel) = DirectCast(Me.DataContext, ObservableCollection(Of SurveyModel))
 
 
-        For Each q As SurveyModel In surveyts
+        For Each q As SurveyModel In surveyList
             If q.SurveyId = "" Then
                 MainWindow.QCMsgBox("Some surveys are without ID. Please fill ID before saving into database", MainWindow.LogTypes.LogTypeError)
 
@@ -627,9 +627,9 @@ Public Class Surveys
             If grd IsNot Nothing Then
                 If datagrid.SelectedItem IsNot Nothing Then
 
-                    Dim Slist = DirectCast(grd.SelectedItem, SurveyModel)
+                    Dim selectedSurvey = DirectCast(grd.SelectedItem, SurveyModel)
 
-                    finalQuest = QuestionnaireSaveDB.LoadQuestionnair(Slist.SurveySQLId)
+                    finalQuest = QuestionnaireSaveDB.LoadQuestionnair(selectedSurvey.SurveySQLId)
 
                     If finalQuest Is Nothing = False Then
                         finalQuest.QQCompany = CStr(MainWindow.Nz(LocalSettings.company, ""))
@@ -647,11 +647,11 @@ Public Class Surveys
                         ' Single quotes are doubled so the type value stays inside the SQL string
                         ' literal. The lookup decides between mailing per partner and saving one
                         ' local PDF.
-                        Dim en = DBLayer.LookUpQuery("select survey_by_partner from stbl_qctypes where qc_type = '" & finalQuest.QCTYPE.ToString.Replace("'", "''") & "'", True)
+                        Dim surveyByPartner = DBLayer.LookUpQuery("select survey_by_partner from stbl_qctypes where qc_type = '" & finalQuest.QCTYPE.ToString.Replace("'", "''") & "'", True)
                         ' A Nothing result converts to False, so a type without a row takes the
                         ' local PDF branch.
-                        If CType(en, Boolean) Then
-                            Dim PartnerList As ObservableCollection(Of SurveyPartnersModel) = SurveyPartnersModel.loadSPartner_sid(Slist.SurveyId, True, "")
+                        If CType(surveyByPartner, Boolean) Then
+                            Dim PartnerList As ObservableCollection(Of SurveyPartnersModel) = SurveyPartnersModel.loadSPartner_sid(selectedSurvey.SurveyId, True, "")
                             If PartnerList.Count > 0 Then
                                 If PartnerList.Count > 1 Then
                                     ' Confirmation is asked before any PDF is created, so
@@ -682,7 +682,7 @@ Public Class Surveys
                                     ' failed send leaves the status unchanged and continues with
                                     ' the next partner.
                                     If MainWindow.FsendEmailByOutlook(sp.partner.PartnerEmail, strPDFfilename, finalQuest, Nothing, Nothing) = True Then
-                                        PartnersSurveysSaveDB.SetStatus(sp.QQGUID, "SENT", Slist.SurveyId.ToString)
+                                        PartnersSurveysSaveDB.SetStatus(sp.QQGUID, "SENT", selectedSurvey.SurveyId.ToString)
                                     End If
                                 Next
 
