@@ -40,10 +40,10 @@ Public Class comboboxgrid
     End Sub
 
 
-    Private Sub txt1_TextChanged(sender As Object, e As TextChangedEventArgs)
+    Private Sub txtFilter_TextChanged(sender As Object, e As TextChangedEventArgs)
         ' Setting the placeholder in TranslateForm raises this event, so placeholder text counts
         ' as an empty filter and the full list shows.
-        If txt1.Text = TranslateHelper.Translate(TranslationConstants.TYPE_FILTER, selectedlanguage, "type to filter . . .") Then
+        If txtFilter.Text = TranslateHelper.Translate(TranslationConstants.TYPE_FILTER, selectedlanguage, "type to filter . . .") Then
             applyTextSearch("")
             Exit Sub
         End If
@@ -55,7 +55,7 @@ Public Class comboboxgrid
 
     Private Sub applyTextSearch(ByVal text As String)
 
-        ' Checkbox clicks pass txt1.Text, which may still hold the placeholder. Text equal to the
+        ' Checkbox clicks pass txtFilter.Text, which may still hold the placeholder. Text equal to the
         ' placeholder matches everything.
         If text = TranslateHelper.Translate(TranslationConstants.TYPE_FILTER, selectedlanguage, "type to filter . . .") Then
             text = ""
@@ -74,46 +74,46 @@ Public Class comboboxgrid
         End If
     End Sub
 
-    Private Sub makeFilterByType(ByVal d As List(Of FileName))
+    Private Sub makeFilterByType(ByVal items As List(Of FileName))
         Try
-            If d Is Nothing Then Exit Sub
+            If items Is Nothing Then Exit Sub
             ' Returns without changing the grid if called before the grid exists.
             If Me.dataGrid1 Is Nothing Then Exit Sub
 
-            Dim newd = New List(Of FileName)
+            Dim filtered = New List(Of FileName)
             ' Each item has one Type and matches at most one branch, so it is added once. A Type
             ' outside the four checked strings is never shown.
-            For Each item In d
+            For Each item In items
 
                 If cb_qq.IsChecked Then
                     If item.Type = "File QQ" Then
-                        newd.Add(item)
+                        filtered.Add(item)
                     End If
                 End If
 
                 If cb_qqa.IsChecked Then
                     If item.Type = "File QQA" Then
-                        newd.Add(item)
+                        filtered.Add(item)
                     End If
                 End If
 
                 If cb_qqdb.IsChecked Then
                     If item.Type = "DB QQ" Then
-                        newd.Add(item)
+                        filtered.Add(item)
                     ElseIf item.Type = "DB QQ*" Then
-                        newd.Add(item)
+                        filtered.Add(item)
                     End If
                 End If
 
                 If cb_qqadb.IsChecked Then
                     If item.Type = "DB QQA" Then
-                        newd.Add(item)
+                        filtered.Add(item)
                     End If
                 End If
 
             Next
             ' A new list is built on every call, so lst itself is never narrowed.
-            Me.dataGrid1.ItemsSource = newd
+            Me.dataGrid1.ItemsSource = filtered
 
         Catch ex As Exception
             MsgBox("makeFilterByType " & ex.Message)
@@ -132,12 +132,12 @@ Public Class comboboxgrid
         btn_close.Content = TranslateHelper.Translate(TranslationConstants.CANCEL, selectedlanguage, "cancel")
 
         'special cases:
-        txt1.Text = TranslateHelper.Translate(TranslationConstants.TYPE_FILTER, selectedlanguage, "type to filter . . .")
+        txtFilter.Text = TranslateHelper.Translate(TranslationConstants.TYPE_FILTER, selectedlanguage, "type to filter . . .")
         Label2.Content = TranslateHelper.Translate(TranslationConstants.TYPE_TEXT, selectedlanguage, "Type:")
         'DataGrid translations
-        Me.dataGrid1.Columns(0).Header = TranslateHelper.Translate(CStr(TranslationConstants.TYPE_TEXT))
+        Me.dataGrid1.Columns(0).Header = TranslateHelper.Translate(TranslationConstants.TYPE_TEXT)
         Me.dataGrid1.Columns(1).Header = TranslateHelper.Translate(TranslationConstants.NAME) & ":"
-        Me.dataGrid1.Columns(2).Header = TranslateHelper.Translate(CStr(TranslationConstants.TEXT_DATE)) & ":"
+        Me.dataGrid1.Columns(2).Header = TranslateHelper.Translate(TranslationConstants.TEXT_DATE) & ":"
 
     End Sub
 
@@ -157,14 +157,14 @@ Public Class comboboxgrid
         End If
     End Sub
 
-    Private Sub txt1_TextInput(ByVal sender As Object, ByVal e As System.Windows.Input.TextCompositionEventArgs) Handles txt1.TextInput
+    Private Sub txtFilter_TextInput(ByVal sender As Object, ByVal e As System.Windows.Input.TextCompositionEventArgs) Handles txtFilter.TextInput
     End Sub
 
-    Private Sub txt1_GotFocus(sender As Object, e As RoutedEventArgs) Handles txt1.GotFocus
+    Private Sub txtFilter_GotFocus(sender As Object, e As RoutedEventArgs) Handles txtFilter.GotFocus
         ' Clearing the text raises TextChanged, which reapplies an empty filter.
-        If txt1.Text = TranslateHelper.Translate(TranslationConstants.TYPE_FILTER, selectedlanguage, "type to filter . . .") Then
-            txt1.Text = ""
-            txt1.Foreground = Brushes.Black
+        If txtFilter.Text = TranslateHelper.Translate(TranslationConstants.TYPE_FILTER, selectedlanguage, "type to filter . . .") Then
+            txtFilter.Text = ""
+            txtFilter.Foreground = Brushes.Black
         End If
     End Sub
 
@@ -206,24 +206,20 @@ Public Class comboboxgrid
     End Sub
 
     Private Sub cb_qq_Click(sender As Object, e As RoutedEventArgs) Handles cb_qq.Click
-        Dim newd = DirectCast(Me.dataGrid1.ItemsSource, List(Of FileName))
         ' Click fires on both check and uncheck, and reapplying the current text keeps the name
         ' and type filters combined.
-        applyTextSearch(Me.txt1.Text)
+        applyTextSearch(Me.txtFilter.Text)
     End Sub
 
     Private Sub cb_qqa_Click(sender As Object, e As RoutedEventArgs) Handles cb_qqa.Click
-        Dim newd = DirectCast(Me.dataGrid1.ItemsSource, List(Of FileName))
-        applyTextSearch(Me.txt1.Text)
+        applyTextSearch(Me.txtFilter.Text)
     End Sub
 
     Private Sub cb_qqdb_Click(sender As Object, e As RoutedEventArgs) Handles cb_qqdb.Click
-        Dim newd = DirectCast(Me.dataGrid1.ItemsSource, List(Of FileName))
-        applyTextSearch(Me.txt1.Text)
+        applyTextSearch(Me.txtFilter.Text)
     End Sub
 
     Private Sub cb_qqadb_Click(sender As Object, e As RoutedEventArgs) Handles cb_qqadb.Click
-        Dim newd = DirectCast(Me.dataGrid1.ItemsSource, List(Of FileName))
-        applyTextSearch(Me.txt1.Text)
+        applyTextSearch(Me.txtFilter.Text)
     End Sub
 End Class
