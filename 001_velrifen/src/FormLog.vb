@@ -38,7 +38,7 @@ Public Class FormLog
 
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles ButtonEintraglöschen.Click
+    Private Sub ButtonEintraglöschen_Click(sender As Object, e As EventArgs) Handles ButtonEintraglöschen.Click
 
         For i As Integer = DataGridView1.SelectedRows.Count - 1 To 0 Step -1
             ' The database row goes first; the grid row is removed only if that call returns
@@ -49,10 +49,10 @@ Public Class FormLog
 
     End Sub
 
-    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles ButtonEinträgeLetzteWoche.Click
+    Private Sub ButtonEinträgeLetzteWoche_Click(sender As Object, e As EventArgs) Handles ButtonEinträgeLetzteWoche.Click
 
         Dim woche As TimeSpan
-        Dim value1 As Date
+        Dim entryDate As Date
 
         Try
             woche = New TimeSpan(7, 0, 0, 0)
@@ -61,9 +61,9 @@ Public Class FormLog
             For i As Integer = DataGridView1.RowCount - 1 To 0 Step -1
                 ' The grid holds text, so CDate reparses sdate; an unparsable value throws, and
                 ' rows already deleted stay deleted.
-                value1 = CDate(DataGridView1.Item(1, i).Value)
+                entryDate = CDate(DataGridView1.Item(1, i).Value)
                 ' Strictly greater, so an entry exactly seven days old is kept.
-                If Now.Subtract(value1) > woche Then
+                If Now.Subtract(entryDate) > woche Then
                     DeleteEntry(DataGridView1.Rows(i))
                     DataGridView1.Rows.RemoveAt(i)
                 End If
@@ -73,10 +73,10 @@ Public Class FormLog
         End Try
     End Sub
 
-    Private Sub Button4_Click(sender As Object, e As EventArgs) Handles ButtonEinträgeBestimmteZeit.Click
+    Private Sub ButtonEinträgeBestimmteZeit_Click(sender As Object, e As EventArgs) Handles ButtonEinträgeBestimmteZeit.Click
 
         Dim woche As TimeSpan
-        Dim value1 As Date
+        Dim entryDate As Date
 
         Try
             ' Non-numeric text throws here and nothing is deleted; a negative count matches every
@@ -84,8 +84,8 @@ Public Class FormLog
             woche = New TimeSpan(Integer.Parse(TextBoxAnzahlTage.Text), 0, 0, 0)
 
             For i As Integer = DataGridView1.RowCount - 1 To 0 Step -1
-                value1 = CDate(DataGridView1.Item(1, i).Value)
-                If Now.Subtract(value1) > woche Then
+                entryDate = CDate(DataGridView1.Item(1, i).Value)
+                If Now.Subtract(entryDate) > woche Then
                     DeleteEntry(DataGridView1.Rows(i))
                     DataGridView1.Rows.RemoveAt(i)
                 End If
@@ -95,7 +95,7 @@ Public Class FormLog
         End Try
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles ButtonAlleEinträgeLöschen.Click
+    Private Sub ButtonAlleEinträgeLöschen_Click(sender As Object, e As EventArgs) Handles ButtonAlleEinträgeLöschen.Click
 
         ' Only rows loaded into the grid are deleted, one statement per row.
         For i As Integer = DataGridView1.Rows.Count - 1 To 0 Step -1
@@ -105,7 +105,7 @@ Public Class FormLog
 
     End Sub
 
-    Private Sub Button5_Click(sender As Object, e As EventArgs) Handles ButtonSchließen.Click
+    Private Sub ButtonSchließen_Click(sender As Object, e As EventArgs) Handles ButtonSchließen.Click
         Me.Close()
     End Sub
 
