@@ -161,8 +161,8 @@ Public Class YesNoAnswer
             End If
 
             For Each answer In qm.Answers
-                Dim checkboxy As New CheckBox With {.Content = answer.AnswerText}
-                With checkboxy
+                Dim answerCheckBox As New CheckBox With {.Content = answer.AnswerText}
+                With answerCheckBox
                     .Tag = qm ' Takes the parent model as parameter
                     .IsEnabled = Not allreadonly
 
@@ -175,7 +175,7 @@ Public Class YesNoAnswer
                     AddHandler .Checked, AddressOf CheckListBox_Checked
                     AddHandler .Unchecked, AddressOf CheckListBox_Checked
                 End With
-                mainStackPanel.Children.Add(checkboxy)
+                mainStackPanel.Children.Add(answerCheckBox)
             Next
         ElseIf qm.BehaviourType = QuestionType.Chapter Then
             Dim chaptertext = New TextBlock
