@@ -255,11 +255,6 @@ Namespace ADODB
         End Sub
     End Class
 
-    ''' <summary>RecordsetClass is the same recordset, for callers that create it by that name.</summary>
-    Public Class RecordsetClass
-        Inherits Recordset
-    End Class
-
     Public Class Fields
         Private ReadOnly _rs As Recordset
 
