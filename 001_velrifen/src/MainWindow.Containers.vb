@@ -14,8 +14,6 @@ Imports System.Windows
 Imports System.Windows.Media.Animation
 Imports GalaSoft.MvvmLight.Messaging
 Imports System.Runtime.InteropServices.Marshal
-Imports velrifen.Question
-Imports velrifen.Consulting
 Imports velrifen.DBLayer
 Imports System.Xml.Serialization
 

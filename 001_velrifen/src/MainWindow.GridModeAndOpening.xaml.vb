@@ -1,4 +1,3 @@
-Imports velrifen.Utilities
 Imports velrifen.ws
 Imports Microsoft.Windows
 Imports System.Windows

@@ -14,7 +14,6 @@ Imports ADODB
 Imports MahApps.Metro.Controls
 Imports Microsoft.Win32
 Imports CustomControls
-Imports velrifen.AnswerDB
 Imports System.Windows.Media
 Imports System.Threading
 

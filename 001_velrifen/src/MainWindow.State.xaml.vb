@@ -3,8 +3,6 @@ Imports System.IO
 Imports System.Diagnostics
 Imports System.Runtime.InteropServices.Marshal
 Imports System.Security.Permissions
-Imports QuickZip.UserControls.HtmlTextBlock
-Imports velrifen.SearchQueries
 Imports MahApps.Metro.Controls
 
 Partial Public Class MainWindow
