@@ -182,11 +182,11 @@ Partial Public Class MainWindow
             ' Each question is compared with the base text in tbl_questions, not with a
             ' translation.
             Dim searchQuestion = "SELECT qText FROM tbl_questions WHERE qID='" & CStr(mQuestions(i).QuestionInternalId.ToString) & "'"
-            Dim qX = DBLayer.LookUpQuery(searchQuestion, True)
+            Dim storedQuestionText = DBLayer.LookUpQuery(searchQuestion, True)
             ' A question with no stored text, or no row at all, counts as new and is queued.
-            If String.IsNullOrEmpty(qX) Then
+            If String.IsNullOrEmpty(storedQuestionText) Then
                 changeQuestion.Add(mQuestions(i))
-            ElseIf Not (unformat(qX) = unformat(mQuestions(i).QuestionText)) Then
+            ElseIf Not (unformat(storedQuestionText) = unformat(mQuestions(i).QuestionText)) Then
                 changeQuestion.Add(mQuestions(i))
             End If
         Next
@@ -281,21 +281,21 @@ Partial Public Class MainWindow
     End Function
     Private Sub LangComboLoadLanguages(selLang As String)
 
-        Dim FooQuery As ADODB.Recordset = DBLayer.execute_Query("select * from tbl_langlist where active_data = true")
+        Dim languageList As ADODB.Recordset = DBLayer.execute_Query("select * from tbl_langlist where active_data = true")
         ' If the query returns nothing, the combo keeps its current items and selection.
-        If IsNothing(FooQuery) Then
+        If IsNothing(languageList) Then
         Else
             LangCombo.SelectedItem = -1
             LangCombo.Items.Clear()
-            While Not FooQuery.EOF
+            While Not languageList.EOF
                 ' Rows without an isocode are skipped. Code and display text are both the
                 ' upper-case code.
-                If FooQuery.Fields.Item("isocode").Value IsNot System.DBNull.Value Then
-                    Dim ISC = CStr(FooQuery.Fields.Item("isocode").Value).ToString
-                    Dim lang As Qlanguage = New Qlanguage(ISC.ToUpper, ISC.ToUpper)
+                If languageList.Fields.Item("isocode").Value IsNot System.DBNull.Value Then
+                    Dim isoCode = CStr(languageList.Fields.Item("isocode").Value).ToString
+                    Dim lang As Qlanguage = New Qlanguage(isoCode.ToUpper, isoCode.ToUpper)
                     LangCombo.Items.Add(lang)
                 End If
-                FooQuery.MoveNext()
+                languageList.MoveNext()
             End While
             ' The selection changes only when selLang matches a listed code, ignoring case.
             ' Otherwise nothing is selected after the clear.

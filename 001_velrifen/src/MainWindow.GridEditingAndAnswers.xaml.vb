@@ -149,11 +149,11 @@ Partial Public Class MainWindow
                                     If TypeOf (firstEl) Is StackPanel Then
                                         Dim sp = DirectCast(firstEl, StackPanel)
                                         If TypeOf (sp.Children(0)) Is TextBox Then
-                                            Dim ch0 As TextBox = DirectCast(sp.Children(0), TextBox)
-                                            ch0.TextWrapping = TextWrapping.Wrap
-                                            ch0.Text = If(keychar.Value = ControlChars.NullChar, "", keychar.ToString)
-                                            ch0.CaretIndex = ch0.Text.Length
-                                            ch0.Focus() ' Bug Fix für Zile 2's bug: Text can not be edited.
+                                            Dim editBox As TextBox = DirectCast(sp.Children(0), TextBox)
+                                            editBox.TextWrapping = TextWrapping.Wrap
+                                            editBox.Text = If(keychar.Value = ControlChars.NullChar, "", keychar.ToString)
+                                            editBox.CaretIndex = editBox.Text.Length
+                                            editBox.Focus() ' Bug Fix für Zile 2's bug: Text can not be edited.
 
                                         End If
 
@@ -221,10 +221,10 @@ Partial Public Class MainWindow
         Try
             ' If SelectedItem is Nothing or not a QuestionModel, the failure is shown and the
             ' selected state is still set.
-            Dim mm As QuestionModel = DirectCast(datagrid.SelectedItem, QuestionModel)
+            Dim selectedQuestion As QuestionModel = DirectCast(datagrid.SelectedItem, QuestionModel)
 
             ' Or means either text being set is enough.
-            If Not IsNothing(mm.AnswerText) Or Not IsNothing(mm.QuestionText) Then
+            If Not IsNothing(selectedQuestion.AnswerText) Or Not IsNothing(selectedQuestion.QuestionText) Then
 
 
                 SetHasSelected(True)
@@ -246,8 +246,8 @@ Partial Public Class MainWindow
         aboutMyapp.Show()
     End Sub
     Private Sub MenuConfigParameter_Click(sender As Object, e As RoutedEventArgs)
-        Dim th As New Parameters
-        th.Show()
+        Dim parametersWindow As New Parameters
+        parametersWindow.Show()
     End Sub
     'File.Opend Handlers
 #Region " File.Open Handlers "
@@ -290,13 +290,13 @@ Partial Public Class MainWindow
         If browserresult = True Then
 
 
-            Dim filenname As String = dlg.FileName
+            Dim questionnaireFile As String = dlg.FileName
             ' Load the new Questionnair
             Dim lqm As QuestionnaireModel
 
             Try
                 ' On failure lqm stays Nothing and nothing is inserted.
-                lqm = QuestionnaireSave.LoadQuestionnair(filenname)
+                lqm = QuestionnaireSave.LoadQuestionnair(questionnaireFile)
             Catch ex As Exception
                 QCMsgBox(TranslateHelper.Translate(TranslationConstants.TXT_ERROR_LOAD_FILE, selectedlanguage, "Couldn't load the specified file"), LogTypes.LogTypeError)
 
@@ -419,8 +419,8 @@ Partial Public Class MainWindow
                         If newquestion.QuestionText <> q.QuestionText Then
                             Dim messg As String = "Question already exists with different text !" + Chr(13) + "Old version: " + newquestion.QuestionText + Chr(13) + "New version: " + q.QuestionText + Chr(13) + " Ok to change?"
                             ' Style 4 is Yes/No buttons, and the title shows the question id.
-                            Dim dosomting As MsgBoxResult = MsgBox(messg, 4, q.QuestionInternalId.ToString)
-                            If dosomting = MsgBoxResult.Yes Then
+                            Dim choice As MsgBoxResult = MsgBox(messg, 4, q.QuestionInternalId.ToString)
+                            If choice = MsgBoxResult.Yes Then
                                 newquestion.QuestionText = q.QuestionText
                             End If
 
@@ -509,15 +509,15 @@ Partial Public Class MainWindow
             Dim lqm As QuestionnaireModel = DirectCast(datagrid.DataContext, QuestionnaireModel)
             Dim indexOfEditItem As Integer = lqm.Questions.IndexOf(edititem)
 
-            Dim anwesderdict As New Dictionary(Of Guid, QuestionModel)
+            Dim answersByQuestion As New Dictionary(Of Guid, QuestionModel)
 
             For Each d In qmodel.Questions
                 Try
-                    Dim bla = d.QuestionInternalId
-                    If bla IsNot Nothing Then
+                    Dim internalId = d.QuestionInternalId
+                    If internalId IsNot Nothing Then
                         ' Dictionary.Add throws on a duplicate id. The exception is caught per
                         ' item, so the first question with that id is the one used.
-                        anwesderdict.Add(d.QuestionInternalId, d)
+                        answersByQuestion.Add(d.QuestionInternalId, d)
                     End If
 
                 Catch ex As Exception
@@ -529,10 +529,10 @@ Partial Public Class MainWindow
             ' Only AnswerText is copied, matched by internal id. Questions with no match keep
             ' their current answer.
             For Each d In lqm.Questions
-                Dim davon As QuestionModel = Nothing
+                Dim answeredQuestion As QuestionModel = Nothing
                 If d.QuestionInternalId IsNot Nothing Then
-                    If anwesderdict.TryGetValue(d.QuestionInternalId, davon) Then
-                        d.AnswerText = davon.AnswerText
+                    If answersByQuestion.TryGetValue(d.QuestionInternalId, answeredQuestion) Then
+                        d.AnswerText = answeredQuestion.AnswerText
                     End If
                 End If
 
@@ -565,13 +565,13 @@ Partial Public Class MainWindow
         If browserresult = True Then
 
 
-            Dim filenname As String = browser.FileName
+            Dim questionnaireFile As String = browser.FileName
             ' Load the new Questionnair
             Dim lqm As QuestionnaireModel
 
 
             Try
-                lqm = QuestionnaireSave.LoadQuestionnair(filenname)
+                lqm = QuestionnaireSave.LoadQuestionnair(questionnaireFile)
             Catch ex As Exception
                 QCMsgBox(TranslateHelper.Translate(TranslationConstants.TXT_ERROR_LOAD_FILE, selectedlanguage, "Couldn't load the specified file"), LogTypes.LogTypeError)
             End Try
@@ -585,13 +585,13 @@ Partial Public Class MainWindow
                 Dim exdataContext As QuestionnaireModel = DirectCast(datagrid.DataContext, QuestionnaireModel)
                 Dim indexOfEditItem As Integer = exdataContext.Questions.IndexOf(edititem)
 
-                Dim anwesderdict As New Dictionary(Of Guid, QuestionModel)
+                Dim answersByQuestion As New Dictionary(Of Guid, QuestionModel)
 
                 For Each d In lqm.Questions
                     Try
-                        Dim bla = d.QuestionInternalId
-                        If bla IsNot Nothing Then
-                            anwesderdict.Add(d.QuestionInternalId, d)
+                        Dim internalId = d.QuestionInternalId
+                        If internalId IsNot Nothing Then
+                            answersByQuestion.Add(d.QuestionInternalId, d)
                         End If
 
                     Catch ex As Exception
@@ -601,10 +601,10 @@ Partial Public Class MainWindow
 
                 Next
                 For Each d In exdataContext.Questions
-                    Dim davon As QuestionModel = Nothing
+                    Dim answeredQuestion As QuestionModel = Nothing
                     If d.QuestionInternalId IsNot Nothing Then
-                        If anwesderdict.TryGetValue(d.QuestionInternalId, davon) Then
-                            d.AnswerText = davon.AnswerText
+                        If answersByQuestion.TryGetValue(d.QuestionInternalId, answeredQuestion) Then
+                            d.AnswerText = answeredQuestion.AnswerText
                         End If
                     End If
 

@@ -24,10 +24,10 @@ Partial Public Class MainWindow
 
 
     ''' <summary>
-    ''' isMyDesignModeis = True means the answering view (answer column shown, questions read-only)
+    ''' isAnswerMode = True means the answering view (answer column shown, questions read-only)
     ''' and False means the question-editing view. Everything below relies on that meaning.
     ''' </summary>
-    Private Sub SetGridMode(ByVal isMyDesignModeis As Boolean)
+    Private Sub SetGridMode(ByVal isAnswerMode As Boolean)
         Dim QModel As QuestionnaireModel = Me.DataContext
 
         If QModel.QuestionnaireMode <> QuestionnaireModel.ModeTypes.ArchiveMode Then
@@ -39,7 +39,7 @@ Partial Public Class MainWindow
         If (QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.ArchiveMode Or QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.Deleted) Then
             ' Archived and deleted questionnaires always get the answering layout. Their mode is
             ' neither EditMode nor AnswerMode, so the two switches below leave them alone.
-            isMyDesignModeis = True ' just set ARCHIVE mode always to edit mode
+            isAnswerMode = True ' just set ARCHIVE mode always to edit mode
             If DBLayer.ReadParameter("ARCHIVEDQCANNOT", "NO") = "YES" Then
                 QCMsgBox("Archived questionnaire cannot be changed",
                          LogTypes.LogTypInformation)
@@ -51,12 +51,12 @@ Partial Public Class MainWindow
 
         ' The model mode is only flipped when it disagrees with the requested layout, so calling
         ' this twice with the same flag changes nothing.
-        If QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.EditMode And isMyDesignModeis Then
+        If QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.EditMode And isAnswerMode Then
             QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.AnswerMode
             SetGridMode2(GridMode.AnswerMode, False)
             helpFlag = "#answer"
         End If
-        If QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.AnswerMode And Not isMyDesignModeis Then
+        If QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.AnswerMode And Not isAnswerMode Then
             QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.EditMode
             SetGridMode2(GridMode.EditMode, False)
             helpFlag = "#edit"
@@ -64,32 +64,32 @@ Partial Public Class MainWindow
 
         Try
 
-            _isMyDesignMode = isMyDesignModeis
+            _isAnswerMode = isAnswerMode
 
-            datagrid.RowDetailsVisibilityMode = IIf(isMyDesignModeis = True, Microsoft.Windows.Controls.DataGridRowDetailsVisibilityMode.Collapsed _
+            datagrid.RowDetailsVisibilityMode = IIf(isAnswerMode = True, Microsoft.Windows.Controls.DataGridRowDetailsVisibilityMode.Collapsed _
                                                , Microsoft.Windows.Controls.DataGridRowDetailsVisibilityMode.VisibleWhenSelected)
 
-            gcAnswer.Visibility = IIf(isMyDesignModeis = False, Visibility.Hidden _
+            gcAnswer.Visibility = IIf(isAnswerMode = False, Visibility.Hidden _
                                  , Visibility.Visible)
-            gcBehaviourType.Visibility = IIf(isMyDesignModeis = True, Visibility.Hidden _
+            gcBehaviourType.Visibility = IIf(isAnswerMode = True, Visibility.Hidden _
                                 , Visibility.Visible)
-            txtCompany.Visibility = IIf(isMyDesignModeis = True, Visibility.Hidden _
+            txtCompany.Visibility = IIf(isAnswerMode = True, Visibility.Hidden _
                                 , Visibility.Visible)
             txtCompany.Text = QModel.Description
 
-            lblCompanyText.Visibility = IIf(isMyDesignModeis = False, Visibility.Hidden _
+            lblCompanyText.Visibility = IIf(isAnswerMode = False, Visibility.Hidden _
                                 , Visibility.Visible)
             lblCompanyText.Text = QModel.Description
-            LangCombo.Visibility = IIf(isMyDesignModeis = True, Visibility.Collapsed _
+            LangCombo.Visibility = IIf(isAnswerMode = True, Visibility.Collapsed _
                                 , Visibility.Visible)
-            Canvas1.Visibility = IIf(isMyDesignModeis = True, Visibility.Visible _
+            Canvas1.Visibility = IIf(isAnswerMode = True, Visibility.Visible _
                                 , Visibility.Collapsed)
             LangComboLoadLanguages(QModel.LANGUAGE)
             ' The save-answer button rules run in order and the last one that matches wins. An
             ' empty list or a single blank question hides it, unless the loop below finds an
             ' answer.
             btnSaveYAnswer.Visibility = Visibility.Collapsed
-            If isMyDesignModeis And QuestionModel.answerChanged Then btnSaveYAnswer.Visibility = Visibility.Visible
+            If isAnswerMode And QuestionModel.answerChanged Then btnSaveYAnswer.Visibility = Visibility.Visible
             If QModel.Questions.Count = 0 Then btnSaveYAnswer.Visibility = Visibility.Hidden
             If (QModel.Questions.Count = 1) Then
                 If (QModel.Questions.Item(0).QuestionText = "") Then
@@ -98,7 +98,7 @@ Partial Public Class MainWindow
             End If
             If (QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.ArchiveMode Or QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.Deleted) Then
                 btnSaveYAnswer.Visibility = Visibility.Collapsed
-            ElseIf isMyDesignModeis Then
+            ElseIf isAnswerMode Then
                 ' The button is shown as soon as any question has a non-empty answer. If no
                 ' question has one, it stays Hidden. Hidden keeps its layout space, unlike
                 ' Collapsed.
@@ -116,27 +116,27 @@ Partial Public Class MainWindow
 
             ' Adopting answers is only possible in the answering view, and never for archived or
             ' deleted questionnaires.
-            btnAdoptAnswer.Visibility = IIf(isMyDesignModeis, Visibility.Visible, Visibility.Collapsed)
+            btnAdoptAnswer.Visibility = IIf(isAnswerMode, Visibility.Visible, Visibility.Collapsed)
             If (QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.ArchiveMode Or QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.Deleted) Then
                 btnAdoptAnswer.Visibility = Visibility.Collapsed
             End If
             'CTRL+I oder Leertaste: ContextMenü für Fragenbearbeitungsschaltflächen anzeigen
             Dim menu As ContextMenu = FindResource("MyContextMenu")
             If Not menu Is Nothing Then
-                ContextMenuSetVisibility(menu, "btnInsertquestion", isMyDesignModeis, True)
-                ContextMenuSetVisibility(menu, "btnQuestiondetails", isMyDesignModeis, True)
-                ContextMenuSetVisibility(menu, "btnInsertAbove", isMyDesignModeis)
-                ContextMenuSetVisibility(menu, "btnInsertBlow", isMyDesignModeis)
-                ContextMenuSetVisibility(menu, "btnDelete", isMyDesignModeis)
-                ContextMenuSetVisibility(menu, "btnLoadQuestionsFromFile", isMyDesignModeis)
-                ContextMenuSetVisibility(menu, "btnLeveldown", isMyDesignModeis)
-                ContextMenuSetVisibility(menu, "btnLevelup", isMyDesignModeis)
+                ContextMenuSetVisibility(menu, "btnInsertquestion", isAnswerMode, True)
+                ContextMenuSetVisibility(menu, "btnQuestiondetails", isAnswerMode, True)
+                ContextMenuSetVisibility(menu, "btnInsertAbove", isAnswerMode)
+                ContextMenuSetVisibility(menu, "btnInsertBlow", isAnswerMode)
+                ContextMenuSetVisibility(menu, "btnDelete", isAnswerMode)
+                ContextMenuSetVisibility(menu, "btnLoadQuestionsFromFile", isAnswerMode)
+                ContextMenuSetVisibility(menu, "btnLeveldown", isAnswerMode)
+                ContextMenuSetVisibility(menu, "btnLevelup", isAnswerMode)
 
-                ContextMenuSetVisibility(menu, "btnrenmubring", isMyDesignModeis)
+                ContextMenuSetVisibility(menu, "btnrenmubring", isAnswerMode)
 
-                ContextMenuSetVisibility(menu, "btnLoadAnsersFromFile", Not isMyDesignModeis)
+                ContextMenuSetVisibility(menu, "btnLoadAnsersFromFile", Not isAnswerMode)
                 ContextMenuSetVisibility(menu, "btnLoadAnsersFromList", Visibility.Collapsed)
-                ContextMenuSetVisibility(menu, "btnselectanswersfromDB", Not isMyDesignModeis, True)
+                ContextMenuSetVisibility(menu, "btnselectanswersfromDB", Not isAnswerMode, True)
                 ContextMenuSetVisibility(menu, "btnloadanswersfromarchive", Visibility.Collapsed)
                 ContextMenuSetVisibility(menu, "btnloadnewestanswersfromarchive", Visibility.Collapsed)
 
@@ -149,11 +149,11 @@ Partial Public Class MainWindow
                 btnOpenForAnswer.Visibility = Visibility.Visible
                 ' The caption names the view that a click switches to: "Edit" while answering,
                 ' "Answer" while editing.
-                txtButtonCaption.Text = IIf(isMyDesignModeis, TranslateHelper.Translate(TranslationConstants.TXT_EDIT, selectedlanguage, "Edit"), TranslateHelper.Translate(TranslationConstants.TXT_ANSWER, selectedlanguage, "Answer"))
+                txtButtonCaption.Text = IIf(isAnswerMode, TranslateHelper.Translate(TranslationConstants.TXT_EDIT, selectedlanguage, "Edit"), TranslateHelper.Translate(TranslationConstants.TXT_ANSWER, selectedlanguage, "Answer"))
             End If
 
             Dim windowTitle As String
-            If isMyDesignModeis Then
+            If isAnswerMode Then
                 ' The title shows the answering company and name only when the answer belongs to
                 ' another company or user and an answering company is set. Otherwise it shows the
                 ' questionnaire's own company.
@@ -169,9 +169,9 @@ Partial Public Class MainWindow
             Me.Title = windowTitle
 
             'Not in AnswerMode
-            gcQuestionId.IsReadOnly = isMyDesignModeis
-            gcQuestionText.IsReadOnly = isMyDesignModeis
-            datagrid.CanUserAddRows = Not isMyDesignModeis
+            gcQuestionId.IsReadOnly = isAnswerMode
+            gcQuestionText.IsReadOnly = isAnswerMode
+            datagrid.CanUserAddRows = Not isAnswerMode
             'gcResult
             If QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.ArchiveMode Or QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.Deleted Then
                 'Archive mode
@@ -405,9 +405,9 @@ Partial Public Class MainWindow
 
             ' The flag is toggled first, so False here means the user is switching to editing
             ' questions.
-            _isMyDesignMode = Not _isMyDesignMode
+            _isAnswerMode = Not _isAnswerMode
 
-            If _isMyDesignMode = False Then
+            If _isAnswerMode = False Then
                 helpFlag = "#edit"
                 ' Unsaved answer text prompts a save before editing. answerChanged is cleared
                 ' whether or not the user saves.
@@ -436,7 +436,7 @@ Partial Public Class MainWindow
             End If
 
 
-            SetGridMode(_isMyDesignMode)
+            SetGridMode(_isAnswerMode)
 
 
 

@@ -206,13 +206,13 @@ Partial Public Class MainWindow
 
     Public Function GetLanguageQM() As Integer
 
-        Dim lnge As String
-        lnge = QMLanguage
+        Dim language As String
+        language = QMLanguage
 
 
-        If lnge = "DE" Then
+        If language = "DE" Then
             Return 2
-        ElseIf lnge = "EN" Then
+        ElseIf language = "EN" Then
             Return 1
         Else
             Return 1
@@ -222,10 +222,10 @@ Partial Public Class MainWindow
 
     Public Function GetLanguageQMstr() As String
 
-        Dim lnge As String
-        lnge = QMLanguage
+        Dim language As String
+        language = QMLanguage
 
-        Return lnge
+        Return language
 
 
     End Function

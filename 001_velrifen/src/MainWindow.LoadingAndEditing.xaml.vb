@@ -29,7 +29,7 @@ Partial Public Class MainWindow
             Me.SetDataContext(newModel)
             ' Design mode only switches the grid mode. Otherwise the grid source is rebuilt with
             ' the third flag set, unlike the file loaders.
-            If Not _isMyDesignMode Then
+            If Not _isAnswerMode Then
                 Me.SetGridDatasource(False, False, True)
             Else
                 Me.SetGridMode(True)
@@ -90,7 +90,7 @@ Partial Public Class MainWindow
 
             ' Outside design mode the grid source is rebuilt first. The grid mode is then set in
             ' both modes.
-            If Not _isMyDesignMode Then
+            If Not _isAnswerMode Then
                 Me.SetGridDatasource(False, False, False)
             End If
             Me.SetGridMode(True)
@@ -129,7 +129,7 @@ Partial Public Class MainWindow
             End If
 
 
-            If Not _isMyDesignMode Then
+            If Not _isAnswerMode Then
                 Me.SetGridDatasource(False, False, False)
             End If
             Me.SetGridMode(True)
@@ -160,9 +160,9 @@ Partial Public Class MainWindow
                     ''saveOperation
                     If LocalSettings.enableDB = False Then
 
-                        ' Without a database, the answering view (_isMyDesignMode) saves the
+                        ' Without a database, the answering view (_isAnswerMode) saves the
                         ' answers, while the editing view saves the questionnaire itself.
-                        If Me._isMyDesignMode Then
+                        If Me._isAnswerMode Then
                             Me.SaveAsAnswers(False, Nothing)
                         Else
                             Me.SaveAsQuestionnair(False, Nothing)
@@ -634,7 +634,7 @@ Partial Public Class MainWindow
             If sb = MsgBoxResult.Yes Then
 
                 If LocalSettings.enableDB = False Then
-                    If Me._isMyDesignMode Then
+                    If Me._isAnswerMode Then
                         Me.SaveAsAnswers(False, Nothing)
                     Else
                         Me.SaveAsQuestionnair(False, Nothing)

@@ -465,9 +465,9 @@ Partial Public Class MainWindow
 
     'start the automatic save timer
     Public Sub StartAutomaticSave()
-        Dim Sec As String = DBLayer.ReadParameter("AUTOSAVESECONDS")
+        Dim autosaveSeconds As String = DBLayer.ReadParameter("AUTOSAVESECONDS")
         Dim value As Integer
-        Dim res As Boolean = Integer.TryParse(Sec, value)
+        Dim res As Boolean = Integer.TryParse(autosaveSeconds, value)
         If res = True Then
             If value > 0 Then
                 ' AUTOSAVESECONDS is given in seconds. Example: 30 gives 30000 ms. A missing,
@@ -501,7 +501,7 @@ Partial Public Class MainWindow
                 ' Example: description "My Audit" gives Documents\Velrifen\$autosaveMyAudit.qq.
                 ' The file is overwritten on every tick for the same description.
                 Dim destfilename As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "Velrifen", "$autosave" & Me.normalize(model.Description) & ".qq")
-                QuestionnaireSave.SaveQuestionnair(_isMyDesignMode, model, destfilename, selectedlanguage, False, True)
+                QuestionnaireSave.SaveQuestionnair(_isAnswerMode, model, destfilename, selectedlanguage, False, True)
             End If
         Catch ex As Exception
 
@@ -523,11 +523,11 @@ Partial Public Class MainWindow
     End Sub
     Private Sub mbExportContainer_Click(sender As System.Object, e As System.Windows.RoutedEventArgs)
 
-        Dim hexport As String = DBLayer.ReadParameter("CONTAINEREXPORT")
+        Dim containerExport As String = DBLayer.ReadParameter("CONTAINEREXPORT")
         Dim hexval As String = "EN"
-        If IsNothing(hexport) Then hexport = ""
+        If IsNothing(containerExport) Then containerExport = ""
         ' Only "ON" enables the export, in any letter case. A missing parameter counts as off.
-        If hexport.ToUpper = "ON" Then
+        If containerExport.ToUpper = "ON" Then
             Dim rs As Recordset = DBLayer.execute_Query("SELECT tbl_langlist.isocode, tbl_langlist.active_data " + _
                                                             "FROM(tbl_langlist) " + _
                                                             "WHERE (((tbl_langlist.active_data)=True));")

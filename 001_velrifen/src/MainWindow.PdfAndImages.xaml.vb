@@ -124,21 +124,21 @@ Partial Public Class MainWindow
 
     Private Sub txt1_TextChanged(sender As Object, e As TextChangedEventArgs)
         Dim s As TextBox = CType(sender, TextBox)
-        Dim poss As New List(Of IdNameItem)
+        Dim matches As New List(Of IdNameItem)
 
         Dim qm As QuestionModel = CType(datagrid.CurrentItem, QuestionModel)
         If qm Is Nothing Then Exit Sub
 
         For Each con As IdNameItem In qm.lst
-            If con.Name.Contains(s.Text) Then poss.Add(con)
+            If con.Name.Contains(s.Text) Then matches.Add(con)
         Next
 
         showSuggestion = True
     End Sub
     Private Sub textBox1_TextChanged(sender As Object, e As TextChangedEventArgs)
         showSuggestion = True
-        Dim sx As TextBox = CType(sender, TextBox)
-        searchtxt = sx.Text
+        Dim textBox As TextBox = CType(sender, TextBox)
+        searchtxt = textBox.Text
     End Sub
     Private Sub cbox_GotFocus(sender As Object, e As RoutedEventArgs)
         showSuggestion = True
@@ -186,16 +186,16 @@ Partial Public Class MainWindow
 
         Dim result As System.Nullable(Of Boolean) = saveFileDialog.ShowDialog()
         If result = True Then
-            Dim ima As System.Drawing.Image
+            Dim logo As System.Drawing.Image
             Try
                 ' Any failure to load the configured logo, including an empty path, falls back to
                 ' the bundled placeholder image.
-                ima = System.Drawing.Image.FromFile(LocalSettings.companyLogo)
+                logo = System.Drawing.Image.FromFile(LocalSettings.companyLogo)
             Catch ex As Exception
-                ima = My.Resources.Resources.insertyourlogo
+                logo = My.Resources.Resources.insertyourlogo
             End Try
 
-            Exporter.m_CreatePDF(qm, saveFileDialog.FileName, CStr(selectedlanguage), ima, qm.Description, "", QMLanguage)
+            Exporter.m_CreatePDF(qm, saveFileDialog.FileName, CStr(selectedlanguage), logo, qm.Description, "", QMLanguage)
         End If
     End Sub
 
@@ -262,21 +262,21 @@ Partial Public Class MainWindow
                     'Now the decoded stream can be written into our embedded file stream
                     Dim s As String = ByteArrayToString(tDecodedBytes)
                     Dim tStream As New System.IO.MemoryStream(New System.Text.UTF8Encoding().GetBytes(s))
-                    Dim pSTAT As String
-                    Dim pF As String
+                    Dim embeddedType As String
+                    Dim embeddedName As String
                     Try
                         ' The file name and extension come from the object just before the
                         ' EmbeddedFile stream, so this assumes the file specification precedes its
                         ' stream in the object list. At index 0, or when that object has no F
                         ' entry, the exception is caught and both values stay empty.
-                        pSTAT = tPdfObjects.Item(i - 1).GetDictionaryItem("F").RawData
-                        pF = System.IO.Path.GetFileName(pSTAT)
-                        pSTAT = System.IO.Path.GetExtension(pSTAT)
+                        embeddedType = tPdfObjects.Item(i - 1).GetDictionaryItem("F").RawData
+                        embeddedName = System.IO.Path.GetFileName(embeddedType)
+                        embeddedType = System.IO.Path.GetExtension(embeddedType)
                     Catch ex As Exception
-                        pF = ""
-                        pSTAT = ""
+                        embeddedName = ""
+                        embeddedType = ""
                     End Try
-                    Dim pEmbeddedFile As New EmbeddedFile With {.FileName = pF, .FileType = pSTAT, .FileStream = tStream}
+                    Dim pEmbeddedFile As New EmbeddedFile With {.FileName = embeddedName, .FileType = embeddedType, .FileStream = tStream}
                     tEmbeddedFiles.Add(pEmbeddedFile)
                 End If
             End If
@@ -319,7 +319,7 @@ Partial Public Class MainWindow
                         ApplyAnswers(x, file, True)
                         x.QuestionnaireMode = QuestionnaireModel.ModeTypes.ArchiveMode
                         ' The answer-mode switch is skipped while design mode is on.
-                        If _isMyDesignMode = False Then switchAnswerMode()
+                        If _isAnswerMode = False Then switchAnswerMode()
                     Else
                         ApplyAnswers(x, file, False)
                     End If

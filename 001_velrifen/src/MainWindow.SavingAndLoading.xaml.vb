@@ -161,7 +161,7 @@ Partial Public Class MainWindow
                                         End If
                                     End If
                                     qm.LANGUAGE = qmLang
-                                    QuestionnaireSave.SaveQuestionnair(_isMyDesignMode, qm, targetFile, selectedlanguage, True, False)
+                                    QuestionnaireSave.SaveQuestionnair(_isAnswerMode, qm, targetFile, selectedlanguage, True, False)
                                 Case ".XLS"
                                     SaveAsQuestionnairExcel(sfd.FileName)
                                     SetHasSelected(False)
@@ -185,7 +185,7 @@ Partial Public Class MainWindow
                         ' With a given file name the file is always written in questionnaire
                         ' format, whatever its extension, and the GUID and language steps above
                         ' are skipped.
-                        QuestionnaireSave.SaveQuestionnair(_isMyDesignMode, qm, givenFileName, selectedlanguage, True, False)
+                        QuestionnaireSave.SaveQuestionnair(_isAnswerMode, qm, givenFileName, selectedlanguage, True, False)
                         savedFileName =
                        givenFileName.Substring(givenFileName.LastIndexOf("\") + 1,
                                                     givenFileName.Length - givenFileName.LastIndexOf("\") - 1)
@@ -368,13 +368,13 @@ Partial Public Class MainWindow
                         If sfd.ShowDialog = True Then
                             Dim targetFile As String
                             targetFile = sfd.FileName
-                            QuestionnaireSave.SaveQuestionnair(_isMyDesignMode, qm, targetFile, selectedlanguage, True, False)
+                            QuestionnaireSave.SaveQuestionnair(_isAnswerMode, qm, targetFile, selectedlanguage, True, False)
                             If sendEmail Then
                                 FsendEmailByOutlook(qm.QQEmail, targetFile, qm)
                             End If
                         End If
                     Else
-                        QuestionnaireSave.SaveQuestionnair(_isMyDesignMode, qm, givenFileName, selectedlanguage, True, False)
+                        QuestionnaireSave.SaveQuestionnair(_isAnswerMode, qm, givenFileName, selectedlanguage, True, False)
                         If sendEmail Then
                             FsendEmailByOutlook(qm.QQEmail, givenFileName, qm)
                         End If
@@ -467,7 +467,7 @@ Partial Public Class MainWindow
                     Dim result As MsgBoxResult = QCMsgBoxQ(msg, title, DisplayTypes.DisplayYesNo)
                     If result = MsgBoxResult.Yes Then
                         If Not LocalSettings.enableDB Then
-                            If _isMyDesignMode Then
+                            If _isAnswerMode Then
                                 SaveAsAnswers(False)
                             Else
                                 SaveAsQuestionnair(False)
@@ -680,7 +680,7 @@ Partial Public Class MainWindow
             End If
 
             ' In answer mode the grid source is rebuilt for the newly bound model.
-            If Not _isMyDesignMode Then
+            If Not _isAnswerMode Then
                 SetGridDatasource(False, False, False)
             End If
             SetGridMode(True)

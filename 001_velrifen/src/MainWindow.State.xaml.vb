@@ -76,7 +76,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Public Sub SetGridMode2(ByVal mode As GridMode, ByVal forNextModel As Boolean)
         _gridMode = mode
-        If forNextModel Then _isMyDesignMode = (mode <> GridMode.EditMode)
+        If forNextModel Then _isAnswerMode = (mode <> GridMode.EditMode)
     End Sub
 
     Public Function GetGridMode() As GridMode
@@ -134,7 +134,7 @@ Partial Public Class MainWindow
         ' The constructor's model (the first one) waits for Loaded, when the database is set up.
         If model Is Nothing Or e.OldValue Is Nothing Then Return
         AddHandler model.Questions.CollectionChanged, AddressOf questions_CollectionChanged
-        SetGridDatasource(False, False, _isMyDesignMode)
+        SetGridDatasource(False, False, _isAnswerMode)
         SetHasSelected(False) ' binding it set the title box, but the document is unchanged
         ActivateSurveyStatus(Nz(model.XID, "") <> "")
     End Sub

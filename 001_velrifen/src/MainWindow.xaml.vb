@@ -16,7 +16,7 @@ Partial Public Class MainWindow
 
 #Region " Fields "
 
-    Private _isMyDesignMode As Boolean
+    Private _isAnswerMode As Boolean
     Private _askForSaveInComboboxChange As Boolean
     Private last As Object
     Private Shared LogEnabled As Boolean
@@ -356,8 +356,8 @@ Partial Public Class MainWindow
         AddHandler model.Questions.CollectionChanged, New NotifyCollectionChangedEventHandler(AddressOf OnQuestionAdded)
         datagrid.ItemsSource = model.Questions
 
-        _isMyDesignMode = pDataGridMode
-        SetGridMode(_isMyDesignMode)
+        _isAnswerMode = pDataGridMode
+        SetGridMode(_isAnswerMode)
 
         ' On first load a question with id "1" and the questionnaire's language is put at the top,
         ' and its second column is opened for editing.

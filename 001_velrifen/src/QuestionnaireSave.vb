@@ -6,7 +6,7 @@ Public Class QuestionnaireSave
     ''' Writes the questionnaire as XML to outputPath. Nothing happens when the path is empty or
     ''' Nothing.
     ''' </summary>
-    Public Shared Sub SaveQuestionnair(ByVal isDesignMode As Boolean, ByVal q As QuestionnaireModel, ByVal outputPath As String, ByVal selectedlanguage As Integer, Optional pCheck As Boolean = True, Optional pSaveAsHidden As Boolean = False)
+    Public Shared Sub SaveQuestionnair(ByVal isAnswerMode As Boolean, ByVal q As QuestionnaireModel, ByVal outputPath As String, ByVal selectedlanguage As Integer, Optional pCheck As Boolean = True, Optional pSaveAsHidden As Boolean = False)
 
         If Not String.IsNullOrEmpty(outputPath) Then
 
@@ -26,7 +26,7 @@ Public Class QuestionnaireSave
             ' All changes below apply to the clone, so q keeps its answers and identifiers. Each
             ' save makes a new QQGUID, so saving the same questionnaire twice gives two different
             ' identifiers.
-            If Not isDesignMode Then
+            If Not isAnswerMode Then
                 outputQuestion.LK = LocalSettings.LK
                 outputQuestion.QQGUID = Guid.NewGuid
                 outputQuestion.QQAGUID = Nothing
@@ -68,7 +68,7 @@ Public Class QuestionnaireSave
     ''' Same steps as the file overload but without a path check. It returns Nothing when the
     ''' company and name check fails, so callers must test for that.
     ''' </summary>
-    Public Shared Function SaveQuestionnair(ByVal isDesignMode As Boolean, ByVal q As QuestionnaireModel, ByVal selectedlanguage As Integer, Optional pCheck As Boolean = True) As System.IO.Stream
+    Public Shared Function SaveQuestionnair(ByVal isAnswerMode As Boolean, ByVal q As QuestionnaireModel, ByVal selectedlanguage As Integer, Optional pCheck As Boolean = True) As System.IO.Stream
 
         q.DateAndTime = Date.Now
         LocalSettings.LK = ws.Lizenz.LK
@@ -80,7 +80,7 @@ Public Class QuestionnaireSave
 
         Dim outputQuestion As QuestionnaireModel = QuestionnaireCloner.Clone(q)
         Dim outString As String
-        If Not isDesignMode Then
+        If Not isAnswerMode Then
             outputQuestion.LK = LocalSettings.LK
             outputQuestion.QQGUID = Guid.NewGuid
             outputQuestion.QQAGUID = Nothing
