@@ -346,12 +346,12 @@ Partial Public Class MainWindow
     End Sub
 #End Region
 
-    Private Sub btnLoadAnsersFromFile_Click(sender As Object, e As RoutedEventArgs)
+    Private Sub btnLoadAnswersFromFile_Click(sender As Object, e As RoutedEventArgs)
 
-        AdaptAnsers()
+        AdaptAnswers()
 
     End Sub
-    Private Sub btnLoadAnsersFromList_Click(sender As Object, e As RoutedEventArgs)
+    Private Sub btnLoadAnswersFromList_Click(sender As Object, e As RoutedEventArgs)
 
         Dim f As New insertQuestionList
         'check db 
@@ -460,18 +460,18 @@ Partial Public Class MainWindow
     End Function
 
 
-    Private Sub AdaptAnsers()
+    Private Sub AdaptAnswers()
 
         ' The database setting alone decides whether answers come from a record or a file.
         If LocalSettings.enableDB Then
-            AdaptAnsersDB()
+            AdaptAnswersDB()
         Else
-            AdaptAnsersFile()
+            AdaptAnswersFile()
 
         End If
 
     End Sub
-    Private Sub AdaptAnsersDB()
+    Private Sub AdaptAnswersDB()
 
         Dim frm As New comboboxgrid
         Dim qmodel As QuestionnaireModel = Nothing
@@ -542,7 +542,7 @@ Partial Public Class MainWindow
 
     End Sub
 
-    Private Sub AdaptAnsersFile()
+    Private Sub AdaptAnswersFile()
         'Eingabe und checks
         Dim browser As New OpenFileDialog()
 
@@ -680,7 +680,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub btnAdoptAnswer_Click(sender As Object, e As RoutedEventArgs)
-        AdaptAnsers()
+        AdaptAnswers()
     End Sub
     Private Sub btnHelp_Click(sender As Object, e As RoutedEventArgs)
         Dim myForm As New velrifen.ws.FormActivation(selectedlanguage, LocalSettings.helpURL, helpFlag, LocalSettings.helpbrowser)
@@ -688,7 +688,7 @@ Partial Public Class MainWindow
     End Sub
 
 
-    Private Sub mbShoLog_Click(sender As Object, e As RoutedEventArgs)
+    Private Sub mbShowLog_Click(sender As Object, e As RoutedEventArgs)
 
         Dim logWindow As New FormLog()
         logWindow.Show()

@@ -85,9 +85,9 @@ Partial Public Class MainWindow
 
         mbDownLoadTemplates.Header = TranslateHelper.Translate(TranslationConstants.DOWNLOADTEMPLATES_MENU, selectedlanguage, "File")
 
-        mbSavaQuestionnairetodb.Header = TranslateHelper.Translate(TranslationConstants.MENU_SAVE_DATABASE, selectedlanguage, "Save in Database")
+        mbSaveQuestionnairetodb.Header = TranslateHelper.Translate(TranslationConstants.MENU_SAVE_DATABASE, selectedlanguage, "Save in Database")
 
-        mbSavaQuestionnairetodbQQ.Header = TranslateHelper.Translate(TranslationConstants.MENU_SAVE_DATABASE_QQ, selectedlanguage, "Save into Database w/o answers (QQ)")
+        mbSaveQuestionnairetodbQQ.Header = TranslateHelper.Translate(TranslationConstants.MENU_SAVE_DATABASE_QQ, selectedlanguage, "Save into Database w/o answers (QQ)")
 
         mbSurvey.Header = TranslateHelper.Translate(TranslationConstants.Survey_MENU, selectedlanguage, "Survey")
         mbMaintainpartner.Header = TranslateHelper.Translate(TranslationConstants.MAINTAINPARTNER_MENU, selectedlanguage, "Partner")
@@ -101,7 +101,7 @@ Partial Public Class MainWindow
         mbActivation.Header = TranslateHelper.Translate(TranslationConstants.MENU_BUTTON_ACTIVATION, selectedlanguage, "Activation")
         mbNewQuestionnaire.Text = TranslateHelper.Translate(TranslationConstants.MENU_BUTTON_NEW_QUESTIONNAIR, selectedlanguage, "New Questionnaire")
         mbOpenQuestionnaire.Text = TranslateHelper.Translate(TranslationConstants.MENU_BUTTON_OPEN_QUESTIONNAIR, selectedlanguage, "Open Questionnaire")
-        mbSavaQuestionnaire.Header = TranslateHelper.Translate(TranslationConstants.MENU_BUTTON_SAVE_QUESTIONNAIR, selectedlanguage, "Save Questionnaire to file")
+        mbSaveQuestionnaire.Header = TranslateHelper.Translate(TranslationConstants.MENU_BUTTON_SAVE_QUESTIONNAIR, selectedlanguage, "Save Questionnaire to file")
 
         mbSaveQuestionnaireGroup.Header = TranslateHelper.Translate(TranslationConstants.SAVEQUESTIONNAIRE_MENU, selectedlanguage, "Save Questionnaire")
         mbPrintForm.Text = TranslateHelper.Translate(TranslationConstants.MENU_BUTTON_PRINT, selectedlanguage, "Print")
@@ -160,22 +160,22 @@ Partial Public Class MainWindow
             btnSaveYAnswer.ToolTip = ToolTip4
 
             ToolTip5.Content = TranslateHelper.Translate(TranslationConstants.TOOLTIP_MAINWINDOW_SAVE_QUESTIONNAIRE)
-            mbSavaQuestionnaire.ToolTip = ToolTip5
+            mbSaveQuestionnaire.ToolTip = ToolTip5
 
             ToolTip6.Content = TranslateHelper.Translate(TranslationConstants.TOOLTIP_MAINWINDOW_MAIL_QUESTIONNAIRE)
             btnSaveQuestionnaireAndSendEmail.ToolTip = ToolTip6
 
             ToolTip7.Content = TranslateHelper.Translate(TranslationConstants.TOOLTIP_MAINWINDOW_DATABASE_QUESTIONNAIRE)
-            mbSavaQuestionnairetodb.ToolTip = ToolTip7
+            mbSaveQuestionnairetodb.ToolTip = ToolTip7
 
         Else
             LangCombo.ToolTip = Nothing
             btnOpenForAnswer.ToolTip = Nothing
             btnAdoptAnswer.ToolTip = Nothing
             btnSaveYAnswer.ToolTip = Nothing
-            mbSavaQuestionnaire.ToolTip = Nothing
+            mbSaveQuestionnaire.ToolTip = Nothing
             btnSaveQuestionnaireAndSendEmail.ToolTip = Nothing
-            mbSavaQuestionnairetodb.ToolTip = Nothing
+            mbSaveQuestionnairetodb.ToolTip = Nothing
 
         End If
         Try
@@ -309,17 +309,17 @@ Partial Public Class MainWindow
     End Function
 
 
-    Private Sub AssocuateFiles()
+    Private Sub AssociateFiles()
         Try
             If IsUserAdministrator() Then
-                AssocuateFile(".qqa", System.Reflection.Assembly.GetExecutingAssembly.Location)
-                AssocuateFile(".qq", System.Reflection.Assembly.GetExecutingAssembly.Location)
+                AssociateFile(".qqa", System.Reflection.Assembly.GetExecutingAssembly.Location)
+                AssociateFile(".qq", System.Reflection.Assembly.GetExecutingAssembly.Location)
             End If
         Catch ex As Exception
         End Try
     End Sub
 
-    Private Shared Sub AssocuateFile(extension As String, exePath As String)
+    Private Shared Sub AssociateFile(extension As String, exePath As String)
         If Not extension.StartsWith(".") Then
             extension = "." & extension
         End If

@@ -84,7 +84,7 @@ Partial Public Class MainWindow
             ' listed only once.
             If Not loadedFiles.Contains(filePath.ToLower) Then
                 loadedFiles.Add(filePath.ToLower)
-                UpdateCompoBox(filePath.ToLower.Trim)
+                UpdateComboBox(filePath.ToLower.Trim)
             End If
 
 
@@ -125,7 +125,7 @@ Partial Public Class MainWindow
 
             If Not loadedFiles.Contains(filePath.ToLower) Then
                 loadedFiles.Add(filePath.ToLower)
-                UpdateCompoBox(filePath.ToLower.Trim)
+                UpdateComboBox(filePath.ToLower.Trim)
             End If
 
 
@@ -274,7 +274,7 @@ Partial Public Class MainWindow
         End If
     End Sub
 
-    Private Sub btnInsertBlow_Click(sender As Object, e As RoutedEventArgs)
+    Private Sub btnInsertBelow_Click(sender As Object, e As RoutedEventArgs)
         If (Me.datagrid.SelectedItem IsNot Nothing) _
          AndAlso (GetType(QuestionModel).Equals(Me.datagrid.SelectedItem.GetType())) Then
             Dim uppQuestion As QuestionModel = DirectCast(Me.datagrid.SelectedItem, QuestionModel)
@@ -335,7 +335,7 @@ Partial Public Class MainWindow
         End If
     End Sub
 
-    Private Sub btnInsertBlowInner_Click(sender As Object, e As RoutedEventArgs)
+    Private Sub btnInsertBelowInner_Click(sender As Object, e As RoutedEventArgs)
         Dim targetGrid = Me.datagrid
         Dim clickedItem = DirectCast(sender, MenuItem)
         Dim ctxMenu = TryCast(clickedItem.Parent, ContextMenu)

@@ -451,7 +451,7 @@ Partial Public Class MainWindow
 
     End Function
 
-    Private Sub mbSavaQuestionnairetodb_Click(sender As Object, e As RoutedEventArgs)
+    Private Sub mbSaveQuestionnairetodb_Click(sender As Object, e As RoutedEventArgs)
         QCMsgBox("not implemented (1)")
     End Sub
 
@@ -488,7 +488,7 @@ Partial Public Class MainWindow
 
 
     Private Sub btnselectanswersfromDB_Click(sender As Object, e As RoutedEventArgs)
-        AdaptAnsersDB()
+        AdaptAnswersDB()
     End Sub
 
     Private Sub btnloadanswersfromarchive_Click(sender As Object, e As RoutedEventArgs)

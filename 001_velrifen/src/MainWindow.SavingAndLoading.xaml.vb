@@ -675,7 +675,7 @@ Partial Public Class MainWindow
             ' listed only once.
             If Not loadedFiles.Contains(filename.ToLower) Then
                 loadedFiles.Add(filename.ToLower)
-                UpdateCompoBox(filename.ToLower.Trim())
+                UpdateComboBox(filename.ToLower.Trim())
 
             End If
 

@@ -102,10 +102,10 @@ Partial Public Class MainWindow
         ' settings file says.
         If allowDB = False Then LocalSettings.enableDB = False
         If LocalSettings.enableDB Then
-            mbSavaQuestionnairetodb.IsEnabled = True
-            mbSavaQuestionnairetodbQQ.IsEnabled = True
-            mbSavaQuestionnairetodb.Visibility = Windows.Visibility.Visible
-            mbSavaQuestionnairetodbQQ.Visibility = Windows.Visibility.Visible
+            mbSaveQuestionnairetodb.IsEnabled = True
+            mbSaveQuestionnairetodbQQ.IsEnabled = True
+            mbSaveQuestionnairetodb.Visibility = Windows.Visibility.Visible
+            mbSaveQuestionnairetodbQQ.Visibility = Windows.Visibility.Visible
 
             If DBLayer.open_connection("") Then
                 ' Event logging is on only for the exact value "ON"; any other value turns it off.
@@ -118,8 +118,8 @@ Partial Public Class MainWindow
                 ' enableDB stays False for this run even if the connection opened again after the
                 ' settings dialog succeeds. The menus stay visible but disabled.
                 LocalSettings.enableDB = False
-                mbSavaQuestionnairetodb.IsEnabled = False
-                mbSavaQuestionnairetodbQQ.IsEnabled = False
+                mbSaveQuestionnairetodb.IsEnabled = False
+                mbSaveQuestionnairetodbQQ.IsEnabled = False
                 QCMsgBox("Wrong connection string. Check settings for DB access", LogTypes.LogTypAlarm)
                 Dim myfrm As New advancedConfigForm
                 myfrm.ShowDialog()
@@ -127,10 +127,10 @@ Partial Public Class MainWindow
                 LocalSettings.Save()
             End If
         Else
-            mbSavaQuestionnairetodb.IsEnabled = False
-            mbSavaQuestionnairetodb.Visibility = Windows.Visibility.Collapsed
-            mbSavaQuestionnairetodbQQ.IsEnabled = False
-            mbSavaQuestionnairetodbQQ.Visibility = Windows.Visibility.Collapsed
+            mbSaveQuestionnairetodb.IsEnabled = False
+            mbSaveQuestionnairetodb.Visibility = Windows.Visibility.Collapsed
+            mbSaveQuestionnairetodbQQ.IsEnabled = False
+            mbSaveQuestionnairetodbQQ.Visibility = Windows.Visibility.Collapsed
             LogEnabled = False
         End If
     End Sub
@@ -185,11 +185,11 @@ Partial Public Class MainWindow
                 If File.Exists(item) Then loadedFiles.Add(item.ToLower())
             End If
         Next
-        UpdateCompoBox(Nothing)
+        UpdateComboBox(Nothing)
         _askForSaveInComboboxChange = True
     End Sub
 
-    Private Sub UpdateCompoBox(selected As String)
+    Private Sub UpdateComboBox(selected As String)
         'Add files to combobox only if not already displayed
         Dim selectedIndex = -1
         For Each filePath As String In loadedFiles
