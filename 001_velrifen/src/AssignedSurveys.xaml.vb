@@ -185,10 +185,10 @@ Public Class AssignedSurveys
     ''' Follows the first child at each level until a DataGridCellsPresenter is found. GetChild
     ''' throws if a level has no children.
     ''' </summary>
-    Public Function GetVisualChild_x(parent As System.Windows.Media.Visual) As System.Windows.Media.Visual
+    Public Function GetCellsPresenter(parent As System.Windows.Media.Visual) As System.Windows.Media.Visual
         Dim childrenCount = System.Windows.Media.VisualTreeHelper.GetChildrenCount(parent)
         Dim child As Visual = CType(System.Windows.Media.VisualTreeHelper.GetChild(parent, 0), Visual)
-        If TypeOf child Is Microsoft.Windows.Controls.Primitives.DataGridCellsPresenter Then Return child Else Return GetVisualChild_x(child)
+        If TypeOf child Is Microsoft.Windows.Controls.Primitives.DataGridCellsPresenter Then Return child Else Return GetCellsPresenter(child)
     End Function
 
 
@@ -199,7 +199,7 @@ Public Class AssignedSurveys
     Public Function GetCell(row As Integer, column As Integer) As DataGridCell
         Dim cRow = GetRow(row)
         If cRow IsNot Nothing Then
-            Dim presenter As DataGridCellsPresenter = DirectCast(GetVisualChild_x(cRow), DataGridCellsPresenter)
+            Dim presenter As DataGridCellsPresenter = DirectCast(GetCellsPresenter(cRow), DataGridCellsPresenter)
             Dim cell As DataGridCell = DirectCast(presenter.ItemContainerGenerator.ContainerFromIndex(column), DataGridCell)
 
             If cell Is Nothing Then

@@ -38,7 +38,7 @@ Partial Public Class MainWindow
         End If
         If e.Key = Key.F11 Then
             ' F11 saves to the database without further key handling.
-            SaveMenuItemDB2()
+            SaveToDatabaseWithDescription()
             Exit Sub
         End If
         Dim lqm As QuestionnaireModel = DirectCast(Me.DataContext, QuestionnaireModel)

@@ -44,7 +44,7 @@ Partial Public Class MainWindow
                 QCMsgBox("Archived questionnaire cannot be changed",
                          LogTypes.LogTypInformation)
             End If
-            SetGridMode2(GridMode.ArchivMode, False)
+            RecordGridMode(GridMode.ArchivMode, False)
             SetColoredBar()
             helpFlag = "#archive"
         End If
@@ -53,12 +53,12 @@ Partial Public Class MainWindow
         ' this twice with the same flag changes nothing.
         If QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.EditMode And isAnswerMode Then
             QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.AnswerMode
-            SetGridMode2(GridMode.AnswerMode, False)
+            RecordGridMode(GridMode.AnswerMode, False)
             helpFlag = "#answer"
         End If
         If QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.AnswerMode And Not isAnswerMode Then
             QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.EditMode
-            SetGridMode2(GridMode.EditMode, False)
+            RecordGridMode(GridMode.EditMode, False)
             helpFlag = "#edit"
         End If
 
@@ -310,7 +310,7 @@ Partial Public Class MainWindow
     ''' <summary>
     ''' One-shot flag: a right click cancels only the next cell edit that ends, then it is cleared.
     ''' </summary>
-    Private Sub datagrid_CellEditEnding_1(sender As Object, e As Microsoft.Windows.Controls.DataGridCellEditEndingEventArgs)
+    Private Sub datagrid_CellEditEndingAfterRightClick(sender As Object, e As Microsoft.Windows.Controls.DataGridCellEditEndingEventArgs)
         If rightclicked Then
             e.Cancel = True
             rightclicked = False
@@ -322,7 +322,7 @@ Partial Public Class MainWindow
     ''' Changing the behaviour type swaps the row details template first, then writes the type to
     ''' the current row through late binding.
     ''' </summary>
-    Private Sub ComboBox1_SelectionChanged(sender As System.Object, e As System.Windows.Controls.SelectionChangedEventArgs)
+    Private Sub BehaviourTypeComboBox_SelectionChanged(sender As System.Object, e As System.Windows.Controls.SelectionChangedEventArgs)
         Dim combo As ComboBox = sender
         Dim item As KeyValuePair(Of System.Enum, String) = combo.SelectedItem
         Dim type As QuestionType = item.Key
@@ -563,10 +563,10 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub SaveMenuItemDB_Click(sender As System.Object, e As System.Windows.RoutedEventArgs)
-        SaveMenuItemDB2()
+        SaveToDatabaseWithDescription()
 
     End Sub
-    Private Sub SaveMenuItemDB2()
+    Private Sub SaveToDatabaseWithDescription()
 
         ' An empty description is filled with the user name and the current time, so the
         ' questionnaire is never saved without one.

@@ -186,7 +186,7 @@ Partial Public Class MainWindow
 
         ' The answer-changed flag is shared by all questions and is cleared for the new document.
         QuestionModel.answerChanged = False
-        Me.SetGridMode2(GridMode.EditMode, True)
+        Me.RecordGridMode(GridMode.EditMode, True)
         Me.SetHasSelected(True)
         ' The new model must be the DataContext before txtCompany.Text is set below. Setting the
         ' text raises TextChanged, which writes the Description into whatever model is current at

@@ -453,7 +453,7 @@ Partial Public Class MainWindow
         Close()
     End Sub
 
-    Private Sub ComboBox1_SelectionChanged_1(sender As Object,
+    Private Sub ComboBox1_SelectionChanged(sender As Object,
                                              e As SelectionChangedEventArgs)
         ' The save prompt appears only when there are unsaved changes, prompting is enabled and a
         ' file was already picked from the list.
@@ -572,7 +572,7 @@ Partial Public Class MainWindow
                 qm.Description = txt_selectedFile.Text
             End If
             DeleteEmptyEntries(qm)
-            saveQuestionnaireToDataBase2(qm, silent, qlMode)
+            saveModelToDataBase(qm, silent, qlMode)
         Else
             QCMsgBox("Error saving #1")
         End If
@@ -581,12 +581,12 @@ Partial Public Class MainWindow
     ''' Shared entry point for saving a model that is not bound to this window; it defaults to edit
     ''' mode.
     ''' </summary>
-    Public Shared Sub saveQuestionnaireToDataBase2(qm As QuestionnaireModel, silent As Boolean, Optional qlMode As QuestionnaireModel.ModeTypes = QuestionnaireModel.ModeTypes.EditMode)
+    Public Shared Sub saveModelToDataBase(qm As QuestionnaireModel, silent As Boolean, Optional qlMode As QuestionnaireModel.ModeTypes = QuestionnaireModel.ModeTypes.EditMode)
         qm.saveToDataBase(silent, qlMode)
     End Sub
 
     Private Function LoadFile(filename As String) As Boolean
-        If LoadFile2(filename) Then
+        If LoadFileByFormat(filename) Then
             ' Strips "$autosave" so an autosaved copy shows under its base name. On failure the
             ' box is cleared so it never names a file that is not loaded.
             txt_selectedFile.Text = (Path.GetFileName(filename)).Replace("$autosave", "")
@@ -597,7 +597,7 @@ Partial Public Class MainWindow
         End If
     End Function
 
-    Private Function LoadFile2(filename As String) As Boolean
+    Private Function LoadFileByFormat(filename As String) As Boolean
         Dim qlang As String
         Try
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor

@@ -74,7 +74,7 @@ Partial Public Class MainWindow
     ''' Records the grid's mode; with forNextModel the layout of the next questionnaire bound
     ''' follows it, the answering layout for every mode but EditMode.
     ''' </summary>
-    Public Sub SetGridMode2(ByVal mode As GridMode, ByVal forNextModel As Boolean)
+    Public Sub RecordGridMode(ByVal mode As GridMode, ByVal forNextModel As Boolean)
         _gridMode = mode
         If forNextModel Then _isAnswerMode = (mode <> GridMode.EditMode)
     End Sub
@@ -120,7 +120,7 @@ Partial Public Class MainWindow
         TranslateForm()
         databaseFeatures()
         CheckLicenseandFeatures()
-        SetGridMode2(If(StartInEditMode, GridMode.EditMode, GridMode.AnswerMode), True)
+        RecordGridMode(If(StartInEditMode, GridMode.EditMode, GridMode.AnswerMode), True)
         CheckForAutomaticSave()
         If LocalSettings.doAutoSave Then StartAutomaticSave()
         LoadFilesComboBox(False)

@@ -392,7 +392,7 @@ Partial Public Class MainWindow
 
             ' Nothing comes back when the row container could not be made.
             If Not (rowContainer Is Nothing) Then
-                Dim presenter As Microsoft.Windows.Controls.Primitives.DataGridCellsPresenter = DirectCast(GetVisualChild_x(rowContainer), Microsoft.Windows.Controls.Primitives.DataGridCellsPresenter)
+                Dim presenter As Microsoft.Windows.Controls.Primitives.DataGridCellsPresenter = DirectCast(GetCellsPresenter(rowContainer), Microsoft.Windows.Controls.Primitives.DataGridCellsPresenter)
 
                 Dim cell As Microsoft.Windows.Controls.DataGridCell = DirectCast(presenter.ItemContainerGenerator.ContainerFromIndex(column), Microsoft.Windows.Controls.DataGridCell)
                 If cell Is Nothing Then
@@ -416,7 +416,7 @@ Partial Public Class MainWindow
         Return res
     End Function
 
-    Public Function GetVisualChild_x(ByVal parent As Visual) As Visual
+    Public Function GetCellsPresenter(ByVal parent As Visual) As Visual
         Try
             Dim child As Visual = Nothing
             Dim numVisuals As Integer = VisualTreeHelper.GetChildrenCount(parent)
@@ -427,12 +427,12 @@ Partial Public Class MainWindow
             child = FirstChild
             If Not (TypeOf (child) Is Microsoft.Windows.Controls.Primitives.DataGridCellsPresenter) Then
 
-                child = GetVisualChild_x(FirstChild)
+                child = GetCellsPresenter(FirstChild)
             End If
 
-            GetVisualChild_x = child
+            GetCellsPresenter = child
         Catch ex As Exception
-            LogEntry(ex.Message, LogTypes.LogTypeError, "GetVisualChild_x")
+            LogEntry(ex.Message, LogTypes.LogTypeError, "GetCellsPresenter")
             Return Nothing
         End Try
 
@@ -460,14 +460,14 @@ Partial Public Class MainWindow
             ' UI thread that started it, after layout has had time to make the new row's
             ' container.
             Dim worker As New BackgroundWorker
-            AddHandler worker.RunWorkerCompleted, AddressOf timer_Elapsed
-            AddHandler worker.DoWork, AddressOf timer_Elapsed2
+            AddHandler worker.RunWorkerCompleted, AddressOf worker_RunWorkerCompleted
+            AddHandler worker.DoWork, AddressOf worker_DoWork
             worker.RunWorkerAsync()
 
         End If
     End Sub
 
-    Private Sub timer_Elapsed(sender As Object, e As EventArgs)
+    Private Sub worker_RunWorkerCompleted(sender As Object, e As EventArgs)
 
         Dim itemUI As DependencyObject = datagrid.ItemContainerGenerator.ContainerFromItem(last)
         If Not (itemUI Is Nothing) Then
@@ -476,7 +476,7 @@ Partial Public Class MainWindow
 
     End Sub
 
-    Private Sub timer_Elapsed2(sender As Object, e As EventArgs)
+    Private Sub worker_DoWork(sender As Object, e As EventArgs)
         Thread.Sleep(100)
     End Sub
 

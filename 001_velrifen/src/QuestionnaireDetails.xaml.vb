@@ -332,7 +332,7 @@ Partial Public Class QuestionnaireDetails
 
     Private Sub btnSave_Click(sender As Object, e As RoutedEventArgs) Handles btnSave.Click
         ' Always saves in EditMode, whatever mode the model is in, then closes the window.
-        saveQuestionnaireToDataBase2(_QM, False, QuestionnaireModel.ModeTypes.EditMode)
+        saveModelToDataBase(_QM, False, QuestionnaireModel.ModeTypes.EditMode)
         Me.Close()
     End Sub
 End Class

@@ -286,7 +286,7 @@ Public Class SurveyDetails
     ''' Follows only the first child at each level until a DataGridCellsPresenter is met. GetChild
     ''' throws when a level has no children.
     ''' </summary>
-    Public Function GetVisualChild_x(parent As Visual) As Visual
+    Public Function GetCellsPresenter(parent As Visual) As Visual
 
         Dim cou As Integer = VisualTreeHelper.GetChildrenCount(parent)
         Dim child As Visual = DirectCast(VisualTreeHelper.GetChild(parent, 0), Visual)
@@ -294,7 +294,7 @@ Public Class SurveyDetails
         If TypeOf child Is DataGridCellsPresenter Then
             Return child
         Else
-            Return GetVisualChild_x(child)
+            Return GetCellsPresenter(child)
         End If
     End Function
 
@@ -306,7 +306,7 @@ Public Class SurveyDetails
     Public Function GetCell(ByVal row As Integer, ByVal column As Integer) As DataGridCell
         Dim rowContainer = GetRow(row)
         If rowContainer IsNot Nothing Then
-            Dim presenter = DirectCast(GetVisualChild_x(rowContainer), DataGridCellsPresenter)
+            Dim presenter = DirectCast(GetCellsPresenter(rowContainer), DataGridCellsPresenter)
             Dim cell = DirectCast((presenter.ItemContainerGenerator.ContainerFromIndex(column)), DataGridCell)
             If cell Is Nothing Then
                 datagrid.ScrollIntoView(rowContainer, datagrid.Columns(column))

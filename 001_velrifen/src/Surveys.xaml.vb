@@ -233,12 +233,12 @@ Public Class Surveys
     ''' Follows only the first visual child at each level until a DataGridCellsPresenter is reached.
     ''' GetChild throws if a level has no children.
     ''' </summary>
-    Public Function GetVisualChild_x(parent As Visual) As Visual
+    Public Function GetCellsPresenter(parent As Visual) As Visual
         Dim count As Integer = VisualTreeHelper.GetChildrenCount(parent)
         Dim FirstChildVisual As Visual = DirectCast(VisualTreeHelper.GetChild(parent, 0), Visual)
         Dim child As Visual = FirstChildVisual
         If TypeOf child IsNot Microsoft.Windows.Controls.Primitives.DataGridCellsPresenter Then
-            child = GetVisualChild_x(FirstChildVisual)
+            child = GetCellsPresenter(FirstChildVisual)
         End If
         Return child
     End Function
@@ -251,7 +251,7 @@ Public Class Surveys
         Dim rowContainer As DataGridRow = GetRow(row)
         If rowContainer IsNot Nothing Then
             Dim presenter As Microsoft.Windows.Controls.Primitives.DataGridCellsPresenter =
-                                                    DirectCast(GetVisualChild_x(rowContainer), Microsoft.Windows.Controls.Primitives.DataGridCellsPresenter)
+                                                    DirectCast(GetCellsPresenter(rowContainer), Microsoft.Windows.Controls.Primitives.DataGridCellsPresenter)
             ' try to get the cell but it may possibly be virtualized
             Dim cell As DataGridCell = DirectCast(presenter.ItemContainerGenerator.ContainerFromIndex(column), DataGridCell)
             If cell Is Nothing Then
