@@ -222,10 +222,7 @@ Partial Public Class MainWindow
 
     Public Function GetLanguageQMstr() As String
 
-        Dim language As String
-        language = QMLanguage
-
-        Return language
+        Return QMLanguage
 
 
     End Function
@@ -299,8 +296,7 @@ Partial Public Class MainWindow
         Try
             Dim identity As WindowsIdentity = WindowsIdentity.GetCurrent()
             Dim principal As WindowsPrincipal = New WindowsPrincipal(identity)
-            Dim result As Boolean = principal.IsInRole(WindowsBuiltInRole.Administrator)
-            Return result
+            Return principal.IsInRole(WindowsBuiltInRole.Administrator)
         Catch ex As UnauthorizedAccessException
             Return False
         Catch ex As Exception

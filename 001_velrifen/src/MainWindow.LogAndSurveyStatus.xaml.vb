@@ -489,8 +489,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Function getQM() As QuestionnaireModel
-        Dim model As QuestionnaireModel = DirectCast(Me.DataContext, QuestionnaireModel)
-        Return model
+        Return DirectCast(Me.DataContext, QuestionnaireModel)
     End Function
 
     Public Sub AutomaticSave(ByVal state As Object)

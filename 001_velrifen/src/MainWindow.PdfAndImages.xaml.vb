@@ -502,9 +502,7 @@ Partial Public Class MainWindow
 
     Private Function ConvertImage(ByVal pImage As System.Drawing.Bitmap) As System.Windows.Media.ImageSource
         Dim tConverter As New ImageSourceConverter
-        Dim tSource As System.Windows.Media.ImageSource
-        tSource = CType(tConverter.ConvertFrom(pImage), System.Windows.Media.ImageSource)
-        Return tSource
+        Return CType(tConverter.ConvertFrom(pImage), System.Windows.Media.ImageSource)
     End Function
 
     Public Shared Function LoadBitmapFromResourceS(pathInApplication As String, Optional assembly As Reflection.Assembly = Nothing) As BitmapImage

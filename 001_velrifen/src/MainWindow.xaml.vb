@@ -230,8 +230,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Function prepareComboLst() As List(Of FileName)
-        Dim temp = prepareComboLst(False)
-        Return temp
+        Return prepareComboLst(False)
     End Function
 
 
