@@ -417,9 +417,9 @@ Partial Public Class MainWindow
 
                     If Not newquestion Is Nothing Then
                         If newquestion.QuestionText <> q.QuestionText Then
-                            Dim messg As String = "Question already exists with different text !" + Chr(13) + "Old version: " + newquestion.QuestionText + Chr(13) + "New version: " + q.QuestionText + Chr(13) + " Ok to change?"
+                            Dim messg As String = "Question already exists with different text !" + vbCr + "Old version: " + newquestion.QuestionText + vbCr + "New version: " + q.QuestionText + vbCr + " Ok to change?"
                             ' Style 4 is Yes/No buttons, and the title shows the question id.
-                            Dim choice As MsgBoxResult = MsgBox(messg, 4, q.QuestionInternalId.ToString)
+                            Dim choice As MsgBoxResult = MsgBox(messg, MsgBoxStyle.YesNo, q.QuestionInternalId.ToString)
                             If choice = MsgBoxResult.Yes Then
                                 newquestion.QuestionText = q.QuestionText
                             End If

@@ -140,7 +140,7 @@ Public Class QuestionnaireCsvDataParser
                 Dim LQtext As String
 
                 LQtext = ""
-                headerline = line.Replace(Convert.ToString(Chr(13)), "")
+                headerline = line.Replace(vbCr, "")
                 Rework(headerline, LQtext)
 
                 Dim rowArr As String()
