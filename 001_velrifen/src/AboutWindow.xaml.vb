@@ -114,7 +114,7 @@ Partial Public Class AboutWindow
             ' This assumes the application's main window is a MainWindow. Any other type makes the
             ' cast throw.
             Dim m As MainWindow = CType(My.Application.MainWindow, MainWindow)
-            m.F12()
+            m.ShowAdminMenu()
             m.Focus()
             Me.Close()
         ElseIf e.Key = Key.F1 Then

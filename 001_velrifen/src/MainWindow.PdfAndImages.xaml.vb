@@ -30,12 +30,12 @@ Partial Public Class MainWindow
     End Sub
 
     ''' <summary>
-    ''' Returns Defaultx for Nothing or DBNull, for example Nz(DBNull.Value, "") gives "". Or
+    ''' Returns DefaultValue for Nothing or DBNull, for example Nz(DBNull.Value, "") gives "". Or
     ''' evaluates both tests, and IsDBNull(Nothing) is False.
     ''' </summary>
-    Public Shared Function Nz(ByVal Value As Object, Optional ByVal Defaultx As Object = "") As Object
+    Public Shared Function Nz(ByVal Value As Object, Optional ByVal DefaultValue As Object = "") As Object
         If Value Is Nothing Or IsDBNull(Value) Then
-            Return Defaultx
+            Return DefaultValue
         Else
             Return Value
         End If
@@ -213,8 +213,8 @@ Partial Public Class MainWindow
         If result = True Then openPDF(dlg.FileName)
     End Sub
 
-    Public Function ByteArrayToString(ByRef Barr() As Byte) As String
-        Return System.Text.Encoding.UTF8.GetString(Barr)
+    Public Function ByteArrayToString(ByRef bytes() As Byte) As String
+        Return System.Text.Encoding.UTF8.GetString(bytes)
     End Function
 
     ''' <summary>

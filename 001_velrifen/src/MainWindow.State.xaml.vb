@@ -110,8 +110,8 @@ Partial Public Class MainWindow
         Return New System.Drawing.Size(CInt(SystemParameters.WorkArea.Width), CInt(SystemParameters.WorkArea.Height))
     End Function
 
-    ''' <summary>F12 shows the administration menu.</summary>
-    Public Sub F12()
+    ''' <summary>Shows the administration menu; the About window calls it on F12.</summary>
+    Public Sub ShowAdminMenu()
         mbAdmin.Visibility = Visibility.Visible
     End Sub
 
