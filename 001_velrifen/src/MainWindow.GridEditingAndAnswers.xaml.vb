@@ -240,7 +240,7 @@ Partial Public Class MainWindow
 
     End Sub
     'Handler for the AboutMenuItem itemclick event 1
-    Private Sub MenuItem1_Click(sender As Object, e As RoutedEventArgs)
+    Private Sub mbAbout_Click(sender As Object, e As RoutedEventArgs)
 
         Dim aboutMyapp As New AboutWindow(selectedlanguage, GetProductName())
         aboutMyapp.Show()

@@ -82,7 +82,7 @@ Partial Public Class MainWindow
             lblCompanyText.Text = QModel.Description
             LangCombo.Visibility = IIf(isAnswerMode = True, Visibility.Collapsed _
                                 , Visibility.Visible)
-            Canvas1.Visibility = IIf(isAnswerMode = True, Visibility.Visible _
+            LanguageFlag.Visibility = IIf(isAnswerMode = True, Visibility.Visible _
                                 , Visibility.Collapsed)
             LangComboLoadLanguages(QModel.LANGUAGE)
             ' The save-answer button rules run in order and the last one that matches wins. An

@@ -258,35 +258,35 @@ Partial Public Class MainWindow
     End Function
 
 
-    Private Sub Button1_Click(sender As Object, e As RoutedEventArgs) Handles Button1.Click
+    Private Sub btnMinimize_Click(sender As Object, e As RoutedEventArgs) Handles btnMinimize.Click
         Me.WindowState = Windows.WindowState.Minimized
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As RoutedEventArgs) Handles Button2.Click
+    Private Sub btnRestore_Click(sender As Object, e As RoutedEventArgs) Handles btnRestore.Click
 
         Me.WindowState = Windows.WindowState.Normal
         Me.Left = rLeft
         Me.Top = rTop
         Me.RenderSize = New Size(rWidth, rHeight)
-        Button2.Visibility = Visibility.Collapsed
-        Button4.Visibility = Visibility.Visible
+        btnRestore.Visibility = Visibility.Collapsed
+        btnMaximize.Visibility = Visibility.Visible
 
     End Sub
 
-    Private Sub Button3_Click(sender As Object, e As RoutedEventArgs) Handles Button3.Click
+    Private Sub btnClose_Click(sender As Object, e As RoutedEventArgs) Handles btnClose.Click
         LocalSettings.Save()
         Close()
     End Sub
 
-    Private Sub Button4_Click(sender As Object, e As RoutedEventArgs) Handles Button4.Click
+    Private Sub btnMaximize_Click(sender As Object, e As RoutedEventArgs) Handles btnMaximize.Click
 
         rLeft = Me.Left
         rTop = Me.Top
 
         rWidth = Me.ActualWidth
         rHeight = Me.ActualHeight
-        Button4.Visibility = Visibility.Collapsed
-        Button2.Visibility = Visibility.Visible
+        btnMaximize.Visibility = Visibility.Collapsed
+        btnRestore.Visibility = Visibility.Visible
         Me.WindowState = WindowState.Maximized
 
     End Sub
@@ -471,15 +471,15 @@ Partial Public Class MainWindow
 
     Private Sub btnDownload_Click(sender As Object, e As RoutedEventArgs)
         splashScreen = New SplashScreen ' a splash closes when it is done, and a closed window can't show again
-        RemoveHandler splashScreen.DownloadTemplatesDone, AddressOf ss_DownloadTemplatesDone
-        AddHandler splashScreen.DownloadTemplatesDone, AddressOf ss_DownloadTemplatesDone
+        RemoveHandler splashScreen.DownloadTemplatesDone, AddressOf splashScreen_DownloadTemplatesDone
+        AddHandler splashScreen.DownloadTemplatesDone, AddressOf splashScreen_DownloadTemplatesDone
         splashScreen.Topmost = True
         Me.Hide()
         splashScreen.downloadTemplates()
 
     End Sub
 
-    Private Sub ss_DownloadTemplatesDone(sender As Object, e As EventArgs)
+    Private Sub splashScreen_DownloadTemplatesDone(sender As Object, e As EventArgs)
         Me.Dispatcher.BeginInvoke(New CrossThreadUpdateWithThreadDelegate(AddressOf OnDownloadTemplateDone))
     End Sub
 

@@ -200,7 +200,7 @@ Partial Public Class MainWindow
         Me.txtCompany.Text = LocalSettings.username & " " & Now()
         Me._currentEditing = Me.txtCompany.Text
 
-        ComboBox1.SelectedItem = Nothing
+        FilesComboBox.SelectedItem = Nothing
         Me.SetGridDatasource(False, True, False)
 
 
@@ -310,7 +310,7 @@ Partial Public Class MainWindow
         End If
     End Sub
 
-    Private Sub ContextMenu1_ContextMenuOpening(sender As Object, e As ContextMenuEventArgs)
+    Private Sub maintxt_ContextMenuOpening(sender As Object, e As ContextMenuEventArgs)
         ' Marking the event handled stops this context menu from opening.
         e.Handled = True
     End Sub
@@ -615,7 +615,7 @@ Partial Public Class MainWindow
     Private Sub MetroWindow_Closing(sender As Object, e As CancelEventArgs)
         Dim l = New List(Of String)
 
-        For Each fileEntry As FileName In ComboBox1.Items
+        For Each fileEntry As FileName In FilesComboBox.Items
             l.Add(fileEntry.GetFileName)
         Next
         ' The combo box list is written to isolated storage before the save prompt. It is stored

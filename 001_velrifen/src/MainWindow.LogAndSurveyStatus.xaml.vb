@@ -183,7 +183,7 @@ Partial Public Class MainWindow
     End Function
 
 
-    Private Sub LangCombochanged(sender As Object, e As System.Windows.Controls.SelectionChangedEventArgs) Handles LangCombo.SelectionChanged
+    Private Sub LangCombo_SelectionChanged(sender As Object, e As System.Windows.Controls.SelectionChangedEventArgs) Handles LangCombo.SelectionChanged
         ' Guards the calls made while the list is empty, for example after the items are cleared.
         If Me.LangCombo.Items.Count < 1 Then Exit Sub
         If Not IsNothing(LangCombo.SelectedItem.code) Then

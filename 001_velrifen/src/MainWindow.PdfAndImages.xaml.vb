@@ -135,7 +135,7 @@ Partial Public Class MainWindow
 
         showSuggestion = True
     End Sub
-    Private Sub textBox1_TextChanged(sender As Object, e As TextChangedEventArgs)
+    Private Sub QuestionIdBox_TextChanged(sender As Object, e As TextChangedEventArgs)
         showSuggestion = True
         Dim textBox As TextBox = CType(sender, TextBox)
         searchtxt = textBox.Text
@@ -531,11 +531,11 @@ Partial Public Class MainWindow
 
     Private comboBoxLanguage As String = ""
     Public Sub SetLanguageFlag(ByVal langf As String)
-        Canvas1.Background = Nothing
+        LanguageFlag.Background = Nothing
         Dim tBrush As New ImageBrush
         ' The flag is set before the empty check, so an empty code still requests "Images/.png".
         tBrush.ImageSource = LoadBitmapFromResource("Images/" & langf & ".png")
-        Canvas1.Background = tBrush
+        LanguageFlag.Background = tBrush
         If langf <> "" Then
             ' There is no Exit For, so if several items match, the last one is selected.
             For i As Integer = 0 To LangCombo.Items.Count - 1

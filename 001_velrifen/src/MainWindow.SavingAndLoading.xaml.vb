@@ -453,7 +453,7 @@ Partial Public Class MainWindow
         Close()
     End Sub
 
-    Private Sub ComboBox1_SelectionChanged(sender As Object,
+    Private Sub FilesComboBox_SelectionChanged(sender As Object,
                                              e As SelectionChangedEventArgs)
         ' The save prompt appears only when there are unsaved changes, prompting is enabled and a
         ' file was already picked from the list.
@@ -488,8 +488,8 @@ Partial Public Class MainWindow
             SetHasSelected(False)
         End If
         ' The new selection is loaded even after the user declines to save.
-        If Me.ComboBox1.SelectedItem IsNot Nothing Then
-            Dim selectedFilename As FileName = DirectCast(ComboBox1.SelectedItem, FileName)
+        If Me.FilesComboBox.SelectedItem IsNot Nothing Then
+            Dim selectedFilename As FileName = DirectCast(FilesComboBox.SelectedItem, FileName)
             If Not String.IsNullOrEmpty(selectedFilename.GetFileName) Then
                 Dim selectedFile As String = selectedFilename.GetFileName()
                 _currentEditing = selectedFile

@@ -152,7 +152,7 @@ Partial Public Class MainWindow
         End If
     End Sub
 
-    ' Load files in ComboBox1
+    ' Load files in FilesComboBox
     Private Sub LoadFilesComboBox(askForSave As Object)
         ' Prompts on combobox changes stay off while the list is refilled, and are switched back
         ' on at the end.
@@ -161,7 +161,7 @@ Partial Public Class MainWindow
         If Not Directory.Exists(folderPath) Then Directory.CreateDirectory(folderPath)
         Dim di As New DirectoryInfo(folderPath)
 
-        Me.ComboBox1.Items.Clear()
+        Me.FilesComboBox.Items.Clear()
 
 
         Dim temp As New List(Of String)
@@ -193,13 +193,13 @@ Partial Public Class MainWindow
         'Add files to combobox only if not already displayed
         Dim selectedIndex = -1
         For Each filePath As String In loadedFiles
-            If Not (ComboBox1.Items.Contains(filePath)) Then
+            If Not (FilesComboBox.Items.Contains(filePath)) Then
                 ' The selected path is matched after lower-casing and trimming. Nothing is passed
                 ' from LoadFilesComboBox, so no item gets selected there.
                 If filePath.ToLower().Trim().Equals(selected) Then
-                    selectedIndex = ComboBox1.Items.Add(New FileName(filePath))
+                    selectedIndex = FilesComboBox.Items.Add(New FileName(filePath))
                 Else
-                    ComboBox1.Items.Add(New FileName(filePath))
+                    FilesComboBox.Items.Add(New FileName(filePath))
                 End If
             End If
 
@@ -225,8 +225,8 @@ Partial Public Class MainWindow
                 _fileslist.Add(fn)
             End If
         Next
-        If selectedIndex >= 0 Then Me.ComboBox1.SelectedIndex = selectedIndex
-        If selectedIndex >= 0 Then Me.ComboBox1.SelectedIndex = selectedIndex
+        If selectedIndex >= 0 Then Me.FilesComboBox.SelectedIndex = selectedIndex
+        If selectedIndex >= 0 Then Me.FilesComboBox.SelectedIndex = selectedIndex
     End Sub
 
     Private Function prepareComboLst() As List(Of FileName)
