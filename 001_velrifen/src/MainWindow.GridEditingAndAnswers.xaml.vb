@@ -322,9 +322,9 @@ Partial Public Class MainWindow
 
                 Dim exist As New List(Of Guid)
 
-                For Each qudont As QuestionModel In exdataContext.Questions
-                    If qudont.QuestionInternalId IsNot Nothing Then
-                        exist.Add(qudont.QuestionInternalId)
+                For Each existingQuestion As QuestionModel In exdataContext.Questions
+                    If existingQuestion.QuestionInternalId IsNot Nothing Then
+                        exist.Add(existingQuestion.QuestionInternalId)
                     End If
                 Next
                 For index = 0 To lqm.Questions.Count - 1

@@ -57,12 +57,12 @@ Partial Public Class MainWindow
             Using isoStream As _
             New IsolatedStorageFileStream("Ques", FileMode.Create, storeUserAssembly)
 
-                Dim sr As New StreamWriter(isoStream)
+                Dim sw As New StreamWriter(isoStream)
                 For Each item In list
-                    sr.WriteLine(item.ToLower)
+                    sw.WriteLine(item.ToLower)
                 Next
 
-                sr.Close()
+                sw.Close()
             End Using
 
 
@@ -230,16 +230,16 @@ Partial Public Class MainWindow
 
     Public Shared Function GetLanguage() As Integer
 
-        Dim tempversion As Integer = 0
+        Dim languageNumber As Integer = 0
 
         Dim lang As String
         lang = LocalSettings.LANGUAGE
 
 
         ' OLD STUFF without language selection
-        If Integer.TryParse(lang, tempversion) Then
-            If tempversion = 1 Or tempversion = 2 Then
-                Return tempversion
+        If Integer.TryParse(lang, languageNumber) Then
+            If languageNumber = 1 Or languageNumber = 2 Then
+                Return languageNumber
             End If
         End If
 
@@ -382,15 +382,15 @@ Partial Public Class MainWindow
                     client.DownloadFile(LocalSettings.updatelink & "dependencies.xml", IO.Path.Combine(path, "dependencies.xml"))
 
                     Dim dependenciesList As New List(Of DependencyInfo)
-                    Dim reader2 As New IO.StreamReader(IO.Path.Combine(path, "dependencies.xml"))
-                    Dim deserializer2 As _
+                    Dim reader As New IO.StreamReader(IO.Path.Combine(path, "dependencies.xml"))
+                    Dim deserializer As _
                       New XmlSerializer(dependenciesList.GetType)
                     Try
                         dependenciesList =
-                          CType(deserializer2.Deserialize(reader2),
+                          CType(deserializer.Deserialize(reader),
                                 List(Of DependencyInfo))
                     Finally
-                        reader2.Close()
+                        reader.Close()
                     End Try
 
                     For i = 0 To dependenciesList.Count - 1

@@ -155,8 +155,8 @@ Partial Public Class MainWindow
             If (Me._currentEditing IsNot Nothing) And (currentModel.QuestionnaireMode <> ModeTypes.ArchiveMode) Then
                 Dim question As String = TranslateHelper.Translate(TranslationConstants.TXT_QUES_SAVE_MSG, selectedlanguage, "Do you want to save changes in current document ?")
                 Dim title As String = TranslateHelper.Translate(TranslationConstants.TXT_QUES_SAVE_TITLE, selectedlanguage, "Save changes")
-                Dim sb As MsgBoxResult = QCMsgBoxQ(question, title, DisplayTypes.DisplayYesNo)
-                If sb = MsgBoxResult.Yes Then
+                Dim choice As MsgBoxResult = QCMsgBoxQ(question, title, DisplayTypes.DisplayYesNo)
+                If choice = MsgBoxResult.Yes Then
                     ''saveOperation
                     If LocalSettings.enableDB = False Then
 
@@ -170,7 +170,7 @@ Partial Public Class MainWindow
                     Else
                         saveQuestionnaireToDataBase(True)
                     End If
-                ElseIf sb = MsgBoxResult.Cancel Then
+                ElseIf choice = MsgBoxResult.Cancel Then
                     ' Cancel leaves the current document and every flag untouched.
                     Exit Sub
 
@@ -245,9 +245,9 @@ Partial Public Class MainWindow
 
         If (Me.datagrid.SelectedItem IsNot Nothing) _
             AndAlso (GetType(QuestionModel).Equals(Me.datagrid.SelectedItem.GetType())) Then
-            Dim uppQuestion As QuestionModel = DirectCast(Me.datagrid.SelectedItem, QuestionModel)
+            Dim selectedQuestion As QuestionModel = DirectCast(Me.datagrid.SelectedItem, QuestionModel)
             Dim targetModel = CType(Me.datagrid.DataContext, QuestionnaireModel)
-            targetModel.levelUpNumbering(uppQuestion)
+            targetModel.levelUpNumbering(selectedQuestion)
 
         End If
     End Sub
@@ -255,10 +255,10 @@ Partial Public Class MainWindow
     Private Sub btnlevelDown_Click(sender As Object, e As RoutedEventArgs)
         If (Me.datagrid.SelectedItem IsNot Nothing) _
            AndAlso (GetType(QuestionModel).Equals(Me.datagrid.SelectedItem.GetType())) Then
-            Dim uppQuestion As QuestionModel = DirectCast(Me.datagrid.SelectedItem, QuestionModel)
+            Dim selectedQuestion As QuestionModel = DirectCast(Me.datagrid.SelectedItem, QuestionModel)
             Dim targetModel = CType(Me.datagrid.DataContext, QuestionnaireModel)
 
-            targetModel.levelDownNumbering(uppQuestion)
+            targetModel.levelDownNumbering(selectedQuestion)
 
         End If
     End Sub
@@ -266,10 +266,10 @@ Partial Public Class MainWindow
     Private Sub btnrenumber_Click(sender As Object, e As RoutedEventArgs)
         If (Me.datagrid.SelectedItem IsNot Nothing) _
           AndAlso (GetType(QuestionModel).Equals(Me.datagrid.SelectedItem.GetType())) Then
-            Dim uppQuestion As QuestionModel = DirectCast(Me.datagrid.SelectedItem, QuestionModel)
+            Dim selectedQuestion As QuestionModel = DirectCast(Me.datagrid.SelectedItem, QuestionModel)
             Dim targetModel = CType(Me.datagrid.DataContext, QuestionnaireModel)
 
-            targetModel.levelReNumbering(uppQuestion)
+            targetModel.levelReNumbering(selectedQuestion)
 
         End If
     End Sub
@@ -277,14 +277,14 @@ Partial Public Class MainWindow
     Private Sub btnInsertBelow_Click(sender As Object, e As RoutedEventArgs)
         If (Me.datagrid.SelectedItem IsNot Nothing) _
          AndAlso (GetType(QuestionModel).Equals(Me.datagrid.SelectedItem.GetType())) Then
-            Dim uppQuestion As QuestionModel = DirectCast(Me.datagrid.SelectedItem, QuestionModel)
+            Dim selectedQuestion As QuestionModel = DirectCast(Me.datagrid.SelectedItem, QuestionModel)
             Dim targetModel = CType(Me.datagrid.DataContext, QuestionnaireModel)
             ' If the selected question is at index 3, the new one goes to index 4 and becomes the
             ' selection. If the question is not in the list, IndexOf gives -1 and the new question
             ' goes to index 0.
-            Dim i As Integer = targetModel.Questions.IndexOf(uppQuestion)
+            Dim i As Integer = targetModel.Questions.IndexOf(selectedQuestion)
             targetModel.Questions.Insert(i + 1, New QuestionModel)
-            targetModel.levelReNumbering(uppQuestion)
+            targetModel.levelReNumbering(selectedQuestion)
             ' The text is cleared after renumbering, on the inserted item found again by index.
             targetModel.Questions(i + 1).QuestionText = ""
             Me.datagrid.SelectedItem = targetModel.Questions(i + 1)
@@ -296,14 +296,14 @@ Partial Public Class MainWindow
         If (Me.datagrid.SelectedItem IsNot Nothing) _
          AndAlso (GetType(QuestionModel).Equals(Me.datagrid.SelectedItem.GetType())) Then
 
-            Dim uppQuestion As QuestionModel = DirectCast(Me.datagrid.SelectedItem, QuestionModel)
+            Dim selectedQuestion As QuestionModel = DirectCast(Me.datagrid.SelectedItem, QuestionModel)
             Dim targetModel = CType(Me.datagrid.DataContext, QuestionnaireModel)
-            Dim i As Integer = targetModel.Questions.IndexOf(uppQuestion)
+            Dim i As Integer = targetModel.Questions.IndexOf(selectedQuestion)
 
             ' Inserting at the selected question's index pushes it down one place, so the new
             ' question appears directly above it.
             targetModel.Questions.Insert(i, New QuestionModel)
-            targetModel.levelReNumbering(uppQuestion)
+            targetModel.levelReNumbering(selectedQuestion)
             targetModel.Questions(i).QuestionText = ""
             Me.datagrid.SelectedItem = targetModel.Questions(i)
 
@@ -324,12 +324,12 @@ Partial Public Class MainWindow
             ' The answer comes from the context menu's DataContext, while the question comes from
             ' the grid's current selection. Both must refer to the same row.
             Dim selectedAnswer = DirectCast(ctxMenu.DataContext, AnswerModel)
-            Dim uppQuestion As QuestionModel = DirectCast(Me.datagrid.SelectedItem, QuestionModel)
-            Dim i As Integer = uppQuestion.Answers.IndexOf(selectedAnswer)
+            Dim selectedQuestion As QuestionModel = DirectCast(Me.datagrid.SelectedItem, QuestionModel)
+            Dim i As Integer = selectedQuestion.Answers.IndexOf(selectedAnswer)
             If i < 0 Then Exit Sub
             ' With the answer at index 2, the new answer goes to index 2 and the clicked one moves
             ' to 3.
-            uppQuestion.Answers.Insert(i, New AnswerModel)
+            selectedQuestion.Answers.Insert(i, New AnswerModel)
 
 
         End If
@@ -341,11 +341,11 @@ Partial Public Class MainWindow
         Dim ctxMenu = TryCast(clickedItem.Parent, ContextMenu)
         If (targetGrid IsNot Nothing) AndAlso (targetGrid.SelectedItem IsNot Nothing) Then
             Dim selectedAnswer = DirectCast(ctxMenu.DataContext, AnswerModel)
-            Dim uppQuestion As QuestionModel = DirectCast(Me.datagrid.SelectedItem, QuestionModel)
-            Dim i As Integer = uppQuestion.Answers.IndexOf(selectedAnswer)
+            Dim selectedQuestion As QuestionModel = DirectCast(Me.datagrid.SelectedItem, QuestionModel)
+            Dim i As Integer = selectedQuestion.Answers.IndexOf(selectedAnswer)
             If i < 0 Then Exit Sub
             ' With the answer at index 2, the new answer goes to index 3, directly below.
-            uppQuestion.Answers.Insert(i + 1, New AnswerModel)
+            selectedQuestion.Answers.Insert(i + 1, New AnswerModel)
 
 
         End If
@@ -582,8 +582,8 @@ Partial Public Class MainWindow
                 ' Any failure here is caught and ignored, such as a missing context menu or a
                 ' DataContext that is not an AnswerModel, so the click then does nothing.
                 Dim selectedAnswer = DirectCast(ctxMenu.DataContext, AnswerModel)
-                Dim uppQuestion As QuestionModel = DirectCast(Me.datagrid.SelectedItem, QuestionModel)
-                uppQuestion.Answers.Remove(selectedAnswer)
+                Dim selectedQuestion As QuestionModel = DirectCast(Me.datagrid.SelectedItem, QuestionModel)
+                selectedQuestion.Answers.Remove(selectedAnswer)
             Catch ex As Exception
             End Try
         End If
@@ -629,9 +629,9 @@ Partial Public Class MainWindow
         If _hasChanged And currentModel.QuestionnaireMode <> ModeTypes.ArchiveMode Then
             Dim question As String = TranslateHelper.Translate(TranslationConstants.TXT_QUES_SAVE_MSG, selectedlanguage, "Do you want to save changes in current document ?")
             Dim title As String = TranslateHelper.Translate(TranslationConstants.TXT_QUES_SAVE_TITLE, selectedlanguage, "Save changes")
-            Dim sb As MsgBoxResult = QCMsgBoxQ(question, title, DisplayTypes.DisplayYesNo)
-            If sb <> MsgBoxResult.Cancel Then DeleteFile(selectedAutoSaveName, "QUIT QC")
-            If sb = MsgBoxResult.Yes Then
+            Dim choice As MsgBoxResult = QCMsgBoxQ(question, title, DisplayTypes.DisplayYesNo)
+            If choice <> MsgBoxResult.Cancel Then DeleteFile(selectedAutoSaveName, "QUIT QC")
+            If choice = MsgBoxResult.Yes Then
 
                 If LocalSettings.enableDB = False Then
                     If Me._isAnswerMode Then
@@ -655,14 +655,14 @@ Partial Public Class MainWindow
                 Next
 
 
-            ElseIf sb = MsgBoxResult.Cancel Then
+            ElseIf choice = MsgBoxResult.Cancel Then
                 ' Setting Cancel keeps the window open with the document unchanged.
                 e.Cancel = True
 
             End If
             ' The answer-changed flag is reset after Yes or No. After Cancel it is kept, because
             ' the window stays open.
-            If sb <> MsgBoxResult.Cancel Then QuestionModel.answerChanged = False
+            If choice <> MsgBoxResult.Cancel Then QuestionModel.answerChanged = False
         Else
             DeleteFile(selectedAutoSaveName, "QUIT QC")
         End If

@@ -162,7 +162,7 @@ Partial Public Class MainWindow
     Public Shared Function QCMsgBoxQ(ByVal text As String, ByVal headertext As String, ByVal display As DisplayTypes) As MsgBoxResult
         ' The dialog shows the full text. Only the logged copy is cut, and technical keeps the
         ' header and the full text.
-        Dim text2 As String = text 'but for yesno the full length
+        Dim fullText As String = text 'but for yesno the full length
         Dim technical As String = "Header: " & headertext & " | Text: " & text
         If text.Length > 255 Then
             text = text.Substring(0, 255)
@@ -170,7 +170,7 @@ Partial Public Class MainWindow
 
 
         LogEntry(text, LogTypes.LogTypQuestion, technical)
-        Dim yesno As New MessageBoxLog(text2, LogTypes.LogTypQuestion, selectedlanguage, DisplayTypes.DisplayYesNo, headertext, "", "", "", "")
+        Dim yesno As New MessageBoxLog(fullText, LogTypes.LogTypQuestion, selectedlanguage, DisplayTypes.DisplayYesNo, headertext, "", "", "", "")
         yesno.ShowDialog()
         Return yesno.result
     End Function
@@ -338,29 +338,29 @@ Partial Public Class MainWindow
             If Me.GetGridMode() = GridMode.ArchivMode Then
                 If Not datagrid.SelectedItem Is Nothing Then
                     If datagrid.SelectedItem.GetType() Is GetType(QuestionModel) Then
-                        Dim mymodel As QuestionModel = DirectCast(datagrid.SelectedItem, QuestionModel)
-                        Dim _index As Int32 = datagrid.SelectedIndex
-                        If Not IsNothing(mymodel) Then
+                        Dim selectedQuestion As QuestionModel = DirectCast(datagrid.SelectedItem, QuestionModel)
+                        Dim index As Int32 = datagrid.SelectedIndex
+                        If Not IsNothing(selectedQuestion) Then
                             Dim nochange As Boolean = False
                             'Keyevent
                             If e.Key = Key.Space Then
-                                mymodel.StatusAnswer = "PASSED"
+                                selectedQuestion.StatusAnswer = "PASSED"
                             ElseIf e.Key = Key.F Then
-                                mymodel.StatusAnswer = "FAILED"
+                                selectedQuestion.StatusAnswer = "FAILED"
                             ElseIf e.Key = Key.P Then
-                                mymodel.StatusAnswer = "PASSED"
+                                selectedQuestion.StatusAnswer = "PASSED"
                             ElseIf e.Key = Key.R Then
-                                mymodel.StatusAnswer = "REQUEST"
+                                selectedQuestion.StatusAnswer = "REQUEST"
                             ElseIf e.Key = Key.O Then
-                                mymodel.StatusAnswer = "OPEN"
+                                selectedQuestion.StatusAnswer = "OPEN"
                             ElseIf e.Key = Key.N Then
-                                mymodel.StatusAnswer = "NR"
+                                selectedQuestion.StatusAnswer = "NR"
                             Else
                                 nochange = True
                             End If
 
                             If Not nochange Then
-                                datagrid.SelectedItem = mymodel
+                                datagrid.SelectedItem = selectedQuestion
                                 ' The edit is committed before Items.Refresh, because WPF refuses
                                 ' a refresh while an edit transaction is open.
                                 datagrid.CommitEdit()
@@ -369,34 +369,34 @@ Partial Public Class MainWindow
                                 SetColoredBar()
                                 'move on to the next question thats not a chapter
                                 datagrid.Focus()
-                                datagrid.SelectedIndex = _index
+                                datagrid.SelectedIndex = index
                                 ' Skips the Chapter, Enumeration and InfoText rows that follow the
                                 ' current row. Example: current index 3, rows 4 and 5 are
                                 ' chapters, row 6 is a question; the loop stops at 5 and the step
                                 ' below moves to 6. If only such rows remain, the index stops on
                                 ' the last row.
-                                While _index < (datagrid.Items.Count - 1)
+                                While index < (datagrid.Items.Count - 1)
                                     ' Every grid item is cast to QuestionModel, so the grid must
                                     ' hold only QuestionModel rows.
-                                    Dim mymodelnext As QuestionModel = DirectCast(datagrid.Items(_index + 1), QuestionModel)
-                                    If mymodelnext.BehaviourType = QuestionType.Chapter Then
-                                        _index = _index + 1
-                                    ElseIf mymodelnext.BehaviourType = QuestionType.Enumeration Then
-                                        _index = _index + 1
-                                    ElseIf mymodelnext.BehaviourType = QuestionType.InfoText Then
-                                        _index = _index + 1
+                                    Dim nextQuestion As QuestionModel = DirectCast(datagrid.Items(index + 1), QuestionModel)
+                                    If nextQuestion.BehaviourType = QuestionType.Chapter Then
+                                        index = index + 1
+                                    ElseIf nextQuestion.BehaviourType = QuestionType.Enumeration Then
+                                        index = index + 1
+                                    ElseIf nextQuestion.BehaviourType = QuestionType.InfoText Then
+                                        index = index + 1
                                     Else
                                         Exit While
                                     End If
                                 End While
                                 ' Moves one past the last skipped row. Nothing moves when the
                                 ' index is already on the final row.
-                                If _index < (datagrid.Items.Count - 1) Then
-                                    _index = _index + 1
+                                If index < (datagrid.Items.Count - 1) Then
+                                    index = index + 1
                                 End If
-                                Dim selected As Microsoft.Windows.Controls.DataGridCell = GetCell(_index, 1)
+                                Dim selected As Microsoft.Windows.Controls.DataGridCell = GetCell(index, 1)
                                 selected.Focus()
-                                datagrid.SelectedItem = datagrid.Items(_index)
+                                datagrid.SelectedItem = datagrid.Items(index)
 
                             End If
                         End If
@@ -507,16 +507,16 @@ Partial Public Class MainWindow
         End Try
     End Sub
     Public Sub automaticSaveTimer_Elapsed(ByVal sender As Object, ByVal e As ElapsedEventArgs) Handles automaticSaveTimer.Elapsed
-        ' Elapsed runs on a thread-pool thread, so the save is posted through context2 to run
-        ' where DataContext can be read. context2 has to hold the UI thread's
+        ' Elapsed runs on a thread-pool thread, so the save is posted through uiContext to run
+        ' where DataContext can be read. uiContext has to hold the UI thread's
         ' SynchronizationContext before the timer is started.
-        context2.Post(AddressOf AutomaticSave, Nothing)
+        uiContext.Post(AddressOf AutomaticSave, Nothing)
     End Sub
     Private Sub mbDBReorg_Click(sender As System.Object, e As System.Windows.RoutedEventArgs)
 
 
-        Dim Reorg1 As New Reorg
-        Reorg1.Show()
+        Dim reorgWindow As New Reorg
+        reorgWindow.Show()
 
 
     End Sub
@@ -533,9 +533,9 @@ Partial Public Class MainWindow
             If Not IsNothing(rs) AndAlso Not rs.EOF Then
                 rs.MoveFirst()
                 While Not rs.EOF
-                    Dim ln As String = CStr(rs.Fields("isocode").Value)
+                    Dim isoCode As String = CStr(rs.Fields("isocode").Value)
                     ' One container is exported for each language marked active.
-                    ExportContainer(ln)
+                    ExportContainer(isoCode)
                     rs.MoveNext()
                 End While
             End If

@@ -149,12 +149,12 @@ Partial Public Class MainWindow
         Dim cbox As ComboBox = CType(sender, ComboBox)
         txtFromSelection = True
         Dim s As TextBox = FindChild(Of TextBox)(cbox.Parent, "maintxt")
-        Dim c As IdNameItem = (cbox.SelectedItem)
-        If c IsNot Nothing Then
+        Dim suggestion As IdNameItem = (cbox.SelectedItem)
+        If suggestion IsNot Nothing Then
             Dim qmodel As QuestionModel = CType(datagrid.CurrentItem, QuestionModel)
             ' The picked suggestion's question is loaded in the questionnaire's language and
             ' copied into the current row.
-            Dim newQM As QuestionModel = QuestionnaireDBDataParser.DBToQuestion(c.Id.ToString, qm.LANGUAGE)
+            Dim newQM As QuestionModel = QuestionnaireDBDataParser.DBToQuestion(suggestion.Id.ToString, qm.LANGUAGE)
             txtFromSelection = True
             qmodel.QuestionText = newQM.QuestionText
             qmodel.BehaviourType = newQM.BehaviourType
@@ -293,42 +293,42 @@ Partial Public Class MainWindow
 
             If embfiles.Count > 0 Then
                 If LocalSettings.enableDB Then    ' Mode 4
-                    Dim tmp As QuestionnaireModel = QuestionnaireSave.LoadQuestionnair(embfiles.Item(0).FileStream, True)
-                    QuestionnaireSaveDB.SaveQuestionnair(tmp)
-                    tmp.Cleanup()
+                    Dim embeddedModel As QuestionnaireModel = QuestionnaireSave.LoadQuestionnair(embfiles.Item(0).FileStream, True)
+                    QuestionnaireSaveDB.SaveQuestionnair(embeddedModel)
+                    embeddedModel.Cleanup()
                 Else    ' Mode 2
                     Dim dir As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.MyDocuments) & "\Velrifen\"
                     If Not System.IO.Directory.Exists(dir) Then System.IO.Directory.CreateDirectory(dir)
-                    Dim tmp As QuestionnaireModel = QuestionnaireSave.LoadQuestionnair(embfiles.Item(0).FileStream, True)
-                    QuestionnaireSave.SaveQuestionnair(True, tmp, dir & IO.Path.GetFileNameWithoutExtension(filename) & ".qq", selectedlanguage, False)
-                    tmp.Cleanup()
+                    Dim embeddedModel As QuestionnaireModel = QuestionnaireSave.LoadQuestionnair(embfiles.Item(0).FileStream, True)
+                    QuestionnaireSave.SaveQuestionnair(True, embeddedModel, dir & IO.Path.GetFileNameWithoutExtension(filename) & ".qq", selectedlanguage, False)
+                    embeddedModel.Cleanup()
                 End If
             End If
 
             If LocalSettings.enableDB Then
 
-                Dim file As PDFDescriptor
-                file = Importer.Import(filename)
-                Dim x As QuestionnaireModel
-                x = GetQuestionnaireModel(file)
-                If x IsNot Nothing Then
+                Dim answers As PDFDescriptor
+                answers = Importer.Import(filename)
+                Dim model As QuestionnaireModel
+                model = GetQuestionnaireModel(answers)
+                If model IsNot Nothing Then
                     ' Only the survey branch of GetQuestionnaireModel sets XID. Survey answers are
                     ' therefore loaded read-only in archive mode, while plain questionnaires stay
                     ' editable.
-                    If Nz(x.XID, "") <> "" Then
-                        ApplyAnswers(x, file, True)
-                        x.QuestionnaireMode = QuestionnaireModel.ModeTypes.ArchiveMode
+                    If Nz(model.XID, "") <> "" Then
+                        ApplyAnswers(model, answers, True)
+                        model.QuestionnaireMode = QuestionnaireModel.ModeTypes.ArchiveMode
                         ' The answer-mode switch is skipped while design mode is on.
                         If _isAnswerMode = False Then switchAnswerMode()
                     Else
-                        ApplyAnswers(x, file, False)
+                        ApplyAnswers(model, answers, False)
                     End If
 
-                    SetDataContext(x)
+                    SetDataContext(model)
                     SetGridMode(True)
                     Return True
                 Else
-                    QCMsgBox("Questionnaire could not be found (ID:" & file.QQID.ToString & ")", LogTypes.LogTypWarning)
+                    QCMsgBox("Questionnaire could not be found (ID:" & answers.QQID.ToString & ")", LogTypes.LogTypWarning)
                 End If
             Else
                 QCMsgBox(TranslateHelper.Translate(TranslationConstants.TXT_ENABL_DB))
@@ -411,36 +411,36 @@ Partial Public Class MainWindow
         If IsNothing(answers.QQID.ToString) Then
             Return Nothing
         End If
-        Dim u As SurveyModel = SurveyDBDataParser.DBTo1Survey(answers.QQID.ToString)
-        If Not IsNothing(u) Then
-            Dim y As QuestionnaireModel = QuestionnaireSaveDB.LoadQuestionnair(u.SurveySQLId)
-            If Not IsNothing(y) Then
-                LogEntry("Load PDF by SID", LogTypes.LogTypInformation, "SID:" & answers.QQID.ToString & " for QLID:" & u.SurveySQLId)
+        Dim survey As SurveyModel = SurveyDBDataParser.DBTo1Survey(answers.QQID.ToString)
+        If Not IsNothing(survey) Then
+            Dim surveyQuestionnaire As QuestionnaireModel = QuestionnaireSaveDB.LoadQuestionnair(survey.SurveySQLId)
+            If Not IsNothing(surveyQuestionnaire) Then
+                LogEntry("Load PDF by SID", LogTypes.LogTypInformation, "SID:" & answers.QQID.ToString & " for QLID:" & survey.SurveySQLId)
                 ' Update attributes from PDF to QM
                 ' Copy ID's
-                y.QQGUID = answers.QQID
+                surveyQuestionnaire.QQGUID = answers.QQID
 
-                y.QCVERSION = answers.QCVERSION
+                surveyQuestionnaire.QCVERSION = answers.QCVERSION
 
                 ' A PDF without an answer-set GUID gets a fresh one, so each import without it is
                 ' treated as a new answer set.
                 If IsNothing(answers.QQAGUID) Then
-                    y.QQAGUID = Guid.NewGuid
+                    surveyQuestionnaire.QQAGUID = Guid.NewGuid
                 Else
-                    y.QQAGUID = answers.QQAGUID
+                    surveyQuestionnaire.QQAGUID = answers.QQAGUID
                 End If
-                y.QQAName = answers.QQAName
-                y.QQAEmail = answers.QQAEmail
-                y.QQATelphone = answers.QQATelphone
-                y.QQACompany = answers.QQACompany
-                y.QQALK = answers.QQALK
+                surveyQuestionnaire.QQAName = answers.QQAName
+                surveyQuestionnaire.QQAEmail = answers.QQAEmail
+                surveyQuestionnaire.QQATelphone = answers.QQATelphone
+                surveyQuestionnaire.QQACompany = answers.QQACompany
+                surveyQuestionnaire.QQALK = answers.QQALK
                 ' The questionnaire's own language is kept unless the PDF supplies a non-empty
                 ' one.
-                If Nz(answers.LANGUAGE, "").ToString.Length > 0 Then y.LANGUAGE = answers.LANGUAGE
-                y.XNAME = u.SurveyText
-                y.XID = u.SurveyGUID.ToString
+                If Nz(answers.LANGUAGE, "").ToString.Length > 0 Then surveyQuestionnaire.LANGUAGE = answers.LANGUAGE
+                surveyQuestionnaire.XNAME = survey.SurveyText
+                surveyQuestionnaire.XID = survey.SurveyGUID.ToString
 
-                Return y
+                Return surveyQuestionnaire
             End If
         End If
 
@@ -469,10 +469,10 @@ Partial Public Class MainWindow
                 If datagrid.SelectedItem IsNot Nothing Then
                     If GetType(QuestionModel).Equals(datagrid.SelectedItem.GetType()) Then
 
-                        Dim qm__ As QuestionModel = CType(datagrid.SelectedItem, QuestionModel)
+                        Dim selectedQuestion As QuestionModel = CType(datagrid.SelectedItem, QuestionModel)
                         ' The language is filled in only when the question has none.
-                        If IsNothing(qm__.QM_language) Then qm__.QM_language = GetLanguageQMstr()
-                        Dim QuestionDetailswin As New QUESTIONNAIRE_details(qm__)
+                        If IsNothing(selectedQuestion.QM_language) Then selectedQuestion.QM_language = GetLanguageQMstr()
+                        Dim QuestionDetailswin As New QUESTIONNAIRE_details(selectedQuestion)
                         QuestionDetailswin.ShowDialog()
                     End If
                 End If
@@ -623,6 +623,6 @@ Partial Public Class MainWindow
     ''' <summary>
     ''' This is captured during field initialisation, on the thread that constructs the window.
     ''' </summary>
-    Public context2 As SynchronizationContext = SynchronizationContext.Current
+    Public uiContext As SynchronizationContext = SynchronizationContext.Current
 
 End Class

@@ -73,21 +73,21 @@ Partial Public Class MainWindow
         DeleteEmptyEntries = False
         ' Only single- and multi-choice questions lose answers whose text is Nothing; other
         ' question types are left untouched. Returns True if at least one answer was removed.
-        For Each pQuestION As QuestionModel In pQuestionnaire.Questions
-            Select Case pQuestION.BehaviourType
+        For Each question As QuestionModel In pQuestionnaire.Questions
+            Select Case question.BehaviourType
                 Case QuestionType.SingleChoice
                     ' Walks backwards so RemoveAt does not shift answers that are still to be
                     ' checked.
-                    For i As Integer = pQuestION.Answers.Count - 1 To 0 Step -1
-                        If IsNothing(pQuestION.Answers(i).AnswerText) Then
-                            pQuestION.Answers.RemoveAt(i)
+                    For i As Integer = question.Answers.Count - 1 To 0 Step -1
+                        If IsNothing(question.Answers(i).AnswerText) Then
+                            question.Answers.RemoveAt(i)
                             DeleteEmptyEntries = True
                         End If
                     Next i
                 Case QuestionType.MultiChoice
-                    For i As Integer = pQuestION.Answers.Count - 1 To 0 Step -1
-                        If IsNothing(pQuestION.Answers(i).AnswerText) Then
-                            pQuestION.Answers.RemoveAt(i)
+                    For i As Integer = question.Answers.Count - 1 To 0 Step -1
+                        If IsNothing(question.Answers(i).AnswerText) Then
+                            question.Answers.RemoveAt(i)
                             DeleteEmptyEntries = True
                         End If
                     Next i
