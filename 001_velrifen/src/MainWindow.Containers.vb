@@ -181,7 +181,7 @@ Partial Public Class MainWindow
         For i As Integer = 0 To mQuestions.Count - 1
             ' Each question is compared with the base text in tbl_questions, not with a
             ' translation.
-            Dim searchQuestion = "SELECT qText FROM tbl_questions WHERE qID='" & CStr(mQuestions(i).QuestionInternalId.ToString) & "'"
+            Dim searchQuestion = "SELECT qText FROM tbl_questions WHERE qID='" & mQuestions(i).QuestionInternalId.ToString & "'"
             Dim storedQuestionText = DBLayer.LookUpQuery(searchQuestion, True)
             ' A question with no stored text, or no row at all, counts as new and is queued.
             If String.IsNullOrEmpty(storedQuestionText) Then
@@ -291,7 +291,7 @@ Partial Public Class MainWindow
                 ' Rows without an isocode are skipped. Code and display text are both the
                 ' upper-case code.
                 If languageList.Fields.Item("isocode").Value IsNot System.DBNull.Value Then
-                    Dim isoCode = CStr(languageList.Fields.Item("isocode").Value).ToString
+                    Dim isoCode = CStr(languageList.Fields.Item("isocode").Value)
                     Dim lang As Qlanguage = New Qlanguage(isoCode.ToUpper, isoCode.ToUpper)
                     LangCombo.Items.Add(lang)
                 End If

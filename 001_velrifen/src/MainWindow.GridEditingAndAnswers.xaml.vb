@@ -418,7 +418,7 @@ Partial Public Class MainWindow
                     If Not newquestion Is Nothing Then
                         If newquestion.QuestionText <> q.QuestionText Then
                             Dim messg As String = "Question already exists with different text !" + vbCr + "Old version: " + newquestion.QuestionText + vbCr + "New version: " + q.QuestionText + vbCr + " Ok to change?"
-                            ' Style 4 is Yes/No buttons, and the title shows the question id.
+                            ' Yes/No buttons, and the title shows the question id.
                             Dim choice As MsgBoxResult = MsgBox(messg, MsgBoxStyle.YesNo, q.QuestionInternalId.ToString)
                             If choice = MsgBoxResult.Yes Then
                                 newquestion.QuestionText = q.QuestionText

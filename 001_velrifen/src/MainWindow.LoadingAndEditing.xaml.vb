@@ -358,7 +358,7 @@ Partial Public Class MainWindow
         ' BeginEdit switches the current cell to its editing template, so the TextBox walked to
         ' below exists. It must run before the visual tree is searched. The same applies to the
         ' other formatting buttons.
-        targetGrid.BeginEdit(CType(e, RoutedEventArgs))
+        targetGrid.BeginEdit(e)
         e.Handled = True
         gridCell = Me.GetDataGridCell(targetGrid.CurrentCell)
 
@@ -420,7 +420,7 @@ Partial Public Class MainWindow
         Dim originalSource As Object = e.OriginalSource
         Dim targetGrid As Microsoft.Windows.Controls.DataGrid = Me.datagrid
 
-        targetGrid.BeginEdit(CType(e, RoutedEventArgs))
+        targetGrid.BeginEdit(e)
         e.Handled = True
         gridCell = Me.GetDataGridCell(targetGrid.CurrentCell)
 
@@ -474,7 +474,7 @@ Partial Public Class MainWindow
         Dim originalSource As Object = e.OriginalSource
         Dim targetGrid As Microsoft.Windows.Controls.DataGrid = Me.datagrid
 
-        targetGrid.BeginEdit(CType(e, RoutedEventArgs))
+        targetGrid.BeginEdit(e)
         e.Handled = True
         gridCell = Me.GetDataGridCell(targetGrid.CurrentCell)
 
@@ -526,7 +526,7 @@ Partial Public Class MainWindow
         Dim originalSource As Object = e.OriginalSource
         Dim targetGrid As Microsoft.Windows.Controls.DataGrid = Me.datagrid
 
-        targetGrid.BeginEdit(CType(e, RoutedEventArgs))
+        targetGrid.BeginEdit(e)
         e.Handled = True
         gridCell = Me.GetDataGridCell(targetGrid.CurrentCell)
 

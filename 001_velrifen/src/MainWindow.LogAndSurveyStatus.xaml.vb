@@ -174,12 +174,10 @@ Partial Public Class MainWindow
         yesno.ShowDialog()
         Return yesno.result
     End Function
-    Private Function normalize(ByVal text1 As String) As String
-        Dim retVal As String
+    Private Function normalize(ByVal text As String) As String
         ' Removes every space, not only the outer ones. Example: " My Audit 2 " becomes
         ' "MyAudit2".
-        retVal = text1.Replace(" ", "").Trim()
-        Return retVal
+        Return text.Replace(" ", "").Trim()
     End Function
 
 
@@ -467,8 +465,7 @@ Partial Public Class MainWindow
     Public Sub StartAutomaticSave()
         Dim autosaveSeconds As String = DBLayer.ReadParameter("AUTOSAVESECONDS")
         Dim value As Integer
-        Dim res As Boolean = Integer.TryParse(autosaveSeconds, value)
-        If res = True Then
+        If Integer.TryParse(autosaveSeconds, value) Then
             If value > 0 Then
                 ' AUTOSAVESECONDS is given in seconds. Example: 30 gives 30000 ms. A missing,
                 ' non-numeric, zero or negative value falls back to 60000 ms.
@@ -523,7 +520,6 @@ Partial Public Class MainWindow
     Private Sub mbExportContainer_Click(sender As System.Object, e As System.Windows.RoutedEventArgs)
 
         Dim containerExport As String = DBLayer.ReadParameter("CONTAINEREXPORT")
-        Dim hexval As String = "EN"
         If IsNothing(containerExport) Then containerExport = ""
         ' Only "ON" enables the export, in any letter case. A missing parameter counts as off.
         If containerExport.ToUpper = "ON" Then

@@ -444,9 +444,7 @@ Partial Public Class MainWindow
             End If
         End If
 
-        Dim q As QuestionnaireModel = QuestionnaireSaveDB.LoadQuestionnair(answers.QQID)
-        If Not IsNothing(q) Then Return q
-        Return Nothing
+        Return QuestionnaireSaveDB.LoadQuestionnair(answers.QQID)
 
 
     End Function

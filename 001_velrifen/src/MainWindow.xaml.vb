@@ -367,7 +367,7 @@ Partial Public Class MainWindow
             Dim insertIndex As Integer = 0
             Dim firstQuestion As New QuestionModel
             firstQuestion.QM_language = qm.LANGUAGE
-            firstQuestion.QuestionId = CStr(1)
+            firstQuestion.QuestionId = "1"
             qm.Questions.Insert(insertIndex, firstQuestion)
 
             datagrid.SelectedIndex = 0
@@ -399,11 +399,9 @@ Partial Public Class MainWindow
                     ' second lookup can still return Nothing.
                     datagrid.ScrollIntoView(rowContainer.Item, datagrid.Columns(column))
                     cell = DirectCast(presenter.ItemContainerGenerator.ContainerFromIndex(column), Microsoft.Windows.Controls.DataGridCell)
-                    res = cell
-                    Return res
+                    Return cell
                 End If
-                res = cell
-                Return res
+                Return cell
 
             End If
 
