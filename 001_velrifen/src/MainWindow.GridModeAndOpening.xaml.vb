@@ -126,7 +126,7 @@ Partial Public Class MainWindow
                 ContextMenuSetVisibility(menu, "btnInsertquestion", isAnswerMode, True)
                 ContextMenuSetVisibility(menu, "btnQuestiondetails", isAnswerMode, True)
                 ContextMenuSetVisibility(menu, "btnInsertAbove", isAnswerMode)
-                ContextMenuSetVisibility(menu, "btnInsertBelow", isAnswerMode)
+                ContextMenuSetVisibility(menu, "btnInsertBlow", isAnswerMode)
                 ContextMenuSetVisibility(menu, "btnDelete", isAnswerMode)
                 ContextMenuSetVisibility(menu, "btnLoadQuestionsFromFile", isAnswerMode)
                 ContextMenuSetVisibility(menu, "btnLeveldown", isAnswerMode)
@@ -134,8 +134,8 @@ Partial Public Class MainWindow
 
                 ContextMenuSetVisibility(menu, "btnrenmubring", isAnswerMode)
 
-                ContextMenuSetVisibility(menu, "btnLoadAnswersFromFile", Not isAnswerMode)
-                ContextMenuSetVisibility(menu, "btnLoadAnswersFromList", Visibility.Collapsed)
+                ContextMenuSetVisibility(menu, "btnLoadAnsersFromFile", Not isAnswerMode)
+                ContextMenuSetVisibility(menu, "btnLoadAnsersFromList", Visibility.Collapsed)
                 ContextMenuSetVisibility(menu, "btnselectanswersfromDB", Not isAnswerMode, True)
                 ContextMenuSetVisibility(menu, "btnloadanswersfromarchive", Visibility.Collapsed)
                 ContextMenuSetVisibility(menu, "btnloadnewestanswersfromarchive", Visibility.Collapsed)
