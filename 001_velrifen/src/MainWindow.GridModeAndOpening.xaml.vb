@@ -39,7 +39,7 @@ Partial Public Class MainWindow
         If (QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.ArchiveMode Or QModel.QuestionnaireMode = QuestionnaireModel.ModeTypes.Deleted) Then
             ' Archived and deleted questionnaires always get the answering layout. Their mode is
             ' neither EditMode nor AnswerMode, so the two switches below leave them alone.
-            isAnswerMode = True ' just set ARCHIVE mode always to edit mode
+            isAnswerMode = True
             If DBLayer.ReadParameter("ARCHIVEDQCANNOT", "NO") = "YES" Then
                 QCMsgBox("Archived questionnaire cannot be changed",
                          LogTypes.LogTypInformation)
